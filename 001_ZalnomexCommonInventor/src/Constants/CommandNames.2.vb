@@ -1,0 +1,7 @@
+Namespace Constants
+
+    Partial Public Class CommandNames
+
+    End Class
+
+End Namespace

@@ -1,0 +1,43 @@
+Imports Autodesk.DataManagement.Client.Framework.Vault.Currency.Entities
+Imports Zalnomex.Common.Vault.Models
+Imports Zalnomex.Common.Vault.Services
+Imports Zalnomex.Common.Vault.ViewModels
+Imports System.Windows
+Imports System.Windows.Controls
+
+Namespace Views.Controls
+
+    ''' <summary>
+    ''' Drop-down for picking an item; its own view model supplies the entries and the two-way
+    ''' selection.
+    ''' </summary>
+    Public Class ItemCombobox
+
+#Region "Properties Control"
+
+        Public Property ViewModel As ItemComboboxViewModel
+
+#End Region
+
+
+#Region "Constructors"
+
+        Public Sub New()
+
+            ' This call is required by the designer.
+            InitializeComponent()
+
+            ' Add any initialization after the InitializeComponent() call.
+            Me.ViewModel = New ItemComboboxViewModel()
+
+            ' This replaces the DataContext binding declared in XAML.
+            Me.DataContext = Me.ViewModel
+
+        End Sub
+
+#End Region
+
+
+    End Class
+
+End Namespace
