@@ -76,7 +76,7 @@ Namespace Microsoft.Office.Interop.Excel
 			Else
 				Dim strings = StringsOf(file, mainPartName)
 				For Each sheet In main.Descendants().Where(Function(e) e.Name.LocalName = "sheet")
-					Dim part = file.Part(file.RelatedPartName(mainPartName, OfficeFile.Attribute(sheet, "id")))
+					Dim part = file.Part(file.RelatedPartName(mainPartName, OfficeFile.RelationshipId(sheet)))
 					worksheets.Add(New Worksheet(Me, OfficeFile.Attribute(sheet, "name"), part, strings))
 				Next
 			End If
@@ -126,10 +126,12 @@ Namespace Microsoft.Office.Interop.Excel
 		End Sub
 
 		''' <summary>
-		''' Exports every sheet of the workbook.
+		''' Exports every sheet of the workbook. Leaving out from or to (also by Type.Missing in a late-bound call)
+		''' exports from the first or to the last page.
 		''' </summary>
 		Public Sub ExportAsFixedFormat(type As XlFixedFormatType, fileName As String, quality As XlFixedFormatQuality, openAfterPublish As Boolean,
-									   includeDocProperties As Boolean, from As Object, [to] As Object, ignorePrintAreas As Boolean)
+									   includeDocProperties As Boolean, Optional from As Object = Nothing, Optional [to] As Object = Nothing,
+									   Optional ignorePrintAreas As Boolean = False)
 			Export(Sheets, type, fileName, quality, openAfterPublish, includeDocProperties, from, [to], ignorePrintAreas)
 		End Sub
 
@@ -240,7 +242,8 @@ Namespace Microsoft.Office.Interop.Excel
 		''' Exports the selected sheets when this sheet is one of them, otherwise this sheet alone.
 		''' </summary>
 		Public Sub ExportAsFixedFormat(type As XlFixedFormatType, fileName As String, quality As XlFixedFormatQuality, openAfterPublish As Boolean,
-									   includeDocProperties As Boolean, from As Object, [to] As Object, ignorePrintAreas As Boolean)
+									   includeDocProperties As Boolean, Optional from As Object = Nothing, Optional [to] As Object = Nothing,
+									   Optional ignorePrintAreas As Boolean = False)
 			Dim worksheets = If(_workbook.SelectedSheets.Contains(Me), _workbook.SelectedSheets, New List(Of Worksheet) From {Me})
 			_workbook.Export(worksheets, type, fileName, quality, openAfterPublish, includeDocProperties, from, [to], ignorePrintAreas)
 		End Sub

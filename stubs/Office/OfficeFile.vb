@@ -49,7 +49,7 @@ Namespace Microsoft.Office.Interop
 			If entryName Is Nothing Then Return Nothing
 			Using archive As New ZipArchive(New MemoryStream(_content), ZipArchiveMode.Read)
 				Using stream = archive.GetEntry(entryName).Open()
-					_parts(partName) = XDocument.Load(stream)
+					_parts(partName) = XDocument.Load(stream, LoadOptions.PreserveWhitespace)
 				End Using
 			End Using
 			Return _parts(partName)
@@ -100,6 +100,13 @@ Namespace Microsoft.Office.Interop
 		End Function
 
 		''' <summary>
+		''' The relationship id an element carries: its "id" attribute in a namespace (a plain "id" is something else).
+		''' </summary>
+		Friend Shared Function RelationshipId(element As XElement) As String
+			Return element?.Attributes().FirstOrDefault(Function(a) a.Name.LocalName = "id" AndAlso a.Name.Namespace <> XNamespace.None)?.Value
+		End Function
+
+		''' <summary>
 		''' The text of each paragraph (element "p") in the elements, joined from its text runs (elements "t").
 		''' </summary>
 		Friend Shared Function Paragraphs(elements As IEnumerable(Of XElement)) As IEnumerable(Of String)
@@ -119,7 +126,7 @@ Namespace Microsoft.Office.Interop
 						For Each entry In source.Entries
 							Using stream = target.CreateEntry(entry.FullName).Open()
 								If _parts.ContainsKey(entry.FullName) Then
-									_parts(entry.FullName).Save(stream)
+									_parts(entry.FullName).Save(stream, SaveOptions.DisableFormatting)
 								Else
 									Using original = entry.Open()
 										original.CopyTo(stream)

@@ -84,7 +84,7 @@ Namespace Microsoft.Office.Interop.PowerPoint
 			Dim main = file.Part(mainPartName)
 			If main Is Nothing Then Return
 			For Each slide In main.Descendants().Where(Function(e) e.Name.LocalName = "sldId")
-				Dim part = file.Part(file.RelatedPartName(mainPartName, OfficeFile.Attribute(slide, "id")))
+				Dim part = file.Part(file.RelatedPartName(mainPartName, OfficeFile.RelationshipId(slide)))
 				_slides.Add(If(part Is Nothing, New List(Of String), OfficeFile.Paragraphs({part.Root}).ToList()))
 			Next
 		End Sub

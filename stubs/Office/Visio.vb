@@ -88,7 +88,7 @@ Namespace Microsoft.Office.Interop.Visio
 				Dim relationship = page.Elements().FirstOrDefault(Function(e) e.Name.LocalName = "Rel")
 				_pages.Add(New KeyValuePair(Of String, XDocument)(
 						   If(OfficeFile.Attribute(page, "Name"), OfficeFile.Attribute(page, "NameU")),
-						   file.Part(file.RelatedPartName(pagesPartName, OfficeFile.Attribute(relationship, "id")))))
+						   file.Part(file.RelatedPartName(pagesPartName, OfficeFile.RelationshipId(relationship)))))
 			Next
 		End Sub
 

@@ -105,7 +105,7 @@ Namespace Microsoft.Office.Interop.Word
 		Private Function HeadersFooters(properties As XElement, kind As String) As List(Of HeaderFooter)
 			If properties Is Nothing Then Return New List(Of HeaderFooter)
 			Return properties.Elements().Where(Function(e) e.Name.LocalName = kind).
-				Select(Function(reference) _file.Part(_file.RelatedPartName(_mainPartName, OfficeFile.Attribute(reference, "id")))).
+				Select(Function(reference) _file.Part(_file.RelatedPartName(_mainPartName, OfficeFile.RelationshipId(reference)))).
 				Where(Function(part) part IsNot Nothing).
 				Select(Function(part) New HeaderFooter(New Range(Me, {part.Root}))).ToList()
 		End Function
