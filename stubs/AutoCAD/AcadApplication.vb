@@ -40,7 +40,7 @@ Namespace Autodesk.AutoCAD.Interop
 		''' </summary>
 		Public Function Open(name As String) As AcadDocument
 			If Not IO.File.Exists(name) Then Throw New IO.FileNotFoundException("Cannot open the drawing: file not found.", name)
-			Dim document As New AcadDocument(Me, IO.Path.GetFullPath(name))
+			Dim document As New AcadDocument(Me, name)
 			_documents.Add(document)
 			Return document
 		End Function

@@ -20,7 +20,7 @@ Namespace Microsoft.Office.Interop
 
 		Friend Sub New(fullName As String)
 			If Not File.Exists(fullName) Then Throw New FileNotFoundException("The file could not be found.", fullName)
-			Me.FullName = Path.GetFullPath(fullName)
+			Me.FullName = fullName
 			_content = File.ReadAllBytes(Me.FullName)
 			Try
 				Using archive As New ZipArchive(New MemoryStream(_content), ZipArchiveMode.Read)
