@@ -13,7 +13,8 @@ Namespace Cadcraft.CLS
 		End Sub
 
 		''' <summary>
-		''' Makes the product known to the library, by name, with its product number and description.
+		''' Makes the product known to the library, by name, with its product number and description. The flag changes
+		''' nothing here: no registration leads to a licence.
 		''' </summary>
 		Public Shared Sub RegisterProduct(productName As String, productKey As Integer, description As String, flag As Boolean)
 			_products(productName) = String.Format("{0} ({1}, product {2})", description, productName, productKey)
