@@ -483,11 +483,33 @@ Namespace Inventor
 		Public ReadOnly Property Expanded As Boolean
 		Public ReadOnly Property Expandable As Boolean
 		Public ReadOnly Property Custom As Boolean
-		Public ReadOnly Property ReferencedFiles As FileDescriptorsEnumerator
+		Public ReadOnly Property ReferencedFiles As ReferencedFileDescriptors
 
 		Friend Overrides Function Matches(entry As PartsListCell, name As String) As Boolean
 			Return False
 		End Function
+
+	End Class
+
+	Public Class ReferencedFileDescriptors
+		Inherits ItemCollection(Of ReferencedFileDescriptor)
+
+		Friend Overrides Function Matches(entry As ReferencedFileDescriptor, name As String) As Boolean
+			Return Documents.SamePath(entry.FullFileName, name)
+		End Function
+
+	End Class
+
+	''' <summary>A file a parts list row stands for.</summary>
+	Public Class ReferencedFileDescriptor
+
+		Public ReadOnly Property FullFileName As String
+
+		Public ReadOnly Property DocumentType As DocumentTypeEnum
+			Get
+				Return Document.TypeOfFile(FullFileName)
+			End Get
+		End Property
 
 	End Class
 

@@ -219,8 +219,8 @@ Namespace Inventor
 		''' <summary>The folder the printer's output goes to.</summary>
 		Friend ReadOnly Property PrinterFolder As String
 			Get
-				Dim name = If(String.IsNullOrWhiteSpace(Printer), "Default", Printer)
-				For Each c In Path.GetInvalidFileNameChars()
+				Dim name = If(String.IsNullOrWhiteSpace(Printer), "Default", Printer).Trim("\"c, "/"c)
+				For Each c In "<>:""/\|?*".ToCharArray().Union(Path.GetInvalidFileNameChars())
 					name = name.Replace(c, "_"c)
 				Next
 				Return Path.Combine(Path.GetTempPath(), "Printers", name)
