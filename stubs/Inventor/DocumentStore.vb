@@ -90,7 +90,7 @@ Namespace Inventor
 
 		Public Shared Function ToValue(typeName As String, text As String) As Object
 			Select Case typeName
-				Case Nothing : Return Nothing
+				Case Nothing : Return text
 				Case "DateTime" : Return DateTime.Parse(text, Globalization.CultureInfo.InvariantCulture, Globalization.DateTimeStyles.RoundtripKind)
 				Case "Boolean" : Return Boolean.Parse(text)
 				Case "Double" : Return Double.Parse(text, Globalization.CultureInfo.InvariantCulture)

@@ -122,12 +122,9 @@ Namespace Inventor
 			_fullFileName = fullFileName
 			Me.Store = store
 			_propertySets = New PropertySets(Me)
-			If store.PropertySets.Any Then
-				_propertySets.FromStore(store.PropertySets)
-			Else
-				Dim kind = DefaultSubType(DocumentType)
-				_propertySets.AddStandardSets(fullFileName, kind.subType, kind.name)
-			End If
+			Dim kind = DefaultSubType(DocumentType)
+			_propertySets.AddStandardSets(fullFileName, kind.subType, kind.name)
+			_propertySets.FromStore(store.PropertySets)
 			If String.IsNullOrEmpty(store.InternalName) Then store.InternalName = Guid.NewGuid().ToString("B").ToUpperInvariant()
 		End Sub
 
@@ -332,7 +329,7 @@ Namespace Inventor
 			target.SaveCounter += 1
 			target.SavedMajorVersion = Session.Version.Major
 			target.PropertySets = PropertySets.ToStore()
-			target.ModelStates = ModelStateList.Select(Function(x) x.ToStore()).ToList()
+			If ComponentDefinition IsNot Nothing Then target.ModelStates = ModelStateList.Select(Function(x) x.ToStore()).ToList()
 			System.IO.File.SetLastWriteTime(fullFileName, Date.Now)
 			target.Save(fullFileName)
 		End Sub

@@ -22,6 +22,7 @@ Namespace Inventor
 			If TypeOf document Is DrawingDocument Then
 				lines.Add($"Sheets: {String.Join(", ", CType(document, DrawingDocument).Sheets.Select(Function(x) x.Name))}")
 			End If
+			If document.OpenOptions IsNot Nothing Then lines.Add($"Opened with: {String.Join("; ", document.OpenOptions.Describe())}")
 			Return lines
 		End Function
 

@@ -96,11 +96,17 @@ Namespace Inventor
 				.Properties = s.List.Select(Function(p) StoredProperty.FromValue(p.Name, p.PropId, p.BaseValue)).ToList()}).ToList()
 		End Function
 
+		''' <summary>Lays stored sets over the standard ones: stored values replace the defaults, other sets and names are added.</summary>
 		Friend Sub FromStore(sets As IEnumerable(Of StoredPropertySet))
 			For Each storedSet In sets
-				Dim propertySet = AddSet(storedSet.Name, If(storedSet.DisplayName, storedSet.Name), storedSet.InternalName)
+				Dim propertySet = If(Find(If(storedSet.InternalName, storedSet.Name)), AddSet(storedSet.Name, If(storedSet.DisplayName, storedSet.Name), storedSet.InternalName))
 				For Each storedProperty In storedSet.Properties
-					propertySet.AddProperty(storedProperty.Name, storedProperty.PropId, storedProperty.ToValue())
+					Dim existing = propertySet.List.FirstOrDefault(Function(x) propertySet.Matches(x, storedProperty.Name))
+					If existing Is Nothing Then
+						propertySet.AddProperty(storedProperty.Name, storedProperty.PropId, storedProperty.ToValue())
+					Else
+						existing.BaseValue = storedProperty.ToValue()
+					End If
 				Next
 			Next
 		End Sub
