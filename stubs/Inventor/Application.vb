@@ -32,7 +32,7 @@ Namespace Inventor
 	End Class
 
 	''' <summary>The full application; CreateObject / GetTypeFromProgID find it by its ProgId.</summary>
-	<ProgId("Inventor.Application"), ComVisible(True)>
+	<ProgId("Inventor.Application")>
 	Public Class Application
 
 		Friend ReadOnly Session As Session

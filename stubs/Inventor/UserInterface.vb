@@ -140,14 +140,13 @@ Namespace Inventor
 
 	End Class
 
-	Public Delegate Sub UserInputEventsSink_OnContextMenuEventHandler(selectionDevice As SelectionDeviceEnum, additionalInfo As NameValueMap, commandBar As CommandBar)
-
 	Public Class UserInputEvents
 
 		Friend Sub New()
 		End Sub
 
-		Public Event OnContextMenu As UserInputEventsSink_OnContextMenuEventHandler
+		''' <summary>The signature the project's context-menu handler takes; the stand-in has no menus to raise it.</summary>
+		Public Event OnContextMenu(selectionDevice As SelectionDeviceEnum, additionalInfo As NameValueMap, commandBar As CommandBar)
 
 	End Class
 
