@@ -9,16 +9,17 @@ Imports Zalnomex.Common.Enums
 Namespace Services
     ''' <summary>
     ''' Helpers around the running process: commands, waiting while the current thread's messages
-    ''' are processed, window ownership, error messages and ending other programs.
+    ''' are processed, window ownership, error messages and ending other programs. A module, so
+    ''' files importing Zalnomex.Common.Services may call its members unqualified.
     ''' </summary>
-    Public Class ProcessService
+    Public Module ProcessService
 
 #Region "Commands"
         ''' <summary>
         ''' Stores the command in the field and returns it, so a property getter can create its
         ''' command on first read.
         ''' </summary>
-        Public Shared Function AssignCommand(Of T)(ByRef command As T, value As T) As T
+        Public Function AssignCommand(Of T)(ByRef command As T, value As T) As T
             command = value
             Return command
         End Function
@@ -29,7 +30,7 @@ Namespace Services
         ''' Processes the messages waiting on the current thread, so bound views refresh, and then
         ''' keeps processing them for the given number of seconds.
         ''' </summary>
-        Public Shared Sub DoEvents(Optional seconds As Double = 0)
+        Public Sub DoEvents(Optional seconds As Double = 0)
             ProcessMessages(seconds)
         End Sub
 
@@ -37,11 +38,11 @@ Namespace Services
         ''' Gives another program time: waits the given number of seconds while the current
         ''' thread's messages go on being processed.
         ''' </summary>
-        Public Shared Sub ProcessEvents(seconds As Double)
+        Public Sub ProcessEvents(seconds As Double)
             ProcessMessages(seconds)
         End Sub
 
-        Private Shared Sub ProcessMessages(seconds As Double)
+        Private Sub ProcessMessages(seconds As Double)
             Dim watch = Stopwatch.StartNew()
             Do
                 Dim frame As New DispatcherFrame()
@@ -53,7 +54,7 @@ Namespace Services
             Loop
         End Sub
 
-        Private Shared Function ExitFrame(frame As Object) As Object
+        Private Function ExitFrame(frame As Object) As Object
             DirectCast(frame, DispatcherFrame).Continue = False
             Return Nothing
         End Function
@@ -64,7 +65,7 @@ Namespace Services
         ''' Makes the main window of this process the owner of the WPF window, so it stays in front
         ''' of the host program.
         ''' </summary>
-        Public Shared Sub SetCurrentProcessAsWindowOwner(window As System.Windows.Window)
+        Public Sub SetCurrentProcessAsWindowOwner(window As System.Windows.Window)
             Dim helper As New WindowInteropHelper(window)
             helper.Owner = Process.GetCurrentProcess().MainWindowHandle
         End Sub
@@ -73,17 +74,17 @@ Namespace Services
         ''' Wheel handler for a ScrollViewer around a list: the ScrollViewer (the sender) scrolls,
         ''' instead of the inner list swallowing the wheel.
         ''' </summary>
-        Public Shared Sub ListViewScrollViewer_PreviewMouseWheel(sender As Object, e As MouseWheelEventArgs)
+        Public Sub ListViewScrollViewer_PreviewMouseWheel(sender As Object, e As MouseWheelEventArgs)
             Dim scrollViewer = DirectCast(sender, ScrollViewer)
             scrollViewer.ScrollToVerticalOffset(scrollViewer.VerticalOffset - e.Delta)
             e.Handled = True
         End Sub
 
-        Public Shared Sub ShowErrorMessagebox(ex As Exception)
+        Public Sub ShowErrorMessagebox(ex As Exception)
             ShowErrorMessagebox(ex.Message)
         End Sub
 
-        Public Shared Sub ShowErrorMessagebox(message As String)
+        Public Sub ShowErrorMessagebox(message As String)
             System.Windows.Forms.MessageBox.Show(message, "Error", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
         End Sub
 #End Region
@@ -92,7 +93,7 @@ Namespace Services
         ''' <summary>
         ''' Ends every running process with this name (without ".exe") and waits for each to exit.
         ''' </summary>
-        Public Shared Sub Kill(processName As String)
+        Public Sub Kill(processName As String)
             For Each runningProcess In Process.GetProcessesByName(processName)
                 Using runningProcess
                     If Not runningProcess.HasExited Then
@@ -103,23 +104,23 @@ Namespace Services
             Next
         End Sub
 
-        Public Shared Sub KillWord()
+        Public Sub KillWord()
             Kill("WINWORD")
         End Sub
 
-        Public Shared Sub KillExcel()
+        Public Sub KillExcel()
             Kill("EXCEL")
         End Sub
 
-        Public Shared Sub KillVisio()
+        Public Sub KillVisio()
             Kill("VISIO")
         End Sub
 
-        Public Shared Sub KillPowerPoint()
+        Public Sub KillPowerPoint()
             Kill("POWERPNT")
         End Sub
 
-        Public Shared Sub KillAutocad()
+        Public Sub KillAutocad()
             Kill("acad")
         End Sub
 
@@ -127,7 +128,7 @@ Namespace Services
         ''' Works out which program a call came from: the entry assembly's name is checked first,
         ''' then the calling assembly's, then the comment. Other when none names a known program.
         ''' </summary>
-        Public Shared Function GetExecutingAssembly(entryAssembly As Assembly, callingAssembly As Assembly, comment As String) As ExecutingAssembly
+        Public Function GetExecutingAssembly(entryAssembly As Assembly, callingAssembly As Assembly, comment As String) As ExecutingAssembly
             For Each source As String In {entryAssembly?.GetName().Name, callingAssembly?.GetName().Name, comment}
                 If String.IsNullOrEmpty(source) Then Continue For
                 If source.IndexOf("JobProcessor", StringComparison.OrdinalIgnoreCase) >= 0 Then Return ExecutingAssembly.JobProcessor
@@ -140,5 +141,5 @@ Namespace Services
         End Function
 #End Region
 
-    End Class
+    End Module
 End Namespace
