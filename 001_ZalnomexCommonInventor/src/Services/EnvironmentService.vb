@@ -361,7 +361,7 @@ Partial Public Class EnvironmentService
         If userInputCommand.userInputCommandEntityExists Then
             _userInputCommandEntities.RemoveAll(Function(cb) cb.InternalName = commandbarInternalName AndAlso TypeOf cb.Command Is CommandBar)
         End If
-        For Each command In commands
+        For Each command As Object In commands
 
             Select Case True
                 Case TypeOf command Is ButtonDefinition

@@ -43,7 +43,7 @@ Namespace ViewModels
             BomStructures = New ObservableCollection(Of Models.InventorBomstructure)
         End Sub
 
-        Public Sub Initialize(inventorBomstructureCombobox As Views.Controls.BomstructureComboboxControl,
+        Public Sub Initialize(inventorBomstructureCombobox As Views.Controls.BomstructureControl,
             previousSelectedBomstructure As BOMStructureEnum,
             bomStructureList As IEnumerable(Of BOMStructureEnum),
             isVirtualComponent As Boolean)

@@ -19,7 +19,7 @@ Namespace ViewModels
         Public Property IsChecked As Boolean
 
 
-        Public Sub Initialize(inventorPropertyCheckbox As InventorPropertyCheckbox,
+        Public Sub Initialize(inventorPropertyCheckbox As PropertyCheckbox,
                               propertySet As PropertySet,
                               propertyName As String,
                               inputValidationRule As InputValidationRule)

@@ -90,7 +90,7 @@ Namespace Models.Bom
       End Set
     End Property
 
-    Public Property View As BomView
+    Public Property View As Enums.BomView
 
 #End Region
 

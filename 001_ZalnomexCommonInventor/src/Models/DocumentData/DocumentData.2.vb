@@ -150,9 +150,9 @@ Namespace Models.DocumentData
 										' if the target exists.
 										fname = doc.FullFileName + ".ImportInfo.htm"
 										FileService.DeleteFile(fname)
-										File.Copy(tfilenames.First, fname)
-										File.SetAttributes(fname, IO.FileAttributes.Normal)
-										Dim icontents = File.ReadAllLines(fname)
+										IO.File.Copy(tfilenames.First, fname)
+										IO.File.SetAttributes(fname, IO.FileAttributes.Normal)
+										Dim icontents = IO.File.ReadAllLines(fname)
 										If icontents.Any(Function(s) s.Contains("Autodesk Inventor Translation Report")) Then
 											Me.ImportedInfo.Imported = True
 											For i1 = 0 To icontents.Count - 1

@@ -35,7 +35,7 @@ Public Class PropertyCheckbox
     ''' Unlike the text controls there is no empty case, so the checkbox state is written on every
     ''' commit and replaces the stored value.
     ''' </summary>
-    Public Overridable Sub CommitValue()
+    Public Overridable Sub CommitValue() Implements IInventorControlExtension2.CommitValue
         Me.ViewModel.PropertySet(Me.ViewModel.PropertyName).Value = Me.ViewModel.IsChecked
     End Sub
 End Class

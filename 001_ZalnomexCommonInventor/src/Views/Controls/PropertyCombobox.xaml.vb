@@ -45,7 +45,7 @@ Public Class PropertyCombobox
     ''' This reads Text rather than SelectedItem, so values typed into an editable box are written
     ''' too. Blank text writes 0 only for numeric types.
     ''' </summary>
-    Public Overridable Sub CommitValue()
+    Public Overridable Sub CommitValue() Implements IInventorControlExtension2.CommitValue
         If Not String.IsNullOrWhiteSpace(Me.PropertyCombobox.Text) Then
             Me.ViewModel.PropertySet(Me.ViewModel.PropertyName).Value = StringService.TextToDataType(Me.PropertyCombobox.Text?.Trim, ViewModel.DataType)
         Else

@@ -35,7 +35,7 @@ Public Class PropertyDatepicker
     ''' The value is written only when a date is chosen and it is not Date.MinValue. Otherwise the
     ''' property keeps its stored value.
     ''' </summary>
-    Public Overridable Sub CommitValue()
+    Public Overridable Sub CommitValue() Implements IInventorControlExtension2.CommitValue
         If ViewModel.SelectedDate.HasValue Then
             If ViewModel.SelectedDate.Value <> Date.MinValue Then
                 Me.ViewModel.PropertySet(Me.ViewModel.PropertyName).Value = ViewModel.SelectedDate

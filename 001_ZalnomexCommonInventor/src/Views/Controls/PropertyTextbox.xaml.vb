@@ -36,7 +36,7 @@ Public Class PropertyTextbox
     ''' Whitespace-only text is never written. Numeric types get 0 instead, and other types keep the
     ''' property's current value.
     ''' </summary>
-    Public Overridable Sub CommitValue()
+    Public Overridable Sub CommitValue() Implements IInventorControlExtension2.CommitValue
         If Not String.IsNullOrWhiteSpace(Me.PropertyTextbox.Text) Then
             ' The text is read straight from the TextBox because the bound Value updates only on
             ' lost focus and may still be stale here.
