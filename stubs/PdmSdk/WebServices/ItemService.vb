@@ -306,6 +306,19 @@ Namespace Autodesk.Connectivity.WebServices
 			Return GetItemBOMByItemIdAndDate(itemId, DateTime.Now, BOMTyp.Latest, BOMViewEditOptions.OmitParents)
 		End Function
 
+		''' <summary>Links file versions to an edit copy, as links of one kind (a file already linked keeps its link).</summary>
+		Public Function AddFileLinks(itemId As Long, fileIds As Long(), linkType As ItemFileLnkTypOpt) As ItemFileAssoc()
+			Return Store.Write(Function(d)
+								   Dim record = d.RequireEditCopy(itemId, UserId)
+								   For Each fileId In fileIds
+									   Dim file = d.FileVersion(fileId).File
+									   If record.FileLinks.Any(Function(l) d.FileVersion(l.CldFileId).File.MasterId = file.MasterId) Then Continue For
+									   record.FileLinks.Add(New ItemFileAssoc With {.Id = d.NewId(), .ParItemId = record.Item.Id, .CldFileId = file.Id, .CldFileName = file.Name, .Typ = linkType})
+								   Next
+								   Return record.FileLinks.ToArray()
+							   End Function)
+		End Function
+
 		''' <summary>The links of item iterations to files, of the kinds asked for.</summary>
 		Public Function GetItemFileAssociationsByItemIds(itemIds As Long(), linkTypes As ItemFileLnkTypOpt) As ItemFileAssoc()
 			Return Store.Read(Function(d) itemIds.SelectMany(Function(id) d.ItemIteration(id).FileLinks.Where(Function(l) (l.Typ And linkTypes) <> 0)).ToArray())

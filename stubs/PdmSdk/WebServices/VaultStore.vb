@@ -148,6 +148,7 @@ Namespace Autodesk.Connectivity.WebServices
 							 End If
 							 Dim ticket = Guid.NewGuid().ToString("N")
 							 d.Sessions.Add(New SessionRecord With {.Ticket = ticket, .UserId = user.User.Id})
+							 If d.Sessions.Count > 100 Then d.Sessions.RemoveAt(0)
 							 Return New Session With {.Id = ticket, .User = user.User}
 						 End Function)
 		End Function
