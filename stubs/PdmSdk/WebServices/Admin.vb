@@ -4,15 +4,6 @@ Namespace Autodesk.Connectivity.WebServices
 	Public Class User
 		Public Property Id As Long
 		Public Property Name As String
-		Public Property FirstName As String
-		Public Property LastName As String
-		Public Property Email As String
-		Public Property IsActive As Boolean
-	End Class
-
-	Public Class Group
-		Public Property Id As Long
-		Public Property Name As String
 		Public Property IsActive As Boolean
 	End Class
 
@@ -54,7 +45,6 @@ Namespace Autodesk.Connectivity.WebServices
 	End Class
 
 	Public Class Product
-		Public Property ProductName As String
 		Public Property ProductVersion As String
 		Public Property IsProfessionalEdition As Boolean
 	End Class

@@ -83,7 +83,7 @@ Namespace Autodesk.Connectivity.WebServices
 
 		''' <summary>What this server offers: one product with items, change orders and custom objects (the professional edition).</summary>
 		Public Function GetSupportedProducts() As Product()
-			Return {New Product With {.ProductName = "PDM server stand-in", .ProductVersion = "28.0", .IsProfessionalEdition = True}}
+			Return {New Product With {.ProductVersion = "28.0", .IsProfessionalEdition = True}}
 		End Function
 
 	End Class

@@ -33,7 +33,6 @@ Namespace Autodesk.Connectivity.WebServices
 		Public Property Id As Long
 		Public Property Name As String
 		Public Property DispName As String
-		Public Property DispNamePlural As String
 		Public Property IconBytes As Byte()
 	End Class
 

@@ -15,10 +15,10 @@ Namespace Autodesk.Connectivity.WebServices
 		Public Shared ReadOnly Property UpdateCustomEntityLifecycleStateEvents As New WebServiceCommandEvents(Of UpdateCustomEntityLifeCycleStateCommandEventArgs)
 
 		''' <summary>A new kind of custom object; without icon bytes it gets a plain 16x16 icon.</summary>
-		Public Function AddCustomEntityDefinition(name As String, displayName As String, displayNamePlural As String, Optional iconBytes As Byte() = Nothing) As CustEntDef
+		Public Function AddCustomEntityDefinition(name As String, displayName As String, Optional iconBytes As Byte() = Nothing) As CustEntDef
 			Return Store.Write(Function(d)
 								   If d.CustomEntityDefinitions.Any(Function(c) String.Equals(c.Name, name, StringComparison.OrdinalIgnoreCase)) Then Throw New WebServiceException($"A custom object definition '{name}' exists")
-								   Dim definition = New CustEntDef With {.Id = d.NewId(), .Name = name, .DispName = displayName, .DispNamePlural = displayNamePlural, .IconBytes = If(iconBytes, PlainIcon())}
+								   Dim definition = New CustEntDef With {.Id = d.NewId(), .Name = name, .DispName = displayName, .IconBytes = If(iconBytes, PlainIcon())}
 								   d.CustomEntityDefinitions.Add(definition)
 								   Return definition
 							   End Function)

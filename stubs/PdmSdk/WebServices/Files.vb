@@ -46,7 +46,6 @@ Namespace Autodesk.Connectivity.WebServices
 		Public Property LfCycDefId As Long
 		Public Property LfCycStateId As Long
 		Public Property LfCycStateName As String
-		Public Property Consume As Boolean
 		Public Property Obsolete As Boolean
 		Public Property Released As Boolean
 	End Class
@@ -57,7 +56,6 @@ Namespace Autodesk.Connectivity.WebServices
 		Public Property Label As String
 		Public Property RevDefId As Long
 		Public Property MaxFileId As Long
-		Public Property MaxConsumeFileId As Long
 	End Class
 
 	''' <summary>A category assigned to an entity.</summary>

@@ -62,7 +62,6 @@ Namespace Autodesk.Connectivity.WebServices
 		Public Property Lfcycmoddefid As Long
 		Public Property LfCyc As EntLfCyc
 		Public Property Locked As Boolean
-		Public Property IsCloaked As Boolean
 		Public Property EditUserId As Long
 		Public Property CreateDate As DateTime
 		Public Property CreateUserId As Long
@@ -142,8 +141,6 @@ Namespace Autodesk.Connectivity.WebServices
 		Public Property UnitName As String
 		Public Property Abbreviation As String
 		Public Property SysName As String
-		Public Property BaseUofMID As Long
-		Public Property ConversionFactor As Double
 	End Class
 
 	''' <summary>The order in which the files of an item update are taken, by file version id.</summary>
@@ -156,7 +153,6 @@ Namespace Autodesk.Connectivity.WebServices
 	Public Class ItemsAndFiles
 		Public Property ItemRevArray As Item()
 		Public Property StatusArray As Integer()
-		Public Property FileAssocArray As ItemFileAssoc()
 	End Class
 
 End Namespace

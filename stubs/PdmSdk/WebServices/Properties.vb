@@ -71,10 +71,7 @@ Namespace Autodesk.Connectivity.WebServices
 
 	''' <summary>A property inside file content (named by a moniker) mapped to a vault property.</summary>
 	Public Class CtntSrcPropDef
-		Public Property CtntSrcId As Long
 		Public Property Moniker As String
-		Public Property DispName As String
-		Public Property Typ As DataType
 		Public Property CanCreateNew As Boolean
 		Public Property MapDirection As AllowedMappingDirection
 	End Class
@@ -121,7 +118,6 @@ Namespace Autodesk.Connectivity.WebServices
 
 	Public Class SrchStatus
 		Public Property TotalHits As Integer
-		Public Property IndxStatus As Integer
 	End Class
 
 End Namespace

@@ -10,7 +10,6 @@ Namespace Autodesk.Connectivity.WebServices
 		Public Property User As User
 		Public Property Password As String
 		Public Property RoleIds As New List(Of Long)
-		Public Property GroupIds As New List(Of Long)
 	End Class
 
 	''' <summary>One file version with its content and the associations it was checked in with.</summary>
@@ -96,7 +95,6 @@ Namespace Autodesk.Connectivity.WebServices
 		Public Property Settings As New StoreSettings
 		Public Property Users As New List(Of UserRecord)
 		Public Property Roles As New List(Of Role)
-		Public Property Groups As New List(Of Group)
 		Public Property Sessions As New List(Of SessionRecord)
 		Public Property Folders As New List(Of Folder)
 		Public Property Files As New List(Of FileRecord)
@@ -159,7 +157,7 @@ Namespace Autodesk.Connectivity.WebServices
 			NumberingSchemes.Add(New NumSchmRecord With {.Scheme = New NumSchm With {.SchmID = NewId(), .Name = "Mapped", .EntClassId = "ITEM", .IsAct = True,
 				.FieldArray = {New FreeTxtField With {.Name = "Number", .FieldTyp = FieldType.FreeText, .MinLen = 1, .MaxLen = 256, .DfltVal = ""}}}})
 
-			Units.Add(New UnitOfMeasure With {.Id = NewId(), .UnitName = "Each", .Abbreviation = "ea", .SysName = "Each", .ConversionFactor = 1})
+			Units.Add(New UnitOfMeasure With {.Id = NewId(), .UnitName = "Each", .Abbreviation = "ea", .SysName = "Each"})
 
 			For Each source In {"IFilter", "Inventor", "AutoCAD"}
 				ContentSources.Add(New CtntSrc With {.Id = NewId(), .SysName = source, .DispName = source})
@@ -250,7 +248,7 @@ Namespace Autodesk.Connectivity.WebServices
 			Dim definition = LifeCycleById(definitionId)
 			Dim state = If(definition.StateArray.FirstOrDefault(Function(s) s.Id = stateId), definition.StateArray.First(Function(s) s.IsDflt))
 			Return New EntLfCyc With {.LfCycDefId = definition.Id, .LfCycStateId = state.Id, .LfCycStateName = state.DispName,
-				.Released = state.IsReleasedState, .Obsolete = state.IsObsoleteState, .Consume = state.IsReleasedState}
+				.Released = state.IsReleasedState, .Obsolete = state.IsObsoleteState}
 		End Function
 
 		Friend Function RevisionDefinitionById(id As Long) As RevDef

@@ -38,8 +38,6 @@ Namespace Autodesk.Connectivity.WebServices
 			Def("CategoryName", "Category Name", DataType.Text, "FILE,FLDR,ITEM,CUSTENT"),
 			Def("CreateUserName", "Created By", DataType.Text, "FILE,FLDR,ITEM,CO,CUSTENT"),
 			Def("LastModifiedUserName", "Modified By", DataType.Text, "FILE,ITEM,CO"),
-			Def("VersionNumber", "Version", DataType.Numeric, "FILE"),
-			Def("CheckoutUserName", "Checked Out By", DataType.Text, "FILE"),
 			Def("Number", "Number", DataType.Text, "ITEM", True),
 			Def("Title(Item,CO)", "Title", DataType.Text, "ITEM,CO", True),
 			Def("Description(Item,CO)", "Description", DataType.Text, "ITEM,CO", True),
@@ -93,8 +91,6 @@ Namespace Autodesk.Connectivity.WebServices
 						Case "RevisionDefinition" : value = If(file.FileRev Is Nothing, Nothing, d.RevisionDefinitionById(file.FileRev.RevDefId)?.DispName)
 						Case "CategoryName" : value = file.Cat?.CatName
 						Case "CreateUserName", "LastModifiedUserName" : value = file.CreateUserName
-						Case "VersionNumber" : value = CLng(file.VerNum)
-						Case "CheckoutUserName" : value = If(file.CheckedOut, d.UserName(file.CkOutUserId), Nothing)
 						Case Else : Return False
 					End Select
 				Case "FLDR"
