@@ -1,0 +1,588 @@
+' Stand-in for the PDM system's client SDK: the currency entities, wrapping the web-service data classes.
+Imports System.Drawing
+Imports Autodesk.DataManagement.Client.Framework.Vault.Currency.Connections
+Imports ACW = Autodesk.Connectivity.WebServices
+
+Namespace Autodesk.DataManagement.Client.Framework.Vault.Currency.Entities
+
+	''' <summary>An entity of the vault: a file version, folder, item revision, change order or custom object.</summary>
+	Public Interface IEntity
+		ReadOnly Property EntityClass As EntityClass
+		''' <summary>The id of the version/iteration (the folder's id for folders).</summary>
+		ReadOnly Property EntityIterationId As Long
+		''' <summary>The id shared by all versions/iterations (the folder's id for folders).</summary>
+		ReadOnly Property EntityMasterId As Long
+		ReadOnly Property EntityName As String
+	End Interface
+
+	''' <summary>The class of an entity; Id and ServerId are the server's class id (FILE, FLDR, ITEM, CO, CUSTENT).</summary>
+	Public Class EntityClass
+
+		Friend Sub New(serverId As String)
+			Me.ServerId = serverId
+		End Sub
+
+		Public ReadOnly Property ServerId As String
+
+		Public ReadOnly Property Id As String
+			Get
+				Return ServerId
+			End Get
+		End Property
+
+		Public Overrides Function ToString() As String
+			Return ServerId
+		End Function
+
+		Friend Shared ReadOnly File As New EntityClass("FILE")
+		Friend Shared ReadOnly Folder As New EntityClass("FLDR")
+		Friend Shared ReadOnly Item As New EntityClass("ITEM")
+		Friend Shared ReadOnly ChangeOrder As New EntityClass("CO")
+		Friend Shared ReadOnly CustomObject As New EntityClass("CUSTENT")
+
+	End Class
+
+	''' <summary>The category of an entity.</summary>
+	Public Class EntityCategory
+
+		Public Sub New(id As Long, color As Color, name As String, systemName As String, description As String, entityClassIds As String(), isDefault As Boolean, isActive As Boolean)
+			Me.ID = id
+			Me.Color = color
+			Me.Name = name
+			Me.SystemName = systemName
+			Me.Description = description
+			Me.EntityClassIds = entityClassIds
+			Me.IsDefault = isDefault
+			Me.IsActive = isActive
+		End Sub
+
+		Friend Sub New(category As ACW.CatInfo)
+			Me.New(If(category?.CatId, -1), Framework.Currency.ImageInfo.ColorOf(category?.CatName), If(category?.CatName, ""), If(category?.CatName, ""), "", Nothing, False, True)
+		End Sub
+
+		Public ReadOnly Property ID As Long
+		Public ReadOnly Property Color As Color
+		Public ReadOnly Property Name As String
+		Public ReadOnly Property SystemName As String
+		Public ReadOnly Property Description As String
+		Public ReadOnly Property EntityClassIds As String()
+		Public ReadOnly Property IsDefault As Boolean
+		Public ReadOnly Property IsActive As Boolean
+	End Class
+
+	''' <summary>The lifecycle facts of an entity.</summary>
+	Public Class LifecycleInfo
+
+		Friend Sub New(lifeCycle As ACW.EntLfCyc)
+			DefinitionId = If(lifeCycle?.LfCycDefId, 0)
+			StateId = If(lifeCycle?.LfCycStateId, 0)
+			StateName = If(lifeCycle?.LfCycStateName, "")
+			IsReleased = If(lifeCycle?.Released, False)
+			IsObsolete = If(lifeCycle?.Obsolete, False)
+		End Sub
+
+		Public ReadOnly Property DefinitionId As Long
+		Public ReadOnly Property StateId As Long
+		Public ReadOnly Property StateName As String
+		Public ReadOnly Property IsReleased As Boolean
+		Public ReadOnly Property IsObsolete As Boolean
+	End Class
+
+	''' <summary>One version of a file.</summary>
+	Public Class FileIteration
+		Implements IEntity
+
+		Private ReadOnly _file As ACW.File
+
+		Public Sub New(connection As Connection, file As ACW.File)
+			If file Is Nothing Then Throw New ArgumentNullException(NameOf(file))
+			Me.Connection = connection
+			_file = file
+		End Sub
+
+		Friend ReadOnly Property Connection As Connection
+
+		Public ReadOnly Property EntityClass As EntityClass Implements IEntity.EntityClass
+			Get
+				Return EntityClass.File
+			End Get
+		End Property
+
+		Public ReadOnly Property EntityIterationId As Long Implements IEntity.EntityIterationId
+			Get
+				Return _file.Id
+			End Get
+		End Property
+
+		Public ReadOnly Property EntityMasterId As Long Implements IEntity.EntityMasterId
+			Get
+				Return _file.MasterId
+			End Get
+		End Property
+
+		Public ReadOnly Property EntityName As String Implements IEntity.EntityName
+			Get
+				Return _file.Name
+			End Get
+		End Property
+
+		Public ReadOnly Property FolderId As Long
+			Get
+				Return _file.FolderId
+			End Get
+		End Property
+
+		Public ReadOnly Property IsCheckedOut As Boolean
+			Get
+				Return _file.CheckedOut
+			End Get
+		End Property
+
+		Public ReadOnly Property CheckedOutUserId As Long
+			Get
+				Return _file.CkOutUserId
+			End Get
+		End Property
+
+		Public ReadOnly Property IsLocked As Boolean
+			Get
+				Return _file.Locked
+			End Get
+		End Property
+
+		Public ReadOnly Property IsHidden As Boolean
+			Get
+				Return _file.Hidden
+			End Get
+		End Property
+
+		Public ReadOnly Property FileClassification As ACW.FileClassification
+			Get
+				Return _file.FileClass
+			End Get
+		End Property
+
+		Public ReadOnly Property VersionNumber As Integer
+			Get
+				Return _file.VerNum
+			End Get
+		End Property
+
+		Public ReadOnly Property LastModifiedDate As DateTime
+			Get
+				Return _file.ModDate
+			End Get
+		End Property
+
+		Public ReadOnly Property Comment As String
+			Get
+				Return _file.Comm
+			End Get
+		End Property
+
+		Public ReadOnly Property Category As EntityCategory
+			Get
+				Return New EntityCategory(_file.Cat)
+			End Get
+		End Property
+
+		Public ReadOnly Property LifecycleInfo As LifecycleInfo
+			Get
+				Return New LifecycleInfo(_file.FileLfCyc)
+			End Get
+		End Property
+
+		Public ReadOnly Property Revision As String
+			Get
+				Return If(_file.FileRev?.Label, "")
+			End Get
+		End Property
+
+		''' <summary>The folder of the file, read from the server.</summary>
+		Public ReadOnly Property Parent As Folder
+			Get
+				Return New Folder(Connection, Connection.WebServiceManager.DocumentService.GetFolderById(_file.FolderId))
+			End Get
+		End Property
+
+		''' <summary>The vault path of the file, e.g. $/Designs/Part.ipt.</summary>
+		Public ReadOnly Property FullName As String
+			Get
+				Return Parent.FullName & "/" & _file.Name
+			End Get
+		End Property
+
+		Public Shared Widening Operator CType(fileIteration As FileIteration) As ACW.File
+			Return fileIteration?._file
+		End Operator
+
+		Public Overrides Function ToString() As String
+			Return _file.Name
+		End Function
+
+	End Class
+
+	''' <summary>A folder of the vault.</summary>
+	Public Class Folder
+		Implements IEntity
+
+		Private ReadOnly _folder As ACW.Folder
+
+		Public Sub New(connection As Connection, folder As ACW.Folder)
+			If folder Is Nothing Then Throw New ArgumentNullException(NameOf(folder))
+			Me.Connection = connection
+			_folder = folder
+		End Sub
+
+		Friend ReadOnly Property Connection As Connection
+
+		Public ReadOnly Property EntityClass As EntityClass Implements IEntity.EntityClass
+			Get
+				Return EntityClass.Folder
+			End Get
+		End Property
+
+		Public ReadOnly Property Id As Long
+			Get
+				Return _folder.Id
+			End Get
+		End Property
+
+		Public ReadOnly Property EntityIterationId As Long Implements IEntity.EntityIterationId
+			Get
+				Return _folder.Id
+			End Get
+		End Property
+
+		Public ReadOnly Property EntityMasterId As Long Implements IEntity.EntityMasterId
+			Get
+				Return _folder.Id
+			End Get
+		End Property
+
+		Public ReadOnly Property EntityName As String Implements IEntity.EntityName
+			Get
+				Return _folder.Name
+			End Get
+		End Property
+
+		Public ReadOnly Property FullName As String
+			Get
+				Return _folder.FullName
+			End Get
+		End Property
+
+		Public ReadOnly Property ParentId As Long
+			Get
+				Return _folder.ParId
+			End Get
+		End Property
+
+		Public ReadOnly Property IsLibraryFolder As Boolean
+			Get
+				Return _folder.IsLib
+			End Get
+		End Property
+
+		Public ReadOnly Property IsVaultRoot As Boolean
+			Get
+				Return _folder.ParId = -1
+			End Get
+		End Property
+
+		Public ReadOnly Property Locked As Boolean
+			Get
+				Return _folder.Locked
+			End Get
+		End Property
+
+		Public ReadOnly Property Category As EntityCategory
+			Get
+				Return New EntityCategory(_folder.Cat)
+			End Get
+		End Property
+
+		Public ReadOnly Property LifecycleInfo As LifecycleInfo
+			Get
+				Return New LifecycleInfo(_folder.LfCyc)
+			End Get
+		End Property
+
+		''' <summary>The parent folder, read from the server; Nothing for the root.</summary>
+		Public ReadOnly Property Parent As Folder
+			Get
+				If IsVaultRoot Then Return Nothing
+				Return New Folder(Connection, Connection.WebServiceManager.DocumentService.GetFolderById(_folder.ParId))
+			End Get
+		End Property
+
+		Public Shared Widening Operator CType(folder As Folder) As ACW.Folder
+			Return folder?._folder
+		End Operator
+
+		Public Overrides Function ToString() As String
+			Return _folder.FullName
+		End Function
+
+	End Class
+
+	''' <summary>One iteration of an item revision.</summary>
+	Public Class ItemRevision
+		Implements IEntity
+
+		Private ReadOnly _item As ACW.Item
+
+		Public Sub New(connection As Connection, item As ACW.Item)
+			If item Is Nothing Then Throw New ArgumentNullException(NameOf(item))
+			Me.Connection = connection
+			_item = item
+		End Sub
+
+		Friend ReadOnly Property Connection As Connection
+
+		Public ReadOnly Property EntityClass As EntityClass Implements IEntity.EntityClass
+			Get
+				Return EntityClass.Item
+			End Get
+		End Property
+
+		Public ReadOnly Property EntityIterationId As Long Implements IEntity.EntityIterationId
+			Get
+				Return _item.Id
+			End Get
+		End Property
+
+		Public ReadOnly Property EntityMasterId As Long Implements IEntity.EntityMasterId
+			Get
+				Return _item.MasterId
+			End Get
+		End Property
+
+		Public ReadOnly Property EntityName As String Implements IEntity.EntityName
+			Get
+				Return _item.ItemNum
+			End Get
+		End Property
+
+		Public ReadOnly Property ItemNumber As String
+			Get
+				Return _item.ItemNum
+			End Get
+		End Property
+
+		Public ReadOnly Property RevisionId As Long
+			Get
+				Return _item.RevId
+			End Get
+		End Property
+
+		Public ReadOnly Property RevisionNumber As String
+			Get
+				Return _item.RevNum
+			End Get
+		End Property
+
+		Public ReadOnly Property Title As String
+			Get
+				Return _item.Title
+			End Get
+		End Property
+
+		Public ReadOnly Property Description As String
+			Get
+				Return _item.Detail
+			End Get
+		End Property
+
+		Public ReadOnly Property Units As String
+			Get
+				Return _item.Units
+			End Get
+		End Property
+
+		Public ReadOnly Property Locked As Boolean
+			Get
+				Return _item.Locked
+			End Get
+		End Property
+
+		Public ReadOnly Property IsLocked As Boolean
+			Get
+				Return _item.Locked
+			End Get
+		End Property
+
+		Public ReadOnly Property Category As EntityCategory
+			Get
+				Return New EntityCategory(New ACW.CatInfo With {.CatId = _item.CatId, .CatName = _item.CatName})
+			End Get
+		End Property
+
+		Public ReadOnly Property LifecycleInfo As LifecycleInfo
+			Get
+				Return New LifecycleInfo(_item.LfCyc)
+			End Get
+		End Property
+
+		Public Shared Widening Operator CType(itemRevision As ItemRevision) As ACW.Item
+			Return itemRevision?._item
+		End Operator
+
+		Public Overrides Function ToString() As String
+			Return _item.ItemNum
+		End Function
+
+	End Class
+
+	''' <summary>A change order.</summary>
+	Public Class ChangeOrder
+		Implements IEntity
+
+		Private ReadOnly _changeOrder As ACW.ChangeOrder
+
+		Public Sub New(connection As Connection, changeOrder As ACW.ChangeOrder)
+			If changeOrder Is Nothing Then Throw New ArgumentNullException(NameOf(changeOrder))
+			Me.Connection = connection
+			_changeOrder = changeOrder
+		End Sub
+
+		Friend ReadOnly Property Connection As Connection
+
+		Public ReadOnly Property EntityClass As EntityClass Implements IEntity.EntityClass
+			Get
+				Return EntityClass.ChangeOrder
+			End Get
+		End Property
+
+		Public ReadOnly Property EntityIterationId As Long Implements IEntity.EntityIterationId
+			Get
+				Return _changeOrder.Id
+			End Get
+		End Property
+
+		Public ReadOnly Property EntityMasterId As Long Implements IEntity.EntityMasterId
+			Get
+				Return _changeOrder.Id
+			End Get
+		End Property
+
+		Public ReadOnly Property EntityName As String Implements IEntity.EntityName
+			Get
+				Return _changeOrder.Num
+			End Get
+		End Property
+
+		Public ReadOnly Property Number As String
+			Get
+				Return _changeOrder.Num
+			End Get
+		End Property
+
+		Public ReadOnly Property Title As String
+			Get
+				Return _changeOrder.Title
+			End Get
+		End Property
+
+		Public ReadOnly Property Description As String
+			Get
+				Return _changeOrder.Descr
+			End Get
+		End Property
+
+		Public ReadOnly Property IsLocked As Boolean
+			Get
+				Return _changeOrder.Locked
+			End Get
+		End Property
+
+		''' <summary>Change orders carry no category on the server; this is the category "Change Order".</summary>
+		Public ReadOnly Property Category As EntityCategory
+			Get
+				Return New EntityCategory(Nothing)
+			End Get
+		End Property
+
+		Public Shared Widening Operator CType(changeOrder As ChangeOrder) As ACW.ChangeOrder
+			Return changeOrder?._changeOrder
+		End Operator
+
+		Public Overrides Function ToString() As String
+			Return _changeOrder.Num
+		End Function
+
+	End Class
+
+	''' <summary>A custom object.</summary>
+	Public Class CustomObject
+		Implements IEntity
+
+		Private ReadOnly _customEntity As ACW.CustEnt
+
+		Public Sub New(connection As Connection, customEntity As ACW.CustEnt)
+			If customEntity Is Nothing Then Throw New ArgumentNullException(NameOf(customEntity))
+			Me.Connection = connection
+			_customEntity = customEntity
+		End Sub
+
+		Friend ReadOnly Property Connection As Connection
+
+		Public ReadOnly Property EntityClass As EntityClass Implements IEntity.EntityClass
+			Get
+				Return EntityClass.CustomObject
+			End Get
+		End Property
+
+		Public ReadOnly Property EntityIterationId As Long Implements IEntity.EntityIterationId
+			Get
+				Return _customEntity.Id
+			End Get
+		End Property
+
+		Public ReadOnly Property EntityMasterId As Long Implements IEntity.EntityMasterId
+			Get
+				Return _customEntity.Id
+			End Get
+		End Property
+
+		Public ReadOnly Property EntityName As String Implements IEntity.EntityName
+			Get
+				Return _customEntity.Name
+			End Get
+		End Property
+
+		Public ReadOnly Property Number As String
+			Get
+				Return _customEntity.Num
+			End Get
+		End Property
+
+		Public ReadOnly Property IsLocked As Boolean
+			Get
+				Return _customEntity.Locked
+			End Get
+		End Property
+
+		Public ReadOnly Property Category As EntityCategory
+			Get
+				Return New EntityCategory(_customEntity.Cat)
+			End Get
+		End Property
+
+		Public ReadOnly Property LifecycleInfo As LifecycleInfo
+			Get
+				Return New LifecycleInfo(_customEntity.LfCyc)
+			End Get
+		End Property
+
+		Public Shared Widening Operator CType(customObject As CustomObject) As ACW.CustEnt
+			Return customObject?._customEntity
+		End Operator
+
+		Public Overrides Function ToString() As String
+			Return _customEntity.Name
+		End Function
+
+	End Class
+
+End Namespace
