@@ -53,6 +53,17 @@ Namespace Autodesk.DataManagement.Client.Framework.Vault.Currency.Connections
 			End Get
 		End Property
 
+		''' <summary>True until the connection manager logs the connection out.</summary>
+		Public Property IsConnected As Boolean
+			Get
+				Return _isConnected
+			End Get
+			Friend Set(value As Boolean)
+				_isConnected = value
+			End Set
+		End Property
+		Private _isConnected As Boolean = True
+
 		Public ReadOnly Property IsReadOnly As Boolean
 			Get
 				Return AuthenticationFlags.HasFlag(AuthenticationFlags.ReadOnly)
