@@ -82,6 +82,9 @@ Namespace Autodesk.DataManagement.Client.Framework.Vault.Forms.Controls
 		''' <summary>Raised before a context menu shows; handlers add its entries.</summary>
 		Public Event GetContextMenu As EventHandler(Of GetContextMenuArgs)
 
+		''' <summary>Raised when the user double-clicks an entity.</summary>
+		Public Event EntityDoubleClick As EventHandler(Of EntityEventArgs)
+
 		Friend Property DataConfiguration As Configuration
 		Friend Property DataModel As ViewVaultNavigationModel
 

@@ -24,6 +24,17 @@ Namespace Autodesk.DataManagement.Client.Framework.Vault.Forms.Currency
 		End Property
 	End Class
 
+	''' <summary>An event about one entity.</summary>
+	Public Class EntityEventArgs
+		Inherits EventArgs
+
+		Public Sub New(entity As IEntity)
+			Me.Entity = entity
+		End Sub
+
+		Public ReadOnly Property Entity As IEntity
+	End Class
+
 	''' <summary>How a row or cell is drawn; style handlers change it.</summary>
 	Public Class Style
 		Public Property BackColor As Color

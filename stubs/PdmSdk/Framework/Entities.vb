@@ -13,16 +13,21 @@ Namespace Autodesk.DataManagement.Client.Framework.Vault.Currency.Entities
 		''' <summary>The id shared by all versions/iterations (the folder's id for folders).</summary>
 		ReadOnly Property EntityMasterId As Long
 		ReadOnly Property EntityName As String
+		''' <summary>The same as EntityIterationId: the id the server's per-entity records (property values, links) use.</summary>
+		ReadOnly Property EntityId As Long
 	End Interface
 
 	''' <summary>The class of an entity; Id and ServerId are the server's class id (FILE, FLDR, ITEM, CO, CUSTENT).</summary>
 	Public Class EntityClass
 
-		Friend Sub New(serverId As String)
+		Friend Sub New(serverId As String, name As String)
 			Me.ServerId = serverId
+			Me.Name = name
 		End Sub
 
 		Public ReadOnly Property ServerId As String
+		''' <summary>The class's name; for custom objects the name of their definition.</summary>
+		Public ReadOnly Property Name As String
 
 		Public ReadOnly Property Id As String
 			Get
@@ -34,11 +39,10 @@ Namespace Autodesk.DataManagement.Client.Framework.Vault.Currency.Entities
 			Return ServerId
 		End Function
 
-		Friend Shared ReadOnly File As New EntityClass("FILE")
-		Friend Shared ReadOnly Folder As New EntityClass("FLDR")
-		Friend Shared ReadOnly Item As New EntityClass("ITEM")
-		Friend Shared ReadOnly ChangeOrder As New EntityClass("CO")
-		Friend Shared ReadOnly CustomObject As New EntityClass("CUSTENT")
+		Friend Shared ReadOnly File As New EntityClass("FILE", "File")
+		Friend Shared ReadOnly Folder As New EntityClass("FLDR", "Folder")
+		Friend Shared ReadOnly Item As New EntityClass("ITEM", "Item")
+		Friend Shared ReadOnly ChangeOrder As New EntityClass("CO", "ChangeOrder")
 
 	End Class
 
@@ -88,6 +92,42 @@ Namespace Autodesk.DataManagement.Client.Framework.Vault.Currency.Entities
 		Public ReadOnly Property IsObsolete As Boolean
 	End Class
 
+	''' <summary>A lifecycle definition as an entity names it.</summary>
+	Public Class LifeCycleDefinition
+
+		Friend Sub New(id As Long, displayName As String)
+			Me.Id = id
+			Me.DisplayName = displayName
+		End Sub
+
+		Public ReadOnly Property Id As Long
+		Public ReadOnly Property DisplayName As String
+	End Class
+
+	''' <summary>A lifecycle state as an entity names it.</summary>
+	Public Class LifeCycleState
+
+		Friend Sub New(id As Long, displayName As String)
+			Me.Id = id
+			Me.DisplayName = displayName
+		End Sub
+
+		Public ReadOnly Property Id As Long
+		Public ReadOnly Property DisplayName As String
+	End Class
+
+	''' <summary>The revision of a file version: its label and revision scheme.</summary>
+	Public Class RevisionInfo
+
+		Friend Sub New(revision As ACW.FileRev)
+			RevisionLabel = If(revision?.Label, "")
+			RevSchemaId = If(revision?.RevDefId, 0)
+		End Sub
+
+		Public ReadOnly Property RevisionLabel As String
+		Public ReadOnly Property RevSchemaId As Long
+	End Class
+
 	''' <summary>One version of a file.</summary>
 	Public Class FileIteration
 		Implements IEntity
@@ -123,6 +163,12 @@ Namespace Autodesk.DataManagement.Client.Framework.Vault.Currency.Entities
 		Public ReadOnly Property EntityName As String Implements IEntity.EntityName
 			Get
 				Return _file.Name
+			End Get
+		End Property
+
+		Public ReadOnly Property EntityId As Long Implements IEntity.EntityId
+			Get
+				Return _file.Id
 			End Get
 		End Property
 
@@ -192,9 +238,39 @@ Namespace Autodesk.DataManagement.Client.Framework.Vault.Currency.Entities
 			End Get
 		End Property
 
-		Public ReadOnly Property Revision As String
+		Public ReadOnly Property RevisionInfo As RevisionInfo
 			Get
-				Return If(_file.FileRev?.Label, "")
+				Return New RevisionInfo(_file.FileRev)
+			End Get
+		End Property
+
+		Public ReadOnly Property IsCheckedOutToCurrentUser As Boolean
+			Get
+				Return _file.CheckedOut AndAlso _file.CkOutUserId = Connection.UserID
+			End Get
+		End Property
+
+		''' <summary>The lifecycle definition of the version, named as the lifecycle service names it; Nothing without one.</summary>
+		Public ReadOnly Property EntityLifeCycleDefinition As LifeCycleDefinition
+			Get
+				Dim definitionId = If(_file.FileLfCyc?.LfCycDefId, 0)
+				If definitionId <= 0 Then Return Nothing
+				Dim definition = Connection.WebServiceManager.LifeCycleService.GetAllLifeCycleDefinitions().First(Function(d) d.Id = definitionId)
+				Return New LifeCycleDefinition(definition.Id, definition.DispName)
+			End Get
+		End Property
+
+		Public ReadOnly Property EntityLifeCycleState As LifeCycleState
+			Get
+				If If(_file.FileLfCyc?.LfCycDefId, 0) <= 0 Then Return Nothing
+				Return New LifeCycleState(_file.FileLfCyc.LfCycStateId, _file.FileLfCyc.LfCycStateName)
+			End Get
+		End Property
+
+		''' <summary>True when no later version of the file exists.</summary>
+		Public ReadOnly Property LatestIteration As Boolean
+			Get
+				Return Connection.WebServiceManager.DocumentService.GetLatestFileByMasterId(_file.MasterId).Id = _file.Id
 			End Get
 		End Property
 
@@ -206,7 +282,7 @@ Namespace Autodesk.DataManagement.Client.Framework.Vault.Currency.Entities
 		End Property
 
 		''' <summary>The vault path of the file, e.g. $/Designs/Part.ipt.</summary>
-		Public ReadOnly Property FullName As String
+		Public ReadOnly Property FullPath As String
 			Get
 				Return Parent.FullName & "/" & _file.Name
 			End Get
@@ -261,6 +337,18 @@ Namespace Autodesk.DataManagement.Client.Framework.Vault.Currency.Entities
 		End Property
 
 		Public ReadOnly Property EntityName As String Implements IEntity.EntityName
+			Get
+				Return _folder.Name
+			End Get
+		End Property
+
+		Public ReadOnly Property EntityId As Long Implements IEntity.EntityId
+			Get
+				Return _folder.Id
+			End Get
+		End Property
+
+		Public ReadOnly Property Name As String
 			Get
 				Return _folder.Name
 			End Get
@@ -364,6 +452,12 @@ Namespace Autodesk.DataManagement.Client.Framework.Vault.Currency.Entities
 			End Get
 		End Property
 
+		Public ReadOnly Property EntityId As Long Implements IEntity.EntityId
+			Get
+				Return _item.Id
+			End Get
+		End Property
+
 		Public ReadOnly Property ItemNumber As String
 			Get
 				Return _item.ItemNum
@@ -376,9 +470,16 @@ Namespace Autodesk.DataManagement.Client.Framework.Vault.Currency.Entities
 			End Get
 		End Property
 
-		Public ReadOnly Property RevisionNumber As String
+		Public ReadOnly Property Revision As String
 			Get
 				Return _item.RevNum
+			End Get
+		End Property
+
+		''' <summary>True when no later iteration of the item exists.</summary>
+		Public ReadOnly Property LatestIteration As Boolean
+			Get
+				Return Connection.WebServiceManager.ItemService.GetLatestItemByItemMasterId(_item.MasterId).Id = _item.Id
 			End Get
 		End Property
 
@@ -472,6 +573,12 @@ Namespace Autodesk.DataManagement.Client.Framework.Vault.Currency.Entities
 			End Get
 		End Property
 
+		Public ReadOnly Property EntityId As Long Implements IEntity.EntityId
+			Get
+				Return _changeOrder.Id
+			End Get
+		End Property
+
 		Public ReadOnly Property Number As String
 			Get
 				Return _changeOrder.Num
@@ -487,6 +594,12 @@ Namespace Autodesk.DataManagement.Client.Framework.Vault.Currency.Entities
 		Public ReadOnly Property Description As String
 			Get
 				Return _changeOrder.Descr
+			End Get
+		End Property
+
+		Public ReadOnly Property ApprovalDeadline As DateTime
+			Get
+				Return _changeOrder.Deadline
 			End Get
 		End Property
 
@@ -527,9 +640,17 @@ Namespace Autodesk.DataManagement.Client.Framework.Vault.Currency.Entities
 
 		Friend ReadOnly Property Connection As Connection
 
+		''' <summary>CUSTENT, named after the object's definition.</summary>
 		Public ReadOnly Property EntityClass As EntityClass Implements IEntity.EntityClass
 			Get
-				Return EntityClass.CustomObject
+				Return New EntityClass("CUSTENT", Definition.Name)
+			End Get
+		End Property
+
+		''' <summary>The custom object definition the object is of, read from the server.</summary>
+		Public ReadOnly Property Definition As ACW.CustEntDef
+			Get
+				Return Connection.WebServiceManager.CustomEntityService.GetAllCustomEntityDefinitions().First(Function(d) d.Id = _customEntity.CustEntDefId)
 			End Get
 		End Property
 
@@ -548,6 +669,12 @@ Namespace Autodesk.DataManagement.Client.Framework.Vault.Currency.Entities
 		Public ReadOnly Property EntityName As String Implements IEntity.EntityName
 			Get
 				Return _customEntity.Name
+			End Get
+		End Property
+
+		Public ReadOnly Property EntityId As Long Implements IEntity.EntityId
+			Get
+				Return _customEntity.Id
 			End Get
 		End Property
 

@@ -145,7 +145,8 @@ Namespace Autodesk.DataManagement.Client.Framework.Vault.Currency.Connections
 		''' and the files related to them as gathered (see GetFileAssociationLites). Each goes to the local path
 		''' given with it, else below LocalPath (keeping the folder structure under the first entity's folder),
 		''' else to its place in the working folder. Checkout checks the file out first. A local file that exists
-		''' is kept with NoOverwrite and replaced otherwise; a file not checked out is written read-only.
+		''' is kept with NoOverwrite, replaced when older with OverwriteAllOlderLocalWorkingFilesWithLatestVersion and
+		''' always with ForceOverwriteAll; a file not checked out is written read-only.
 		''' </summary>
 		Public Function AcquireFiles(settings As AcquireFilesSettings) As AcquireFilesResults
 			If settings.Entries.Any(Function(e) e.Option.GetValueOrDefault(settings.DefaultAcquisitionOption) = AcquireFilesSettings.AcquisitionOption.Checkout) Then
@@ -195,8 +196,7 @@ Namespace Autodesk.DataManagement.Client.Framework.Vault.Currency.Connections
 				Else
 					ticket = DocumentService.GetDownloadTicketsByFileIds({item.File.Id}).First()
 				End If
-				Dim overwrite = settings.OptionsResolution.OverwriteOption = AcquireFilesSettings.AcquireFileResolutionOptions.OverwriteOptions.ForceOverwriteAll
-				If overwrite OrElse Not IO.File.Exists(localPath) Then WriteLocal(ticket, held, localPath, held.CheckedOut)
+				If MustWrite(settings.OptionsResolution.OverwriteOption, localPath, held) Then WriteLocal(ticket, held, localPath, held.CheckedOut)
 				results.Add(New FileAcquisitionResult(New FileIteration(_connection, item.File), New FileIteration(_connection, held), New FilePathAbsolute(localPath)))
 			Next
 			Return New AcquireFilesResults(results)
@@ -214,6 +214,18 @@ Namespace Autodesk.DataManagement.Client.Framework.Vault.Currency.Connections
 				relative = folder.Substring(anchor.Length).Trim("/"c).Replace("/"c, Path.DirectorySeparatorChar)
 			End If
 			Return Path.Combine(settings.LocalPath.FullPath, relative, file.Name)
+		End Function
+
+		Private Shared Function MustWrite(overwrite As AcquireFilesSettings.AcquireFileResolutionOptions.OverwriteOptions, localPath As String, file As ACW.File) As Boolean
+			If Not IO.File.Exists(localPath) Then Return True
+			Select Case overwrite
+				Case AcquireFilesSettings.AcquireFileResolutionOptions.OverwriteOptions.ForceOverwriteAll
+					Return True
+				Case AcquireFilesSettings.AcquireFileResolutionOptions.OverwriteOptions.OverwriteAllOlderLocalWorkingFilesWithLatestVersion
+					Return IO.File.GetLastWriteTime(localPath) < file.ModDate
+				Case Else
+					Return False
+			End Select
 		End Function
 
 		''' <summary>Writes the content a ticket names to a local file, read-only unless the file is checked out.</summary>

@@ -58,6 +58,8 @@ Namespace Autodesk.DataManagement.Client.Framework.Vault.Settings
 				NoOverwrite = 0
 				''' <summary>Every local file is written, read-only ones included.</summary>
 				ForceOverwriteAll = 1
+				''' <summary>A local file is written when it is older than the vault version (last written before it).</summary>
+				OverwriteAllOlderLocalWorkingFilesWithLatestVersion = 2
 			End Enum
 
 			Public Property OverwriteOption As OverwriteOptions = OverwriteOptions.NoOverwrite
@@ -137,6 +139,8 @@ Namespace Autodesk.DataManagement.Client.Framework.Vault.Results
 		End Sub
 
 		Public ReadOnly Property FileResults As IEnumerable(Of FileAcquisitionResult)
+		''' <summary>True when the user stopped the acquisition (never without a window).</summary>
+		Public ReadOnly Property IsCancelled As Boolean
 	End Class
 
 End Namespace

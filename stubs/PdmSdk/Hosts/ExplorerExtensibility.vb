@@ -105,9 +105,11 @@ Namespace Autodesk.Connectivity.Explorer.Extensibility
 		Glyph = 1
 	End Enum
 
+	''' <summary>Whether a location is one of the explorer's own, or the context menu (bar) of the custom objects of a definition.</summary>
 	Public Enum CommandSiteLocationType
 		Predefined = 0
 		ExtensionType = 1
+		ContextMenuBar = 2
 	End Enum
 
 	''' <summary>A place for commands: one of the explorer's menus, or the context menu of custom objects of a definition.</summary>
