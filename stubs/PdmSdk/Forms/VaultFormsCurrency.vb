@@ -11,17 +11,12 @@ Namespace Autodesk.DataManagement.Client.Framework.Vault.Forms.Currency
 	Public Class GetContextMenuArgs
 		Inherits EventArgs
 
-		Private ReadOnly _menus As New List(Of (Item As MenuItem, BeginGroup As Boolean))
+		''' <summary>The entries added, in order; beginGroup starts a new group before the entry.</summary>
+		Friend ReadOnly Menus As New List(Of (Item As MenuItem, BeginGroup As Boolean))
 
 		Public Sub AddMenu(item As MenuItem, Optional beginGroup As Boolean = False)
-			_menus.Add((item, beginGroup))
+			Menus.Add((item, beginGroup))
 		End Sub
-
-		Public ReadOnly Property Menus As IEnumerable(Of MenuItem)
-			Get
-				Return _menus.Select(Function(m) m.Item).ToArray()
-			End Get
-		End Property
 	End Class
 
 	''' <summary>An event about one entity.</summary>
@@ -117,7 +112,7 @@ Namespace Autodesk.DataManagement.Client.Framework.Vault.Forms.Models
 		Public Event SelectedContentChanged As EventHandler
 
 		''' <summary>True between SetContentLoading and the next change of the content.</summary>
-		Public ReadOnly Property IsLoading As Boolean
+		Friend ReadOnly Property IsLoading As Boolean
 
 		Public ReadOnly Property Content As IEnumerable(Of IEntity)
 			Get

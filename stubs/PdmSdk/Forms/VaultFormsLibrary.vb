@@ -69,7 +69,7 @@ Namespace Autodesk.DataManagement.Client.Framework.Vault.Forms.Settings
 			Me.WindowText = windowText
 		End Sub
 
-		Public ReadOnly Property WindowText As String
+		Friend ReadOnly Property WindowText As String
 	End Class
 
 	''' <summary>Acquisition settings for an interactive window owned by parent, titled windowText.</summary>
@@ -81,7 +81,7 @@ Namespace Autodesk.DataManagement.Client.Framework.Vault.Forms.Settings
 			Me.WindowText = windowText
 		End Sub
 
-		Public ReadOnly Property WindowText As String
+		Friend ReadOnly Property WindowText As String
 	End Class
 
 	''' <summary>What the selection dialog offers; held for the dialog.</summary>

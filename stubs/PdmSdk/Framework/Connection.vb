@@ -38,7 +38,7 @@ Namespace Autodesk.DataManagement.Client.Framework.Vault.Currency.Connections
 		Public ReadOnly Property Vault As String
 		Public ReadOnly Property Server As String
 		Public ReadOnly Property UserID As Long
-		Public ReadOnly Property AuthenticationFlags As AuthenticationFlags
+		Friend ReadOnly Property AuthenticationFlags As AuthenticationFlags
 
 		Public ReadOnly Property UserName As String
 			Get

@@ -65,13 +65,13 @@ Namespace Autodesk.DataManagement.Client.Framework.Vault.Currency.Entities
 		End Sub
 
 		Public ReadOnly Property ID As Long
-		Public ReadOnly Property Color As Color
+		Friend ReadOnly Property Color As Color
 		Public ReadOnly Property Name As String
-		Public ReadOnly Property SystemName As String
-		Public ReadOnly Property Description As String
-		Public ReadOnly Property EntityClassIds As String()
-		Public ReadOnly Property IsDefault As Boolean
-		Public ReadOnly Property IsActive As Boolean
+		Friend ReadOnly Property SystemName As String
+		Friend ReadOnly Property Description As String
+		Friend ReadOnly Property EntityClassIds As String()
+		Friend ReadOnly Property IsDefault As Boolean
+		Friend ReadOnly Property IsActive As Boolean
 	End Class
 
 	''' <summary>The lifecycle facts of an entity.</summary>
@@ -79,40 +79,30 @@ Namespace Autodesk.DataManagement.Client.Framework.Vault.Currency.Entities
 
 		Friend Sub New(lifeCycle As ACW.EntLfCyc)
 			DefinitionId = If(lifeCycle?.LfCycDefId, 0)
-			StateId = If(lifeCycle?.LfCycStateId, 0)
 			StateName = If(lifeCycle?.LfCycStateName, "")
-			IsReleased = If(lifeCycle?.Released, False)
-			IsObsolete = If(lifeCycle?.Obsolete, False)
 		End Sub
 
 		Public ReadOnly Property DefinitionId As Long
-		Public ReadOnly Property StateId As Long
 		Public ReadOnly Property StateName As String
-		Public ReadOnly Property IsReleased As Boolean
-		Public ReadOnly Property IsObsolete As Boolean
 	End Class
 
 	''' <summary>A lifecycle definition as an entity names it.</summary>
 	Public Class LifeCycleDefinition
 
-		Friend Sub New(id As Long, displayName As String)
-			Me.Id = id
+		Friend Sub New(displayName As String)
 			Me.DisplayName = displayName
 		End Sub
 
-		Public ReadOnly Property Id As Long
 		Public ReadOnly Property DisplayName As String
 	End Class
 
 	''' <summary>A lifecycle state as an entity names it.</summary>
 	Public Class LifeCycleState
 
-		Friend Sub New(id As Long, displayName As String)
-			Me.Id = id
+		Friend Sub New(displayName As String)
 			Me.DisplayName = displayName
 		End Sub
 
-		Public ReadOnly Property Id As Long
 		Public ReadOnly Property DisplayName As String
 	End Class
 
@@ -208,21 +198,9 @@ Namespace Autodesk.DataManagement.Client.Framework.Vault.Currency.Entities
 			End Get
 		End Property
 
-		Public ReadOnly Property VersionNumber As Integer
-			Get
-				Return _file.VerNum
-			End Get
-		End Property
-
 		Public ReadOnly Property LastModifiedDate As DateTime
 			Get
 				Return _file.ModDate
-			End Get
-		End Property
-
-		Public ReadOnly Property Comment As String
-			Get
-				Return _file.Comm
 			End Get
 		End Property
 
@@ -256,14 +234,14 @@ Namespace Autodesk.DataManagement.Client.Framework.Vault.Currency.Entities
 				Dim definitionId = If(_file.FileLfCyc?.LfCycDefId, 0)
 				If definitionId <= 0 Then Return Nothing
 				Dim definition = Connection.WebServiceManager.LifeCycleService.GetAllLifeCycleDefinitions().First(Function(d) d.Id = definitionId)
-				Return New LifeCycleDefinition(definition.Id, definition.DispName)
+				Return New LifeCycleDefinition(definition.DispName)
 			End Get
 		End Property
 
 		Public ReadOnly Property EntityLifeCycleState As LifeCycleState
 			Get
 				If If(_file.FileLfCyc?.LfCycDefId, 0) <= 0 Then Return Nothing
-				Return New LifeCycleState(_file.FileLfCyc.LfCycStateId, _file.FileLfCyc.LfCycStateName)
+				Return New LifeCycleState(_file.FileLfCyc.LfCycStateName)
 			End Get
 		End Property
 
@@ -274,17 +252,10 @@ Namespace Autodesk.DataManagement.Client.Framework.Vault.Currency.Entities
 			End Get
 		End Property
 
-		''' <summary>The folder of the file, read from the server.</summary>
-		Public ReadOnly Property Parent As Folder
-			Get
-				Return New Folder(Connection, Connection.WebServiceManager.DocumentService.GetFolderById(_file.FolderId))
-			End Get
-		End Property
-
-		''' <summary>The vault path of the file, e.g. $/Designs/Part.ipt.</summary>
+		''' <summary>The vault path of the file (its folder read from the server), e.g. $/Designs/Part.ipt.</summary>
 		Public ReadOnly Property FullPath As String
 			Get
-				Return Parent.FullName & "/" & _file.Name
+				Return Connection.WebServiceManager.DocumentService.GetFolderById(_file.FolderId).FullName & "/" & _file.Name
 			End Get
 		End Property
 
@@ -390,20 +361,6 @@ Namespace Autodesk.DataManagement.Client.Framework.Vault.Currency.Entities
 			End Get
 		End Property
 
-		Public ReadOnly Property LifecycleInfo As LifecycleInfo
-			Get
-				Return New LifecycleInfo(_folder.LfCyc)
-			End Get
-		End Property
-
-		''' <summary>The parent folder, read from the server; Nothing for the root.</summary>
-		Public ReadOnly Property Parent As Folder
-			Get
-				If IsVaultRoot Then Return Nothing
-				Return New Folder(Connection, Connection.WebServiceManager.DocumentService.GetFolderById(_folder.ParId))
-			End Get
-		End Property
-
 		Public Shared Widening Operator CType(folder As Folder) As ACW.Folder
 			Return folder?._folder
 		End Operator
@@ -483,31 +440,7 @@ Namespace Autodesk.DataManagement.Client.Framework.Vault.Currency.Entities
 			End Get
 		End Property
 
-		Public ReadOnly Property Title As String
-			Get
-				Return _item.Title
-			End Get
-		End Property
-
-		Public ReadOnly Property Description As String
-			Get
-				Return _item.Detail
-			End Get
-		End Property
-
-		Public ReadOnly Property Units As String
-			Get
-				Return _item.Units
-			End Get
-		End Property
-
 		Public ReadOnly Property Locked As Boolean
-			Get
-				Return _item.Locked
-			End Get
-		End Property
-
-		Public ReadOnly Property IsLocked As Boolean
 			Get
 				Return _item.Locked
 			End Get
@@ -516,12 +449,6 @@ Namespace Autodesk.DataManagement.Client.Framework.Vault.Currency.Entities
 		Public ReadOnly Property Category As EntityCategory
 			Get
 				Return New EntityCategory(New ACW.CatInfo With {.CatId = _item.CatId, .CatName = _item.CatName})
-			End Get
-		End Property
-
-		Public ReadOnly Property LifecycleInfo As LifecycleInfo
-			Get
-				Return New LifecycleInfo(_item.LfCyc)
 			End Get
 		End Property
 
@@ -603,12 +530,6 @@ Namespace Autodesk.DataManagement.Client.Framework.Vault.Currency.Entities
 			End Get
 		End Property
 
-		Public ReadOnly Property IsLocked As Boolean
-			Get
-				Return _changeOrder.Locked
-			End Get
-		End Property
-
 		''' <summary>Change orders carry no category on the server; this is the category "Change Order".</summary>
 		Public ReadOnly Property Category As EntityCategory
 			Get
@@ -678,27 +599,9 @@ Namespace Autodesk.DataManagement.Client.Framework.Vault.Currency.Entities
 			End Get
 		End Property
 
-		Public ReadOnly Property Number As String
-			Get
-				Return _customEntity.Num
-			End Get
-		End Property
-
-		Public ReadOnly Property IsLocked As Boolean
-			Get
-				Return _customEntity.Locked
-			End Get
-		End Property
-
 		Public ReadOnly Property Category As EntityCategory
 			Get
 				Return New EntityCategory(_customEntity.Cat)
-			End Get
-		End Property
-
-		Public ReadOnly Property LifecycleInfo As LifecycleInfo
-			Get
-				Return New LifecycleInfo(_customEntity.LfCyc)
 			End Get
 		End Property
 

@@ -36,11 +36,11 @@ Namespace Autodesk.DataManagement.Client.Framework.Vault.Currency.Connections
 		End Function
 
 		''' <summary>The latest versions of the files the version ids belong to, by the given id.</summary>
-		Public Function GetLatestFilesByIterationIds(fileIterationIds As IEnumerable(Of Long)) As Dictionary(Of Long, FileIteration)
-			Dim ids = fileIterationIds.Distinct().ToArray()
-			If Not ids.Any() Then Return New Dictionary(Of Long, FileIteration)
-			Dim latest = DocumentService.GetLatestFilesByIds(ids)
-			Return ids.Select(Function(id, i) (id, latest(i))).ToDictionary(Function(p) p.id, Function(p) New FileIteration(_connection, p.Item2))
+		Public Function GetLatestFilesByIterationIds(ids As IEnumerable(Of Long)) As Dictionary(Of Long, FileIteration)
+			Dim distinctIds = ids.Distinct().ToArray()
+			If Not distinctIds.Any() Then Return New Dictionary(Of Long, FileIteration)
+			Dim latest = DocumentService.GetLatestFilesByIds(distinctIds)
+			Return distinctIds.Select(Function(id, i) (id, latest(i))).ToDictionary(Function(p) p.id, Function(p) New FileIteration(_connection, p.Item2))
 		End Function
 
 		''' <summary>

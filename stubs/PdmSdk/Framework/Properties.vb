@@ -40,21 +40,16 @@ Namespace Autodesk.DataManagement.Client.Framework.Vault.Currency.Properties
 			DisplayName = propDef.DispName
 			DataType = CType(CInt(propDef.Typ), PropertyDataType)
 			DefaultValue = propDef.DfltVal
-			IsSystem = propDef.IsSys
 			EntityClassIds = If(propDef.EntClassAssocArray, {}).Select(Function(a) a.EntClassId).ToArray()
-			Me.PropDef = propDef
 		End Sub
 
 		''' <summary>The server's id; 0 for definitions the client computes.</summary>
-		Public ReadOnly Property Id As Long
+		Friend ReadOnly Property Id As Long
 		Public ReadOnly Property SystemName As String
 		Public Property DisplayName As String
 		Public Property DataType As PropertyDataType
 		Public Property DefaultValue As Object
-		Public ReadOnly Property IsSystem As Boolean
-		Public Property EntityClassIds As String() = {}
-		''' <summary>The server definition; Nothing for definitions the client computes.</summary>
-		Public ReadOnly Property PropDef As ACW.PropDef
+		Friend Property EntityClassIds As String() = {}
 
 		Public Overrides Function ToString() As String
 			Return DisplayName
