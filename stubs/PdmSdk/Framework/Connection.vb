@@ -20,7 +20,7 @@ Namespace Autodesk.DataManagement.Client.Framework.Vault.Currency.Connections
 		Public Sub New(webServiceManager As WebServiceManager, vaultName As String, userId As Long, serverName As String, authenticationFlags As AuthenticationFlags)
 			Me.WebServiceManager = webServiceManager
 			Vault = vaultName
-			UserID = userId
+			Me.UserID = userId
 			Server = serverName
 			Me.AuthenticationFlags = authenticationFlags
 			FileManager = New FileManager(Me)

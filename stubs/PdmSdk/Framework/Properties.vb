@@ -131,9 +131,8 @@ Namespace Autodesk.DataManagement.Client.Framework.Vault.Currency.Properties
 		End Sub
 
 		Friend Function IconSize(systemName As String) As ShellIconSize
-			Dim size As ShellIconSize = ShellIconSize.Small
-			_iconSizes.TryGetValue(systemName, size)
-			Return size
+			Dim size As ShellIconSize
+			Return If(_iconSizes.TryGetValue(systemName, size), size, ShellIconSize.Small)
 		End Function
 
 	End Class
