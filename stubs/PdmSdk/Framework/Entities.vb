@@ -530,7 +530,7 @@ Namespace Autodesk.DataManagement.Client.Framework.Vault.Currency.Entities
 			End Get
 		End Property
 
-		''' <summary>Change orders carry no category on the server; this is the category "Change Order".</summary>
+		''' <summary>Change orders carry no category on the server: an unnamed category with id -1.</summary>
 		Public ReadOnly Property Category As EntityCategory
 			Get
 				Return New EntityCategory(Nothing)
@@ -553,10 +553,13 @@ Namespace Autodesk.DataManagement.Client.Framework.Vault.Currency.Entities
 
 		Private ReadOnly _customEntity As ACW.CustEnt
 
+		Private ReadOnly _definition As Lazy(Of ACW.CustEntDef)
+
 		Public Sub New(connection As Connection, customEntity As ACW.CustEnt)
 			If customEntity Is Nothing Then Throw New ArgumentNullException(NameOf(customEntity))
 			Me.Connection = connection
 			_customEntity = customEntity
+			_definition = New Lazy(Of ACW.CustEntDef)(Function() connection.WebServiceManager.CustomEntityService.GetAllCustomEntityDefinitions().First(Function(d) d.Id = customEntity.CustEntDefId))
 		End Sub
 
 		Friend ReadOnly Property Connection As Connection
@@ -568,10 +571,10 @@ Namespace Autodesk.DataManagement.Client.Framework.Vault.Currency.Entities
 			End Get
 		End Property
 
-		''' <summary>The custom object definition the object is of, read from the server.</summary>
+		''' <summary>The custom object definition the object is of, read from the server once.</summary>
 		Public ReadOnly Property Definition As ACW.CustEntDef
 			Get
-				Return Connection.WebServiceManager.CustomEntityService.GetAllCustomEntityDefinitions().First(Function(d) d.Id = _customEntity.CustEntDefId)
+				Return _definition.Value
 			End Get
 		End Property
 

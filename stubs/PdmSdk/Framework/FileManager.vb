@@ -146,7 +146,7 @@ Namespace Autodesk.DataManagement.Client.Framework.Vault.Currency.Connections
 		''' given with it, else below LocalPath (keeping the folder structure under the first entity's folder),
 		''' else to its place in the working folder. Checkout checks the file out first. A local file that exists
 		''' is kept with NoOverwrite, replaced when older with OverwriteAllOlderLocalWorkingFilesWithLatestVersion and
-		''' always with ForceOverwriteAll; a file not checked out is written read-only.
+		''' always with ForceOverwriteAll; a file not checked out is written read-only, a file checked out is left writable.
 		''' </summary>
 		Public Function AcquireFiles(settings As AcquireFilesSettings) As AcquireFilesResults
 			If settings.Entries.Any(Function(e) e.Option.GetValueOrDefault(settings.DefaultAcquisitionOption) = AcquireFilesSettings.AcquisitionOption.Checkout) Then
@@ -196,7 +196,11 @@ Namespace Autodesk.DataManagement.Client.Framework.Vault.Currency.Connections
 				Else
 					ticket = DocumentService.GetDownloadTicketsByFileIds({item.File.Id}).First()
 				End If
-				If MustWrite(settings.OptionsResolution.OverwriteOption, localPath, held) Then WriteLocal(ticket, held, localPath, held.CheckedOut)
+				If MustWrite(settings.OptionsResolution.OverwriteOption, localPath, held) Then
+					WriteLocal(ticket, held, localPath, held.CheckedOut)
+				ElseIf held.CheckedOut Then
+					IO.File.SetAttributes(localPath, IO.File.GetAttributes(localPath) And Not FileAttributes.ReadOnly)
+				End If
 				results.Add(New FileAcquisitionResult(New FileIteration(_connection, item.File), New FileIteration(_connection, held), New FilePathAbsolute(localPath)))
 			Next
 			Return New AcquireFilesResults(results)
