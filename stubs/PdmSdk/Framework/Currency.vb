@@ -32,7 +32,9 @@ Namespace Autodesk.DataManagement.Client.Framework.Currency
 
 		Public Sub New(fullPath As String)
 			If String.IsNullOrWhiteSpace(fullPath) Then Throw New ArgumentException("A folder path is needed", NameOf(fullPath))
-			Me.FullPath = IO.Path.GetFullPath(fullPath).TrimEnd(IO.Path.DirectorySeparatorChar, IO.Path.AltDirectorySeparatorChar)
+			Dim full = IO.Path.GetFullPath(fullPath)
+			Dim root = IO.Path.GetPathRoot(full)
+			Me.FullPath = If(full.Length > root.Length, full.TrimEnd(IO.Path.DirectorySeparatorChar, IO.Path.AltDirectorySeparatorChar), full)
 		End Sub
 
 		Public ReadOnly Property FullPath As String
