@@ -30,7 +30,7 @@ Namespace Autodesk.Connectivity.WebServices
 			Def("Provider", "Provider", DataType.Text, "FILE"),
 			Def("Thumbnail", "Thumbnail", DataType.Image, "FILE"),
 			Def("FolderPath", "Folder Path", DataType.Text, "FILE,FLDR"),
-			Def("ItemLinked", "Item Assignable", DataType.Bool, "FILE"),
+			Def("ItemLinked", "Item Linked", DataType.Bool, "FILE"),
 			Def("State", "State", DataType.Text, "FILE,FLDR,ITEM,CO,CUSTENT"),
 			Def("LifeCycleDefinition", "Lifecycle Definition", DataType.Text, "FILE,FLDR,ITEM,CUSTENT"),
 			Def("Revision", "Revision", DataType.Text, "FILE,ITEM"),
