@@ -25,7 +25,20 @@ Namespace ViewModels
 
 		Public Property MainControl As QuickNewConfigurationControl
 
-		Public Property QuickNewMenuContainers As New ObservableCollection(Of QuickNewMenuContainer)
+		Private Property _quickNewMenuContainers As New ObservableCollection(Of QuickNewMenuContainer)
+
+		''' <summary>
+		''' A newly assigned list selects its first menu, or Nothing when it is empty.
+		''' </summary>
+		Public Property QuickNewMenuContainers As ObservableCollection(Of QuickNewMenuContainer)
+			Get
+				Return _quickNewMenuContainers
+			End Get
+			Set(value As ObservableCollection(Of QuickNewMenuContainer))
+				_quickNewMenuContainers = If(value, New ObservableCollection(Of QuickNewMenuContainer))
+				SelectedQuickNewMenuContainer = _quickNewMenuContainers.FirstOrDefault()
+			End Set
+		End Property
 
 		Private Property _selectedQuickNewMenuContainer As QuickNewMenuContainer
 

@@ -25,7 +25,20 @@ Namespace ViewModels
 
 		Public Property MainControl As QuickProcessConfigurationControl
 
-		Public Property QuickProcessMenuContainers As New ObservableCollection(Of QuickProcessMenuContainer)
+		Private Property _quickProcessMenuContainers As New ObservableCollection(Of QuickProcessMenuContainer)
+
+		''' <summary>
+		''' A newly assigned list selects its first menu, or Nothing when it is empty.
+		''' </summary>
+		Public Property QuickProcessMenuContainers As ObservableCollection(Of QuickProcessMenuContainer)
+			Get
+				Return _quickProcessMenuContainers
+			End Get
+			Set(value As ObservableCollection(Of QuickProcessMenuContainer))
+				_quickProcessMenuContainers = If(value, New ObservableCollection(Of QuickProcessMenuContainer))
+				SelectedQuickProcessMenuContainer = _quickProcessMenuContainers.FirstOrDefault()
+			End Set
+		End Property
 
 		Private Property _selectedQuickProcessMenuContainer As QuickProcessMenuContainer
 

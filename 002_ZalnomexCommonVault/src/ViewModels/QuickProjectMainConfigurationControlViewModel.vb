@@ -22,7 +22,20 @@ Namespace ViewModels
 
 		Public Property MainControl As QuickProjectMainConfigurationControl
 
-		Public Property QuickProjectMenuContainers As New ObservableCollection(Of QuickProjectMenuContainer)
+		Private Property _quickProjectMenuContainers As New ObservableCollection(Of QuickProjectMenuContainer)
+
+		''' <summary>
+		''' A newly assigned list selects its first menu, or Nothing when it is empty.
+		''' </summary>
+		Public Property QuickProjectMenuContainers As ObservableCollection(Of QuickProjectMenuContainer)
+			Get
+				Return _quickProjectMenuContainers
+			End Get
+			Set(value As ObservableCollection(Of QuickProjectMenuContainer))
+				_quickProjectMenuContainers = If(value, New ObservableCollection(Of QuickProjectMenuContainer))
+				SelectedQuickProjectMenuContainer = _quickProjectMenuContainers.FirstOrDefault()
+			End Set
+		End Property
 
 		Private Property _selectedQuickProjectMenuContainer As QuickProjectMenuContainer
 
@@ -33,10 +46,14 @@ Namespace ViewModels
 			Set(value As QuickProjectMenuContainer)
 				If Equals(_selectedQuickProjectMenuContainer, value) Then Return
 				_selectedQuickProjectMenuContainer = value
-				' Nothing leaves the nested control with the projects it showed last.
-				If _selectedQuickProjectMenuContainer IsNot Nothing Then
-					MainControl.QuickProjectConfigurationControl.ViewModel.QuickProjects = _selectedQuickProjectMenuContainer.QuickProjects
-					MainControl.QuickProjectConfigurationControl.ViewModel.SelectedQuickProject = _selectedQuickProjectMenuContainer.QuickProjects.OfType(Of QuickProjectBase).FirstOrDefault()
+				' The nested control edits the menu's own list; with no menu it gets an empty one.
+				Dim quickProjectsViewModel = MainControl.QuickProjectConfigurationControl.ViewModel
+				If _selectedQuickProjectMenuContainer Is Nothing Then
+					quickProjectsViewModel.QuickProjects = New ObservableCollection(Of Object)
+					quickProjectsViewModel.SelectedQuickProject = Nothing
+				Else
+					quickProjectsViewModel.QuickProjects = _selectedQuickProjectMenuContainer.QuickProjects
+					quickProjectsViewModel.SelectedQuickProject = _selectedQuickProjectMenuContainer.QuickProjects.OfType(Of QuickProjectBase).FirstOrDefault()
 				End If
 			End Set
 		End Property

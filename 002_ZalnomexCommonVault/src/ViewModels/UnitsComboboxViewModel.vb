@@ -19,7 +19,7 @@ Namespace ViewModels
             Units = New ObservableCollection(Of Unit)()
         End Sub
 
-        Public Sub Initialize(VaultPropertyCombobox As VaultPropertyCombobox, ent As Autodesk.DataManagement.Client.Framework.Vault.Currency.Entities.IEntity, propertyName As String)
+        Public Sub Initialize(VaultPropertyCombobox As UnitsCombobox, ent As Autodesk.DataManagement.Client.Framework.Vault.Currency.Entities.IEntity, propertyName As String)
             Dim service = VaultService.Instance
 
             ' Initialize appends to Units, so calling it twice duplicates every unit.
