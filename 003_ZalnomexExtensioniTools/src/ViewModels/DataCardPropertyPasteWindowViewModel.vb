@@ -1,0 +1,56 @@
+Imports System.ComponentModel
+Imports Zalnomex.Common.Enums
+Imports Zalnomex.Common.Services
+Imports Zalnomex.Common.Utils
+Imports Zalnomex.Extension.iTools.Views.Windows
+
+Namespace ViewModels
+    ''' <summary>
+    ''' On OK exactly the rows selected in the paste control are marked Paste.
+    ''' </summary>
+    Public Class DataCardPropertyPasteWindowViewModel
+        Implements INotifyPropertyChanged
+
+        Public Event PropertyChanged As PropertyChangedEventHandler Implements INotifyPropertyChanged.PropertyChanged
+
+        Public Property MainWindow As DataCardPropertyPasteWindow
+
+        ''' <summary>
+        ''' Stays Cancel unless OK is clicked.
+        ''' </summary>
+        Public Property DialogResult As DialogResult = DialogResult.Cancel
+
+        Public Sub New(mainWindow As DataCardPropertyPasteWindow)
+            Me.MainWindow = mainWindow
+        End Sub
+
+        Private _okCommand As RelayCommand
+        Public ReadOnly Property OkCommand As RelayCommand
+            Get
+                Return If(_okCommand, ProcessService.AssignCommand(_okCommand, New RelayCommand(AddressOf OkClick)))
+            End Get
+        End Property
+
+        Private Sub OkClick(x As Object)
+            Dim control = MainWindow.DataCardPropertyPasteControl.ViewModel
+            For Each row In control.Configuration
+                row.Paste = control.SelectedDataCardPropertyPastes.Contains(row)
+            Next
+            DialogResult = DialogResult.OK
+            MainWindow.Close()
+        End Sub
+
+        Private _cancelCommand As RelayCommand
+        Public ReadOnly Property CancelCommand As RelayCommand
+            Get
+                Return If(_cancelCommand, ProcessService.AssignCommand(_cancelCommand, New RelayCommand(AddressOf CancelClick)))
+            End Get
+        End Property
+
+        Private Sub CancelClick(x As Object)
+            DialogResult = DialogResult.Cancel
+            MainWindow.Close()
+        End Sub
+
+    End Class
+End Namespace
