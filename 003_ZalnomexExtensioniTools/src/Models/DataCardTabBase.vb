@@ -15,13 +15,16 @@ Namespace Models
 
         Private _dataCardColumns As ObservableCollection(Of Object)
         ''' <summary>
-        ''' Get never returns Nothing. Items read from JSON are turned into their column classes,
-        ''' as DataCard.Tabs does.
+        ''' Get never returns Nothing. Items read from JSON are turned into their column classes
+        ''' on both get and set: Json.NET fills the list the getter returns without calling the
+        ''' setter.
         ''' </summary>
         Public Property DataCardColumns As ObservableCollection(Of Object)
             Get
                 If _dataCardColumns Is Nothing Then
                     _dataCardColumns = New ObservableCollection(Of Object)
+                ElseIf Not _dataCardColumns.All(Function(x) x Is Nothing OrElse TypeOf x Is ConfigurationBase) Then
+                    _dataCardColumns = Zalnomex.Extension.iTools.Services.ConfigurationService.ToCommoniToolsConfigurations(_dataCardColumns)
                 End If
                 Return _dataCardColumns
             End Get
