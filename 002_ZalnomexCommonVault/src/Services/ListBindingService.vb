@@ -45,11 +45,11 @@ Public Class ListBindingService : Inherits ConfigurationService
         VaultService.Connection.WebServiceManager.KnowledgeVaultService.SetVaultOption(ListBindingsConfigurationStorageName, JsonConvert.SerializeObject(listBindings))
     End Sub
 
-    Public Shared Sub BindControls(controls As IEnumerable(Of nx), sortList As Boolean, listBindings As ObservableCollection(Of ListBindingItem))
-        Dim parentControl As nx = Nothing
+    Public Shared Sub BindControls(controls As IEnumerable(Of PropertyCombobox), sortList As Boolean, listBindings As ObservableCollection(Of ListBindingItem))
+        Dim parentControl As PropertyCombobox = Nothing
         ' Each control becomes the dependent of the one before it. The first control has no parent
         ' and only drives the second.
-        For Each control As nx In controls
+        For Each control As PropertyCombobox In controls
             If parentControl IsNot Nothing Then
                 AddHandler parentControl.ViewModel.PropertyChanged,
             Sub(propertyComboboxViewModel As PropertyComboboxViewModel, e As System.ComponentModel.PropertyChangedEventArgs)

@@ -21,7 +21,7 @@ Public Class NumberingSchemeComboboxViewModel
     Public Property SchemeInputControls As New List(Of SchemeInputControl)
     Private Shared Property PreviousSchemeInputControls As New Dictionary(Of String, List(Of SchemeInputControl))
     Public Property RestorePreviousFieldSelection As Boolean = True
-    Public Property SelectVaultNumberingSchemeControl As NumberingSchemeSelector
+    Public Property SelectVaultNumberingSchemeControl As NumberingSchemeCombobox
     Public Property Schemes As New ObservableCollection(Of NumberingScheme)
     Private Property _selectedScheme As NumberingScheme
     Public Property SelectedScheme As NumberingScheme
@@ -52,7 +52,7 @@ Public Class NumberingSchemeComboboxViewModel
     Private Sub OnVaultConnectionChanged(sender As Object, e As ConnectionEventArgs, connectionState As VaultConnectionChange)
     End Sub
 
-    Public Sub New(selectVaultNumberingSchemeControl As NumberingSchemeSelector)
+    Public Sub New(selectVaultNumberingSchemeControl As NumberingSchemeCombobox)
         ' The check and the flag together keep the static event from gaining one handler per
         ' constructed view model.
         If Not VaultChangedEventHandled Then

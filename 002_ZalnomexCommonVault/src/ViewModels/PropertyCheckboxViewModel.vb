@@ -22,7 +22,7 @@ Public Class PropertyCheckboxViewModel
     ''' A supplied propInst skips the server lookup. No entity, no property value or a null value
     ''' all leave the box unchecked. CBool throws if the stored value cannot be read as a Boolean.
     ''' </summary>
-    Public Sub Initialize(ByVal vaultPropertyCheckbox As VaultPropertyCheckbox, ByVal ent As IEntity, ByVal propertyName As String, ByVal inputValidationRule As InputValidationRule, Optional ByVal propInst As PropInst = Nothing)
+    Public Sub Initialize(ByVal vaultPropertyCheckbox As PropertyCheckbox, ByVal ent As IEntity, ByVal propertyName As String, ByVal inputValidationRule As InputValidationRule, Optional ByVal propInst As PropInst = Nothing)
         If ent IsNot Nothing Then
             If propInst Is Nothing Then
                 propInst = VaultService.GetPropertyValue(ent, propertyName)

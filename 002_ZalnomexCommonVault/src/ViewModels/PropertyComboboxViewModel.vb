@@ -23,7 +23,7 @@ Public Class PropertyComboboxViewModel
     ''' <summary>
     ''' The parent VaultPropertyCombobox View.
     ''' </summary>
-    Public Property ParentCombobox As VaultPropertyCombobox
+    Public Property ParentCombobox As PropertyCombobox
 
     Private Property VaultService As VaultService = VaultService.Instance
 
@@ -34,7 +34,7 @@ Public Class PropertyComboboxViewModel
     ''' Order matters: the list values and any default are loaded first, then the entity's current
     ''' value replaces that selection, so a stored value wins over the default.
     ''' </summary>
-    Public Sub Initialize(ByVal VaultPropertyCombobox As VaultPropertyCombobox, ByVal ent As IEntity, ByVal propertyName As String, ByVal inputValidationRule As InputValidationRule, Optional ByVal propinst As PropInst = Nothing, Optional ByVal propDefInfo As PropDefInfo = Nothing)
+    Public Sub Initialize(ByVal VaultPropertyCombobox As PropertyCombobox, ByVal ent As IEntity, ByVal propertyName As String, ByVal inputValidationRule As InputValidationRule, Optional ByVal propinst As PropInst = Nothing, Optional ByVal propDefInfo As PropDefInfo = Nothing)
         ParentCombobox = VaultPropertyCombobox
 
         ' Reset everything

@@ -16,7 +16,7 @@ Public Class PropertyDatepickerViewModel
 
 #Region "Initialize"
 
-    Public Sub Initialize(ByVal vaultPropertyDatepicker As VaultPropertyDatepicker, ByVal ent As IEntity, ByVal propertyName As String, ByVal propinst As PropInst)
+    Public Sub Initialize(ByVal vaultPropertyDatepicker As PropertyDatepicker, ByVal ent As IEntity, ByVal propertyName As String, ByVal propinst As PropInst)
         If ent IsNot Nothing Then
             If propinst Is Nothing Then
                 propinst = VaultService.Instance.GetPropertyValue(ent, propertyName)

@@ -17,7 +17,7 @@ Public Class PropertyTextboxViewModel : Implements INS
 
 	Public Event PropertyChanged(obj As Object, e As PCF) Implements INS.PropertyChanged
 
-	Public Sub Initialize(ByVal VaultPropertyTextbox As VaultPropertyTextbox,
+	Public Sub Initialize(ByVal VaultPropertyTextbox As PropertyTextbox,
 	 ByVal ent As IEntity, ByVal propertyName As String,
 	 ByVal inputValidationRule As InputValidationRule,
 	 ByVal propinst As PropInst)

@@ -9,8 +9,7 @@ Namespace Views.Controls
 
 	''' <summary>
 	''' Combo box for a vault property whose values come from the property's list values; the
-	''' entity's current value is always offered. Callers also name it VaultPropertyCombobox and nx
-	''' (project imports).
+	''' entity's current value is always offered.
 	''' </summary>
 	Partial Public Class PropertyCombobox
 		Implements IVaultControlExtension2
