@@ -1,4 +1,5 @@
 Imports System.IO
+Imports Newtonsoft.Json
 
 Namespace Global.Zalnomex.Extension.Services
     ''' <summary>
@@ -16,5 +17,24 @@ Namespace Global.Zalnomex.Extension.Services
             End Get
         End Property
 
+        ''' <summary>
+        ''' The extension's settings, read from Zalnomex.Extension.Configuration.json in the install
+        ''' folder when it exists.
+        ''' </summary>
+        Public Property Configuration As ExtensionConfiguration = ExtensionConfiguration.Read(Path.Combine(VaultExplorerInstallPath, "Zalnomex.Extension.Configuration.json"))
+
+    End Class
+
+    Public Class ExtensionConfiguration
+        ''' <summary>
+        ''' The custom object types that get the extension's commands: key (part of the command ids)
+        ''' and custom object definition name.
+        ''' </summary>
+        Public Property CustomObjects As New Dictionary(Of String, String)
+
+        Public Shared Function Read(fileFullName As String) As ExtensionConfiguration
+            If Not File.Exists(fileFullName) Then Return New ExtensionConfiguration()
+            Return JsonConvert.DeserializeObject(Of ExtensionConfiguration)(File.ReadAllText(fileFullName))
+        End Function
     End Class
 End Namespace

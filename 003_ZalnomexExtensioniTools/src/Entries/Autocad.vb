@@ -5,6 +5,7 @@ Namespace Entries
 
 	Public Class Autocad
 		Inherits Zalnomex.Common.Extension.Entries.Autocad
+		Implements Entry
 
 		''' <summary>
 		''' WithEvents lets handlers bind to events of the command set.

@@ -5,6 +5,7 @@ Namespace Entries
 
 	Public Class Inventor
 		Inherits Zalnomex.Common.Extension.Entries.Inventor
+		Implements Entry
 
 		Public Property Commands As InventorCommands
 

@@ -5,6 +5,7 @@ Namespace Entries
 
 	Public Class VaultExplorer
 		Inherits Zalnomex.Common.Extension.Entries.VaultExplorer
+		Implements Entry
 
 		Dim WithEvents _commands As VaultExplorerCommands
 

@@ -4,6 +4,7 @@ Imports Zalnomex.Extension.iTools.Commands
 Namespace Entries
 	Public Class WebServiceExtension
 		Inherits Zalnomex.Common.Extension.Entries.WebServiceExtension
+		Implements Entry
 
 		Dim WithEvents _commands As WebServiceCommands
 

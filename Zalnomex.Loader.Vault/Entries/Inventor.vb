@@ -1,0 +1,23 @@
+Namespace Zalnomex.Common.Extension.Entries
+	''' <summary>
+	''' Base of an extension's Inventor entry.
+	''' </summary>
+	Public Class Inventor
+		Implements Entry
+
+		Private Shared _instance As Inventor
+
+		Public Shared ReadOnly Property Instance As Inventor
+			Get
+				Return _instance
+			End Get
+		End Property
+
+		Public Property Loader As Object
+
+		Public Overridable Sub Load(ByRef loader As Object) Implements Entry.Load
+			Me.Loader = loader
+			_instance = Me
+		End Sub
+	End Class
+End Namespace
