@@ -1,7 +1,171 @@
-' The host example: does the part of the hosts (explorer, job processor, server) over a stand-in store folder.
+' The host example: does the part of the hosts (the explorer, the job processor and the server) over a
+' stand-in store folder, through the loaders the real hosts call. See README, "Start".
+Imports System.IO
+Imports Autodesk.Connectivity.JobProcessor.Extensibility
+Imports Autodesk.Connectivity.WebServices
+Imports Autodesk.DataManagement.Client.Framework.Currency
+Imports Autodesk.DataManagement.Client.Framework.Vault.Currency.Connections
+Imports Zalnomex.Common.Vault.Models
+Imports Zalnomex.Loader.Vault
+Imports VDF = Autodesk.DataManagement.Client.Framework
+
 Module Program
+
+	Const Usage = "usage: Host STORE-FOLDER VERB ARGUMENTS
+  add LOCAL-FILE VAULT-FOLDER          add a local file to a vault folder
+  item VAULT-FILE                      assign a new item to a file
+  new co NUMBER | new custent DEFINITION NAME
+                                       create a change order or a custom object
+  option NAME LOCAL-FILE               set a vault option from a local file
+  state ENTITY STATE                   change the lifecycle state (the server extension is loaded)
+  queue JOB-TYPE ENTITY [NAME=VALUE]   queue a job for an entity
+  jobs                                 act as the job processor: run every queued job
+  explorer COMMAND-ID ENTITY...        start the explorer extension, log on, run a command
+ENTITY: a vault path ($/Folder/File.ipt or $/Folder), item:NUMBER, co:NUMBER or custent:NAME"
+
 	Function Main(args As String()) As Integer
-		Console.WriteLine("usage: Host STORE-FOLDER VERB [ARGUMENTS...]")
-		Return 1
+		If args.Length < 2 Then
+			Console.WriteLine(Usage)
+			Return 1
+		End If
+		' The store of the server "localhost" lies in the folder given; the local files of this
+		' machine (configuration mirror, work folder) beside it.
+		Dim storeFolder = Path.GetFullPath(args(0))
+		Directory.CreateDirectory(storeFolder)
+		Environment.SetEnvironmentVariable("PDM_STORE", storeFolder)
+		Environment.SetEnvironmentVariable("PDM_WORKING_FOLDER", Path.Combine(storeFolder, "WorkingFolder"))
+		Environment.CurrentDirectory = storeFolder
+		Try
+			Dim connection = LogOn()
+			Dim ws = connection.WebServiceManager
+			Select Case args(1)
+				Case "add"
+					Dim folder = connection.FolderManager.GetFoldersByIds({ws.DocumentService.GetFolderByPath(args(3)).Id}).Values.First()
+					Dim file = connection.FileManager.AddFile(folder, "Added by the host example", Nothing, Nothing, FileClassification.None, False, New FilePathAbsolute(Path.GetFullPath(Path.Combine(Environment.CurrentDirectory, args(2)))))
+					Console.WriteLine($"added {file.EntityName} (file id {file.EntityIterationId})")
+				Case "item"
+					Dim file = ws.DocumentService.FindLatestFilesByPaths({args(2)}).First()
+					Dim item = ws.ItemService.AddItemRevision(0)
+					Dim restrictions As ProductRestric() = Nothing
+					item.ItemNum = ws.ItemService.AddItemNumbers({item.MasterId}, {ws.NumberingService.GetNumberingSchemes("ITEM", NumSchmType.Activated).First(Function(x) x.IsDflt).SchmID}, {New StringArray()}, restrictions).First().ItemNum1
+					item.Title = Path.GetFileNameWithoutExtension(file.Name)
+					ws.ItemService.AddFileLinks(item.Id, {file.Id}, ItemFileLnkTypOpt.Primary)
+					Console.WriteLine($"item {ws.ItemService.UpdateAndCommitItems({item}).First().ItemNum} assigned to {file.Name}")
+				Case "new"
+					If args(2) = "co" Then
+						Console.WriteLine($"change order {ws.ChangeOrderService.AddChangeOrder(args(3), args(3), String.Empty, DateTime.Now.AddDays(30)).Num} created")
+					Else
+						Dim definition = ws.CustomEntityService.GetAllCustomEntityDefinitions().FirstOrDefault(Function(x) x.Name = args(3))
+						If definition Is Nothing Then definition = ws.CustomEntityService.AddCustomEntityDefinition(args(3), args(3))
+						Console.WriteLine($"custom object {ws.CustomEntityService.AddCustomEntity(definition.Id, args(4)).Name} created")
+					End If
+				Case "option"
+					ws.KnowledgeVaultService.SetVaultOption(args(2), IO.File.ReadAllText(Path.Combine(Environment.CurrentDirectory, args(3))))
+					Console.WriteLine($"vault option {args(2)} set")
+				Case "state"
+					Call New LoaderWebService().OnLoad()
+					Dim entity = Resolve(ws, args(2))
+					Dim state = ws.LifeCycleService.GetAllLifeCycleDefinitions().SelectMany(Function(x) x.StateArray).First(Function(x) x.DispName = args(3) OrElse x.Name = args(3))
+					Select Case entity.Key
+						Case "FILE" : ws.DocumentServiceExtensions.UpdateFileLifeCycleStates({ws.DocumentService.GetFileById(entity.Value).MasterId}, {state.Id}, "Changed by the host example")
+						Case "ITEM" : ws.ItemService.UpdateItemLifeCycleStates({ws.ItemService.GetItemsByIds({entity.Value}).First().MasterId}, {state.Id}, "Changed by the host example")
+						Case Else : ws.CustomEntityService.UpdateCustomEntityLifeCycleStates({entity.Value}, {state.Id}, "Changed by the host example")
+					End Select
+					Console.WriteLine($"{args(2)} is now {state.DispName}")
+				Case "queue"
+					Dim entity = Resolve(ws, args(3))
+					Dim parameters = {New JobParam With {.Name = "EntityClassId", .Val = entity.Key}, New JobParam With {.Name = "EntityId", .Val = entity.Value.ToString()}}.
+						Concat(args.Skip(4).Select(Function(x) New JobParam With {.Name = x.Split("="c)(0), .Val = x.Substring(x.IndexOf("="c) + 1)}))
+					Dim job = ws.JobService.AddJob(args(2), $"{args(2)}: {args(3)}", parameters.ToArray(), 10)
+					Console.WriteLine($"job {job.Id} {job.Typ} queued")
+				Case "jobs"
+					Return RunJobs(connection)
+				Case "explorer"
+					Return RunExplorerCommand(connection, args(2), args.Skip(3))
+				Case Else
+					Console.WriteLine(Usage)
+					Return 1
+			End Select
+			Return 0
+		Catch ex As Exception
+			Console.WriteLine($"failed: {ex.Message}")
+			Return 2
+		End Try
 	End Function
+
+	Function LogOn() As Connection
+		Dim result = VDF.Vault.Library.ConnectionManager.LogIn("localhost", "Vault", "Administrator", String.Empty)
+		If Not result.Success Then Throw New Exception(result.ErrorMessage)
+		Return result.Connection
+	End Function
+
+	''' <summary>The entity class and the id of an entity named on the command line.</summary>
+	Function Resolve(ws As Autodesk.Connectivity.WebServicesTools.WebServiceManager, name As String) As KeyValuePair(Of String, Long)
+		Dim value = name.Substring(name.IndexOf(":"c) + 1)
+		Select Case True
+			Case name.StartsWith("item:")
+				Return New KeyValuePair(Of String, Long)("ITEM", ws.ItemService.GetLatestItemByItemNumber(value).Id)
+			Case name.StartsWith("co:")
+				Dim bookmark As String = Nothing, status As SrchStatus = Nothing
+				Return New KeyValuePair(Of String, Long)("CO", ws.ChangeOrderService.FindChangeOrdersBySearchConditions(Nothing, Nothing, bookmark, status).First(Function(x) x.Num = value).Id)
+			Case name.StartsWith("custent:")
+				Dim bookmark As String = Nothing, status As SrchStatus = Nothing
+				Return New KeyValuePair(Of String, Long)("CUSTENT", ws.CustomEntityService.FindCustomEntitiesBySearchConditions(Nothing, Nothing, bookmark, status).First(Function(x) x.Name = value).Id)
+		End Select
+		Dim file = ws.DocumentService.FindLatestFilesByPaths({name}).FirstOrDefault()
+		If file IsNot Nothing AndAlso file.Id > 0 Then Return New KeyValuePair(Of String, Long)("FILE", file.Id)
+		Return New KeyValuePair(Of String, Long)("FLDR", ws.DocumentService.GetFolderByPath(name).Id)
+	End Function
+
+	''' <summary>
+	''' The job processor: hands each queued job of a type the handler can process to it, and records
+	''' the outcome on the job (a failure with its message).
+	''' </summary>
+	Function RunJobs(connection As Connection) As Integer
+		Dim handler As IJobHandler = New LoaderJobProcessor()
+		Dim services As New JobProcessorServices(connection)
+		Dim ws = connection.WebServiceManager
+		Dim job = ws.JobService.ReserveNextJob(Nothing)
+		While job IsNot Nothing
+			If Not handler.CanProcess(job.Typ) Then
+				ws.JobService.UpdateJobFailure(job.Id, $"No handler for {job.Typ}")
+				Console.WriteLine($"job {job.Id} {job.Typ}: no handler")
+			Else
+				Try
+					Dim parameters = job.ParamArray.ToDictionary(Function(x) x.Name, Function(x) x.Val)
+					Dim outcome = handler.Execute(services, New JobProcessorJob(job.Id, connection.Vault, job.Typ, job.Descr, parameters, job.Priority))
+					If outcome = JobOutcome.Success Then
+						ws.JobService.UpdateJobSuccess(job.Id)
+					Else
+						ws.JobService.UpdateJobFailure(job.Id, outcome.ToString())
+					End If
+					Console.WriteLine($"job {job.Id} {job.Typ}: {outcome}")
+				Catch ex As Exception
+					ws.JobService.UpdateJobFailure(job.Id, ex.Message)
+					Console.WriteLine($"job {job.Id} {job.Typ}: Failure: {ex.Message}")
+				End Try
+			End If
+			job = ws.JobService.ReserveNextJob(Nothing)
+		End While
+		Return 0
+	End Function
+
+	''' <summary>The explorer: starts the extension, logs on and runs a command on a selection.</summary>
+	Function RunExplorerCommand(connection As Connection, commandId As String, selection As IEnumerable(Of String)) As Integer
+		Throw New NotImplementedException()
+	End Function
+
+	''' <summary>What the job processor hands a job handler: its connection and its CAD server.</summary>
+	Class JobProcessorServices
+		Implements IJobProcessorServices
+
+		Public Sub New(connection As Connection)
+			Me.Connection = connection
+		End Sub
+
+		Public ReadOnly Property Connection As Connection Implements IJobProcessorServices.Connection
+
+		Public ReadOnly Property InventorObject As Object = New Inventor.InventorServer() Implements IJobProcessorServices.InventorObject
+	End Class
+
 End Module
