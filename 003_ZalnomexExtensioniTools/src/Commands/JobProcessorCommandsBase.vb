@@ -65,7 +65,7 @@ Public MustInherit Class JobProcessorCommandsBase
         Get
             ' First throws InvalidOperationException when no container's JobName equals the
             ' current job type. JobName must match the JobType string exactly as stored.
-            Return ConfigurationService.ActiveiToolsVaultProfile(True).JobProcessor.JobProcessorContainers.First(
+            Return Zalnomex.Extension.iTools.Services.ConfigurationService.ActiveiToolsVaultProfile(True).JobProcessor.JobProcessorContainers.First(
                 Function(x) x.JobName = JobProcessor.JobData.Job.JobType)
         End Get
     End Property
@@ -358,7 +358,7 @@ Public MustInherit Class JobProcessorCommandsBase
     Public Sub InitializeJob()
         ' Checks run in order: profile, then configurations for this job type, then at least one
         ' active one. The first failure stops initialisation.
-        If ConfigurationService.ActiveiToolsVaultProfile(False) Is Nothing Then _
+        If Zalnomex.Extension.iTools.Services.ConfigurationService.ActiveiToolsVaultProfile(False) Is Nothing Then _
       Throw New Exception("No active iTools configuration, please configure iTools and resubmit job")
 
         ' ActiveJobProcessorConfigurations reads ActiveJobProcessorContainer, whose First throws

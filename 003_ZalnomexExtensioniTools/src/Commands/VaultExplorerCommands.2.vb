@@ -128,7 +128,6 @@ Namespace Commands
 
 #Region " COMMAND ITEMS "
 
-        Private WithEvents _reserveNumbersCommandItem As CommandItem
 #End Region
 
 #Region " COMMAND FUNCTIONS "
@@ -162,7 +161,7 @@ Namespace Commands
                 Zalnomex.Extension.iTools.Services.ConfigurationService.ActiveiToolsVaultProfileLocalDisc.WorkFolder.Synchronizations.Any Then
                 Dim result As New ObservableCollection(Of Object)()
                 ' If the states file is missing, the result is an empty array, not an error.
-                If File.Exists(Zalnomex.Extension.iTools.Services.ConfigurationService.iToolsWorkfolderSynchronizationStatesPath) Then
+                If IO.File.Exists(Zalnomex.Extension.iTools.Services.ConfigurationService.iToolsWorkfolderSynchronizationStatesPath) Then
 
                     Dim obsSyncStates As ObservableCollection(Of Object) =
                             Zalnomex.Common.Services.ConfigurationService.DeserializeJsonStringFromDisc(Of ObservableCollection(Of Object))(Zalnomex.Extension.iTools.Services.ConfigurationService.iToolsWorkfolderSynchronizationStatesPath)

@@ -23,7 +23,6 @@ Imports Zalnomex.Common.Enums
 Namespace Commands
     Partial Public Class VaultExplorerCommands : Inherits VaultExplorerCommandsBase
 
-        Private Property _quickProjectCommandItems As Dictionary(Of CommandItem, QuickProjectBase)
 
 #Region " Synchronize Workfolder "
 

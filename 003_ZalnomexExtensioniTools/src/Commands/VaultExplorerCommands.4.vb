@@ -77,15 +77,10 @@ Namespace Commands
 
 #Region "AttachmentCollector"
 
-        ''' <summary>
-        ''' Maps each registered command to its collector, so the click handler can find the
-        ''' collector by the sender instance.
-        ''' </summary>
-        Private Property _attachmentCollectorCommandItems As Dictionary(Of CommandItem, AttachmentCollectorBase)
 
         Private Sub CreateAttachmentCollectors()
-            If ConfigurationService.ActiveiToolsVaultProfileLocalDisc.Attachment.AttachmentCollectorMenuContainers.Any Then
-                For Each attachmentCollectorMenuContainer As AttachmentCollectorMenuContainer In ConfigurationService.ActiveiToolsVaultProfileLocalDisc.Attachment.AttachmentCollectorMenuContainers.Reverse
+            If Zalnomex.Extension.iTools.Services.ConfigurationService.ActiveiToolsVaultProfileLocalDisc.Attachment.AttachmentCollectorMenuContainers.Any Then
+                For Each attachmentCollectorMenuContainer As AttachmentCollectorMenuContainer In Zalnomex.Extension.iTools.Services.ConfigurationService.ActiveiToolsVaultProfileLocalDisc.Attachment.AttachmentCollectorMenuContainers.Reverse
                     If attachmentCollectorMenuContainer.IsActive Then
                         For Each entityClass As Zalnomex.Common.Vault.Models.EntityClass In attachmentCollectorMenuContainer.EntityClasses
                             ' Ids are prefixed with the class id, so a container enabled for
@@ -154,11 +149,10 @@ Namespace Commands
 
 #Region "JobQueuer"
 
-        Private Property _jobQueuerCommandItems As Dictionary(Of CommandItem, JobQueuerBase)
 
         Private Sub CreateJobQueuers()
-            If ConfigurationService.ActiveiToolsVaultProfileLocalDisc.JobQueuer.JobQueuerMenuContainers.Any Then
-                For Each jobQueuerMenuContainer As JobQueuerMenuContainer In ConfigurationService.ActiveiToolsVaultProfileLocalDisc.JobQueuer.JobQueuerMenuContainers.Reverse
+            If Zalnomex.Extension.iTools.Services.ConfigurationService.ActiveiToolsVaultProfileLocalDisc.JobQueuer.JobQueuerMenuContainers.Any Then
+                For Each jobQueuerMenuContainer As JobQueuerMenuContainer In Zalnomex.Extension.iTools.Services.ConfigurationService.ActiveiToolsVaultProfileLocalDisc.JobQueuer.JobQueuerMenuContainers.Reverse
                     If jobQueuerMenuContainer.IsActive Then
                         For Each entityClass As Zalnomex.Common.Vault.Models.EntityClass In jobQueuerMenuContainer.EntityClasses
                             If entityClass.ClassIdChecked Then
@@ -237,23 +231,20 @@ Namespace Commands
 #End Region
 
 #Region "QuickNew"
-        Private Property _quickNewFileCommandItem As CommandItem
-        Private Property _quickNewFolderCommandItem As CommandItem
-        Private Property _quickNewCommandItems As Dictionary(Of CommandItem, QuickNewBase)
 
         Private Sub CreateQuickNews()
             'Add the create new file command menu item
-            If ConfigurationService.ActiveiToolsVaultProfileLocalDisc.General.EnableQuickNewFileDialog Then
+            If Zalnomex.Extension.iTools.Services.ConfigurationService.ActiveiToolsVaultProfileLocalDisc.General.EnableQuickNewFileDialog Then
                 VaultExplorer.Loader.AddButton(_quickNewFileCommandItem, {CommandSiteLocation.FolderContextMenu}, VaultExplorer.Instance)
             End If
             ' The folder button is gated by the same EnableQuickNewFileDialog setting as the file
             ' button.
-            If ConfigurationService.ActiveiToolsVaultProfileLocalDisc.General.EnableQuickNewFileDialog Then
+            If Zalnomex.Extension.iTools.Services.ConfigurationService.ActiveiToolsVaultProfileLocalDisc.General.EnableQuickNewFileDialog Then
                 VaultExplorer.Loader.AddButton(_quickNewFolderCommandItem, {CommandSiteLocation.FolderContextMenu}, VaultExplorer.Instance)
             End If
 
-            If ConfigurationService.ActiveiToolsVaultProfileLocalDisc.QuickNew.QuickNewMenuContainers.Any Then
-                For Each quickNewMenuContainer As QuickNewMenuContainer In ConfigurationService.ActiveiToolsVaultProfileLocalDisc.QuickNew.QuickNewMenuContainers.Reverse
+            If Zalnomex.Extension.iTools.Services.ConfigurationService.ActiveiToolsVaultProfileLocalDisc.QuickNew.QuickNewMenuContainers.Any Then
+                For Each quickNewMenuContainer As QuickNewMenuContainer In Zalnomex.Extension.iTools.Services.ConfigurationService.ActiveiToolsVaultProfileLocalDisc.QuickNew.QuickNewMenuContainers.Reverse
                     If quickNewMenuContainer.IsActive Then
                         For Each entityClass As Zalnomex.Common.Vault.Models.EntityClass In quickNewMenuContainer.EntityClasses
                             If entityClass.ClassIdChecked Then
@@ -303,7 +294,7 @@ Namespace Commands
             ' Passing False returns only the direct children of the root folder. Their full names
             ' are handed to the window.
             Dim folders As Autodesk.Connectivity.WebServices.Folder() = VaultService.Connection.WebServiceManager.DocumentService.GetFoldersByParentId(VaultService.Connection.FolderManager.RootFolder.Id, False)
-            Dim templateFolder As Autodesk.Connectivity.WebServices.Folder = ConfigurationService.ActiveiToolsVaultProfileLocalDisc.General.QuickNewTemplatesFolder
+            Dim templateFolder As Autodesk.Connectivity.WebServices.Folder = Zalnomex.Extension.iTools.Services.ConfigurationService.ActiveiToolsVaultProfileLocalDisc.General.QuickNewTemplatesFolder
             Dim win As QuickNewFileWindow = New QuickNewFileWindow(templateFolder, folders.Select(Function(x) x.FullName).ToArray)
             ' Preselects the first category. First throws if the list of categories is empty.
             win.QuickNewFileCategoryCombobox.CategoryCombobox.ViewModel.SelectedCategory = win.QuickNewFileCategoryCombobox.CategoryCombobox.ViewModel.Categories.First

@@ -112,16 +112,11 @@ Namespace Commands
 #End Region
 
 #Region "QuickProcess"
-		''' <summary>
-		''' Keys are the CommandItem instances added to menus, and QuickProcess looks up its entry
-		''' by sender reference.
-		''' </summary>
-		Private Property _quickProcessCommandItems As Dictionary(Of CommandItem, QuickProcessBase)
 
 		Private Sub CreateQuickProcesses()
-			If ConfigurationService.ActiveiToolsVaultProfileLocalDisc.QuickProcess.QuickProcessMenuContainers.Any() Then
+			If Zalnomex.Extension.iTools.Services.ConfigurationService.ActiveiToolsVaultProfileLocalDisc.QuickProcess.QuickProcessMenuContainers.Any() Then
 				'Reverse collection for correct menu order
-				For Each _quickprocessmenucontainer In ConfigurationService.ActiveiToolsVaultProfileLocalDisc.QuickProcess.QuickProcessMenuContainers.Reverse()
+				For Each _quickprocessmenucontainer In Zalnomex.Extension.iTools.Services.ConfigurationService.ActiveiToolsVaultProfileLocalDisc.QuickProcess.QuickProcessMenuContainers.Reverse()
 					'Only add if active checkbox is checked
 					If _quickprocessmenucontainer.IsActive Then
 						For Each _entityclass In _quickprocessmenucontainer.EntityClasses
@@ -190,7 +185,6 @@ Namespace Commands
 #End Region
 
 #Region "ManageConfiguration"
-		Private Property _manageConfigurationCommandItem As CommandItem
 		Private Sub CreateManageConfiguration()
 			VaultExplorer.Loader.AddButton(_manageConfigurationCommandItem, {CommandSiteLocation.ToolsMenu}, Zalnomex.Common.Extension.Entries.VaultExplorer.Instance)
 		End Sub
@@ -203,7 +197,6 @@ Namespace Commands
 #End Region
 
 #Region "About"
-		Private Property _aboutCommandItem As CommandItem
 		Private Sub CreateAbout()
 			VaultExplorer.Loader.AddButton(_aboutCommandItem, {CommandSiteLocation.ToolsMenu}, Zalnomex.Common.Extension.Entries.VaultExplorer.Instance)
 		End Sub
@@ -215,13 +208,11 @@ Namespace Commands
 #End Region
 
 #Region "UsesWhereUsed"
-		Private Property _usesWhereUsedFileDetailPaneTab As DetailPaneTab
-		Private Property _usesWhereUsedItemDetailPaneTab As DetailPaneTab
 
 		Private Sub CreateUsesWhereUsedTabs()
 			' Both the file and the item tab are registered only when the profile enables the
 			' feature.
-			If ConfigurationService.ActiveiToolsVaultProfileLocalDisc.General.EnableUsesWhereUsed Then
+			If Zalnomex.Extension.iTools.Services.ConfigurationService.ActiveiToolsVaultProfileLocalDisc.General.EnableUsesWhereUsed Then
 				VaultExplorer.Loader.AddTab(_usesWhereUsedFileDetailPaneTab, Zalnomex.Common.Extension.Entries.VaultExplorer.Instance)
 				VaultExplorer.Loader.AddTab(_usesWhereUsedItemDetailPaneTab, Zalnomex.Common.Extension.Entries.VaultExplorer.Instance)
 			End If
@@ -250,11 +241,10 @@ Namespace Commands
 #End Region
 
 #Region "UsesFilter"
-		Private Property _usesFilters As Dictionary(Of DetailPaneTab, Object)
 		Private Sub CreateUsesFilterTabs()
-			If ConfigurationService.ActiveiToolsVaultProfileLocalDisc.UsesFilter.UsesFilterMenuContainers.Any() Then
+			If Zalnomex.Extension.iTools.Services.ConfigurationService.ActiveiToolsVaultProfileLocalDisc.UsesFilter.UsesFilterMenuContainers.Any() Then
 				'Reverse collection for correct menu order
-				For Each _usesfiltermenucontainer In ConfigurationService.ActiveiToolsVaultProfileLocalDisc.UsesFilter.UsesFilterMenuContainers.Reverse()
+				For Each _usesfiltermenucontainer In Zalnomex.Extension.iTools.Services.ConfigurationService.ActiveiToolsVaultProfileLocalDisc.UsesFilter.UsesFilterMenuContainers.Reverse()
 					'Only add if active checkbox is checked
 					If _usesfiltermenucontainer.IsActive Then
 						For Each _entityclass In _usesfiltermenucontainer.EntityClasses
@@ -282,8 +272,8 @@ Namespace Commands
 												' The filter gets the profile's job queuer and
 												' attachment containers before its view model is
 												' built from it.
-												_usesFilterBase.JobQueuerMenuContainers = ConfigurationService.ActiveiToolsVaultProfileLocalDisc.JobQueuer.JobQueuerMenuContainers
-												_usesFilterBase.AttachmentCollectorMenuContainers = ConfigurationService.ActiveiToolsVaultProfileLocalDisc.Attachment.AttachmentCollectorMenuContainers
+												_usesFilterBase.JobQueuerMenuContainers = Zalnomex.Extension.iTools.Services.ConfigurationService.ActiveiToolsVaultProfileLocalDisc.JobQueuer.JobQueuerMenuContainers
+												_usesFilterBase.AttachmentCollectorMenuContainers = Zalnomex.Extension.iTools.Services.ConfigurationService.ActiveiToolsVaultProfileLocalDisc.Attachment.AttachmentCollectorMenuContainers
 											End If
 
 											If TypeOf (_usesfilter) Is UsesFilterFolder Then

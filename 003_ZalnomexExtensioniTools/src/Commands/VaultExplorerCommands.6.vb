@@ -90,13 +90,7 @@ Namespace Commands
 
 #Region "Attachment tab"
 
-        ''' <summary>
-        ''' Defines the attachment tabs for files and items.
-        ''' </summary>
-        Private WithEvents _attachmentFileDetailPaneTab As DetailPaneTab
-        Private WithEvents _attachmentItemDetailPaneTab As DetailPaneTab
 
-        Private WithEvents _attachmentControls As List(Of AttachmentTabControl)
 
         ''' <summary>
         ''' Adds the attachment tabs to the vault client.
@@ -104,7 +98,7 @@ Namespace Commands
         Private Sub CreateAttachmentTabs()
 
             ' Only create tabs if activated in the configuration file
-            If Not ConfigurationService.ActiveiToolsVaultProfileLocalDisc.General.EnableAttachmentTab Then Return
+            If Not Zalnomex.Extension.iTools.Services.ConfigurationService.ActiveiToolsVaultProfileLocalDisc.General.EnableAttachmentTab Then Return
 
             VaultExplorer.Loader.AddTab(_attachmentFileDetailPaneTab, VaultExplorer.Instance)
             VaultExplorer.Loader.AddTab(_attachmentItemDetailPaneTab, VaultExplorer.Instance)
@@ -135,8 +129,8 @@ Namespace Commands
 
                     ' Both validation flags are read only when the control is created. Profile
                     ' values that change afterwards do not reach existing controls.
-                    control.ViewModel.ValidateState = ConfigurationService.ActiveiToolsVaultProfileLocalDisc.General.ValidateAttachmentStateOnAttachmentTab
-                    control.ViewModel.ValidateRevision = ConfigurationService.ActiveiToolsVaultProfileLocalDisc.General.ValidateAttachmentRevisionOnAttachmentTab
+                    control.ViewModel.ValidateState = Zalnomex.Extension.iTools.Services.ConfigurationService.ActiveiToolsVaultProfileLocalDisc.General.ValidateAttachmentStateOnAttachmentTab
+                    control.ViewModel.ValidateRevision = Zalnomex.Extension.iTools.Services.ConfigurationService.ActiveiToolsVaultProfileLocalDisc.General.ValidateAttachmentRevisionOnAttachmentTab
 
                     ' Keeps every created control. Nothing in this file removes entries from the
                     ' list.
@@ -148,7 +142,7 @@ Namespace Commands
 
                 ' Attachments are reloaded on every selection change, and the condition lists are
                 ' read from the profile each time.
-                CType(wpfHost.ElementHost.Child, AttachmentTabControl).ViewModel.LoadAttachments(selectedEntity, ConfigurationService.ActiveiToolsVaultProfileLocalDisc.General.AttachmentTabAttachmentsConditionLists)
+                CType(wpfHost.ElementHost.Child, AttachmentTabControl).ViewModel.LoadAttachments(selectedEntity, Zalnomex.Extension.iTools.Services.ConfigurationService.ActiveiToolsVaultProfileLocalDisc.General.AttachmentTabAttachmentsConditionLists)
 
             Catch ex As Exception
                 ShowError(ex)
@@ -160,10 +154,6 @@ Namespace Commands
 
 #Region "ManageAttachmentsItem"
 
-        ''' <summary>
-        ''' Defines the Manage Attachments Item Command backing the command on item
-        ''' </summary>
-        Private WithEvents _attachmentsItemCommandItem As CommandItem
 
         ''' <summary>
         ''' Adds the Manage Attachments command to the item context menu.
@@ -172,7 +162,7 @@ Namespace Commands
 
             ' Both a missing local profile and a disabled attachment manager leave the item
             ' context menu without the command.
-            If ConfigurationService.ActiveiToolsVaultProfileLocalDisc Is Nothing OrElse Not ConfigurationService.ActiveiToolsVaultProfileLocalDisc.General.EnableAttachmentManager Then Return
+            If Zalnomex.Extension.iTools.Services.ConfigurationService.ActiveiToolsVaultProfileLocalDisc Is Nothing OrElse Not Zalnomex.Extension.iTools.Services.ConfigurationService.ActiveiToolsVaultProfileLocalDisc.General.EnableAttachmentManager Then Return
 
             VaultExplorer.Loader.AddButton(_attachmentsItemCommandItem, {CommandSiteLocation.ItemContextMenu}, VaultExplorer.Instance)
 
@@ -196,10 +186,10 @@ Namespace Commands
                 ' The menu containers and the state validation flag come from
                 ' ActiveiToolsVaultProfile. The revision validation flag below comes from
                 ' ActiveiToolsVaultProfileLocalDisc.
-                attachmentsItemWindow.ManageAttachmentsItemControl.ViewModel.VaultBrowser.Configuration.JobQueuerMenuContainers = ConfigurationService.ActiveiToolsVaultProfile.JobQueuer.JobQueuerMenuContainers
-                attachmentsItemWindow.ManageAttachmentsItemControl.ViewModel.VaultBrowser.Configuration.AttachmentCollectorMenuContainers = ConfigurationService.ActiveiToolsVaultProfile.Attachment.AttachmentCollectorMenuContainers
+                attachmentsItemWindow.ManageAttachmentsItemControl.ViewModel.VaultBrowser.Configuration.JobQueuerMenuContainers = Zalnomex.Extension.iTools.Services.ConfigurationService.ActiveiToolsVaultProfile.JobQueuer.JobQueuerMenuContainers
+                attachmentsItemWindow.ManageAttachmentsItemControl.ViewModel.VaultBrowser.Configuration.AttachmentCollectorMenuContainers = Zalnomex.Extension.iTools.Services.ConfigurationService.ActiveiToolsVaultProfile.Attachment.AttachmentCollectorMenuContainers
 
-                attachmentsItemWindow.ManageAttachmentsItemControl.ViewModel.LoadEntities(selectedEntities, ConfigurationService.ActiveiToolsVaultProfile.General.ValidateAttachmentStateInAttachmentWindow, ConfigurationService.ActiveiToolsVaultProfileLocalDisc.General.ValidateAttachmentRevisionInAttachmentWindow)
+                attachmentsItemWindow.ManageAttachmentsItemControl.ViewModel.LoadEntities(selectedEntities, Zalnomex.Extension.iTools.Services.ConfigurationService.ActiveiToolsVaultProfile.General.ValidateAttachmentStateInAttachmentWindow, Zalnomex.Extension.iTools.Services.ConfigurationService.ActiveiToolsVaultProfileLocalDisc.General.ValidateAttachmentRevisionInAttachmentWindow)
 
                 ' Modal, so this handler does not return until the window is closed.
                 attachmentsItemWindow.ShowDialog()
@@ -214,17 +204,13 @@ Namespace Commands
 
 #Region "ManageAttachmentsFile"
 
-        ''' <summary>
-        ''' Defines the Manage Attachments File Command backing the command on file
-        ''' </summary>
-        Private WithEvents _attachmentsFileCommandItem As CommandItem
 
         ''' <summary>
         ''' Adds the Manage Attachments command to the file context menu.
         ''' </summary>
         Private Sub CreateManageAttachmentsFile()
 
-            If ConfigurationService.ActiveiToolsVaultProfileLocalDisc Is Nothing OrElse Not ConfigurationService.ActiveiToolsVaultProfileLocalDisc.General.EnableAttachmentManager Then Return
+            If Zalnomex.Extension.iTools.Services.ConfigurationService.ActiveiToolsVaultProfileLocalDisc Is Nothing OrElse Not Zalnomex.Extension.iTools.Services.ConfigurationService.ActiveiToolsVaultProfileLocalDisc.General.EnableAttachmentManager Then Return
 
             VaultExplorer.Loader.AddButton(_attachmentsFileCommandItem, {CommandSiteLocation.FileContextMenu}, VaultExplorer.Instance)
 
@@ -248,10 +234,10 @@ Namespace Commands
                 ' The menu containers and the state validation flag come from
                 ' ActiveiToolsVaultProfile. The revision validation flag below comes from
                 ' ActiveiToolsVaultProfileLocalDisc.
-                attachmentsFileWindow.ManageAttachmentsFileControl.ViewModel.VaultBrowser.Configuration.JobQueuerMenuContainers = ConfigurationService.ActiveiToolsVaultProfile.JobQueuer.JobQueuerMenuContainers
-                attachmentsFileWindow.ManageAttachmentsFileControl.ViewModel.VaultBrowser.Configuration.AttachmentCollectorMenuContainers = ConfigurationService.ActiveiToolsVaultProfile.Attachment.AttachmentCollectorMenuContainers
+                attachmentsFileWindow.ManageAttachmentsFileControl.ViewModel.VaultBrowser.Configuration.JobQueuerMenuContainers = Zalnomex.Extension.iTools.Services.ConfigurationService.ActiveiToolsVaultProfile.JobQueuer.JobQueuerMenuContainers
+                attachmentsFileWindow.ManageAttachmentsFileControl.ViewModel.VaultBrowser.Configuration.AttachmentCollectorMenuContainers = Zalnomex.Extension.iTools.Services.ConfigurationService.ActiveiToolsVaultProfile.Attachment.AttachmentCollectorMenuContainers
 
-                attachmentsFileWindow.ManageAttachmentsFileControl.ViewModel.LoadEntities(selectedEntities, ConfigurationService.ActiveiToolsVaultProfile.General.ValidateAttachmentStateInAttachmentWindow, ConfigurationService.ActiveiToolsVaultProfileLocalDisc.General.ValidateAttachmentRevisionInAttachmentWindow)
+                attachmentsFileWindow.ManageAttachmentsFileControl.ViewModel.LoadEntities(selectedEntities, Zalnomex.Extension.iTools.Services.ConfigurationService.ActiveiToolsVaultProfile.General.ValidateAttachmentStateInAttachmentWindow, Zalnomex.Extension.iTools.Services.ConfigurationService.ActiveiToolsVaultProfileLocalDisc.General.ValidateAttachmentRevisionInAttachmentWindow)
 
                 ' Modal, so this handler does not return until the window is closed.
                 attachmentsFileWindow.ShowDialog()
@@ -266,17 +252,13 @@ Namespace Commands
 
 #Region "WorkfolderManagement"
 
-        ''' <summary>
-        ''' Defines the Manage Workfolder command backing the command menu on folder
-        ''' </summary>
-        Private WithEvents _manageWorkFolderCommandItem As CommandItem
 
         ''' <summary>
         ''' Creates the Manage Workfolder command into the vault client.
         ''' </summary>
         Private Sub CreateManageWorkFolder()
 
-            If ConfigurationService.ActiveiToolsVaultProfileLocalDisc Is Nothing OrElse Not ConfigurationService.ActiveiToolsVaultProfileLocalDisc.General.EnableWorkFolderManager Then Return
+            If Zalnomex.Extension.iTools.Services.ConfigurationService.ActiveiToolsVaultProfileLocalDisc Is Nothing OrElse Not Zalnomex.Extension.iTools.Services.ConfigurationService.ActiveiToolsVaultProfileLocalDisc.General.EnableWorkFolderManager Then Return
 
             VaultExplorer.Loader.AddButton(_manageWorkFolderCommandItem, {CommandSiteLocation.FolderContextMenu}, VaultExplorer.Instance)
 
@@ -330,17 +312,13 @@ Namespace Commands
 
 #Region "ReplicateFolders"
 
-        ''' <summary>
-        ''' Defines the Replication Command backing the command menu on folder
-        ''' </summary>
-        Private WithEvents _replicateFolderCommandItem As CommandItem
 
         ''' <summary>
         ''' Creates the Command to replicate not existing folders into the work folder
         ''' </summary>
         Private Sub CreateReplicateFolders()
 
-            If ConfigurationService.ActiveiToolsVaultProfileLocalDisc Is Nothing OrElse Not ConfigurationService.ActiveiToolsVaultProfileLocalDisc.General.EnableFoldersReplication Then Return
+            If Zalnomex.Extension.iTools.Services.ConfigurationService.ActiveiToolsVaultProfileLocalDisc Is Nothing OrElse Not Zalnomex.Extension.iTools.Services.ConfigurationService.ActiveiToolsVaultProfileLocalDisc.General.EnableFoldersReplication Then Return
 
             VaultExplorer.Loader.AddButton(_replicateFolderCommandItem, {CommandSiteLocation.FolderContextMenu}, VaultExplorer.Instance)
 
@@ -371,22 +349,18 @@ Namespace Commands
 
 #Region "DataCard Tabs"
 
-        ''' <summary>
-        ''' Defines the DataCard of each DataCardTab
-        ''' </summary>
-        Private WithEvents _dataCards As Dictionary(Of DetailPaneTab, DataCard)
 
         ''' <summary>
         ''' Creates all defined DataCardTabs
         ''' </summary>
         Private Sub CreateDataCardTabs()
 
-            For Each card As DataCard In ConfigurationService.ActiveiToolsVaultProfileLocalDisc.DataCard.DataCards
+            For Each card As DataCard In Zalnomex.Extension.iTools.Services.ConfigurationService.ActiveiToolsVaultProfileLocalDisc.DataCard.DataCards
 
                 ' Inactive cards create no tab at all.
                 If Not card.IsActive Then Continue For
 
-                For Each cardEntityClass As EntityClass In card.EntityClasses
+                For Each cardEntityClass As Zalnomex.Common.Vault.Models.EntityClass In card.EntityClasses
 
                     ' Only entity classes that are checked on the card get a tab.
                     If Not cardEntityClass.ClassIdChecked Then Continue For

@@ -111,8 +111,6 @@ Namespace Commands
             ' Selects the selected entity's own card, since it was added first.
             DataCardTabControl.ViewModel.SelectedTab = DataCardTabControl.ViewModel.Tabs.FirstOrDefault
         End Sub
-        Private Property _attachFromDiscCommandItems As List(Of Autodesk.Connectivity.Explorer.Extensibility.CommandItem)
-        Private Property _addFromDiscCommandItem As Autodesk.Connectivity.Explorer.Extensibility.CommandItem
 
         Private Sub CreateAddAttachFromDisc()
             Dim attachFromDiscCommandItem As Autodesk.Connectivity.Explorer.Extensibility.CommandItem

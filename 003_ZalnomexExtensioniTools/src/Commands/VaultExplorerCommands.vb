@@ -98,7 +98,7 @@ Namespace Commands
                 CreateAbout()
                 ' Without an active local profile only the configuration and about commands exist;
                 ' every other command, tab and collection below stays empty.
-                If ConfigurationService.ActiveiToolsVaultProfileLocalDisc Is Nothing Then Return
+                If Zalnomex.Extension.iTools.Services.ConfigurationService.ActiveiToolsVaultProfileLocalDisc Is Nothing Then Return
                 CreateUsesFilterTabs() 'Used for filters for Uses | Where Used
                 CreateAttachmentTabs() 'Initialize tabs for attachments
                 CreateManageAttachmentsFile()
@@ -123,7 +123,7 @@ Namespace Commands
         End Sub
 
         Private Sub ShowError(ex As Exception)
-            Library.ShowError(ex.Message.ToErrorDescription(), ToString())
+            Autodesk.DataManagement.Client.Framework.Forms.Library.ShowError(ex.Message.ToErrorDescription(), ToString())
         End Sub
 #End Region
 
@@ -151,7 +151,7 @@ Namespace Commands
         Public Sub OnVaultConnetionChanged(sender As Object, e As ConnectionEventArgs, connectionState As VaultConnectionChange)
             Try
                 Select Case connectionState
-                    Case VaultConnectionChange.Disconnected
+                    Case VaultConnectionChange.LogOut
                         RemoveHandler _manageConfigurationCommandItem.Execute, AddressOf ManageConfiguration
                         RemoveHandler _aboutCommandItem.Execute, AddressOf About
                         RemoveHandler _manageWorkFolderCommandItem.Execute, AddressOf ManageWorkfolder

@@ -9,7 +9,7 @@ Public MustInherit Class VaultExplorerCommandsBase
 
     Public Sub New()
         VaultExplorer = VaultExplorer.Instance
-        HostControl = New WpfHostControl With {.Dock = DockStyle.Fill}
+        HostControl = New WpfHostControl With {.Dock = System.Windows.Forms.DockStyle.Fill}
         ' VaultService and StartupVault stay Nothing until the first log-on fires.
         AddHandler VaultExplorer.Loader.OnLogOn, AddressOf OnLogOn
     End Sub

@@ -91,7 +91,7 @@ Namespace Commands
 				If VaultExplorer.VaultService.Instance Is Nothing OrElse Not VaultExplorer.VaultService.Instance.IsConnected Then
 					' Connects using the sender stored by the most recent GetRestrictions handler.
 					' Pre and Post handlers never update _sender.
-					Call New VaultExplorer.VaultService(_sender, Autodesk.DataManagement.Client.Framework.Vault.Currency.Connections.AuthenticationFlags.Standard)
+					Dim connected As New VaultExplorer.VaultService(CType(_sender, IWebService), Autodesk.DataManagement.Client.Framework.Vault.Currency.Connections.AuthenticationFlags.Standard)
 				End If
 
 				Return VaultExplorer.VaultService.Instance
@@ -103,19 +103,19 @@ Namespace Commands
 		Public ReadOnly Property LifeCycleChangeActionsFile As IEnumerable(Of LifeCycleChangeActionBase)
 			Get
 				' Empty when no profile is active, so every handler below does nothing.
-				Return If(ConfigurationService.ActiveiToolsVaultProfile IsNot Nothing, ConfigurationService.ActiveiToolsVaultProfile.LifeCycleChangeBehavior.LifeCycleChangeActions.OfType(Of LifeCycleChangeActionBase).Where(Function(x) x.IsActive AndAlso TypeOf x Is LifeCycleChangeActionFile), Enumerable.Empty(Of LifeCycleChangeActionBase))
+				Return If(Zalnomex.Extension.iTools.Services.ConfigurationService.ActiveiToolsVaultProfile IsNot Nothing, Zalnomex.Extension.iTools.Services.ConfigurationService.ActiveiToolsVaultProfile.LifeCycleChangeBehavior.LifeCycleChangeActions.OfType(Of LifeCycleChangeActionBase).Where(Function(x) x.IsActive AndAlso TypeOf x Is LifeCycleChangeActionFile), Enumerable.Empty(Of LifeCycleChangeActionBase))
 			End Get
 		End Property
 
 		Public ReadOnly Property LifeCycleChangeActionsItem As IEnumerable(Of LifeCycleChangeActionBase)
 			Get
-				Return If(ConfigurationService.ActiveiToolsVaultProfile IsNot Nothing, ConfigurationService.ActiveiToolsVaultProfile.LifeCycleChangeBehavior.LifeCycleChangeActions.OfType(Of LifeCycleChangeActionBase).Where(Function(x) x.IsActive AndAlso TypeOf x Is LifeCycleChangeActionItem), Enumerable.Empty(Of LifeCycleChangeActionBase))
+				Return If(Zalnomex.Extension.iTools.Services.ConfigurationService.ActiveiToolsVaultProfile IsNot Nothing, Zalnomex.Extension.iTools.Services.ConfigurationService.ActiveiToolsVaultProfile.LifeCycleChangeBehavior.LifeCycleChangeActions.OfType(Of LifeCycleChangeActionBase).Where(Function(x) x.IsActive AndAlso TypeOf x Is LifeCycleChangeActionItem), Enumerable.Empty(Of LifeCycleChangeActionBase))
 			End Get
 		End Property
 
 		Public ReadOnly Property LifeCycleChangeActionsCustomObject As IEnumerable(Of LifeCycleChangeActionBase)
 			Get
-				Return If(ConfigurationService.ActiveiToolsVaultProfile IsNot Nothing, ConfigurationService.ActiveiToolsVaultProfile.LifeCycleChangeBehavior.LifeCycleChangeActions.OfType(Of LifeCycleChangeActionBase).Where(Function(x) x.IsActive AndAlso TypeOf x Is LifeCycleChangeActionCustomObject), Enumerable.Empty(Of LifeCycleChangeActionBase))
+				Return If(Zalnomex.Extension.iTools.Services.ConfigurationService.ActiveiToolsVaultProfile IsNot Nothing, Zalnomex.Extension.iTools.Services.ConfigurationService.ActiveiToolsVaultProfile.LifeCycleChangeBehavior.LifeCycleChangeActions.OfType(Of LifeCycleChangeActionBase).Where(Function(x) x.IsActive AndAlso TypeOf x Is LifeCycleChangeActionCustomObject), Enumerable.Empty(Of LifeCycleChangeActionBase))
 			End Get
 		End Property
 
@@ -207,8 +207,8 @@ Namespace Commands
 							If TypeOf postValidateEntiy.Key Is LifeCycleChangeActionItem Then
 								' Is Item
 								Dim actionItem As LifeCycleChangeActionItem = CType(postValidateEntiy.Key, LifeCycleChangeActionItem)
-								Dim itemFileSynchronizationToFile = actionItem.ItemFileSyncronizationConfiguration.ItemFileSyncronizations.Where(Function(x) x.Direction = ItemFileSynchronizationDirection.ToFile).ToArray
-								Dim itemFileSynchronizationToItem = actionItem.ItemFileSyncronizationConfiguration.ItemFileSyncronizations.Where(Function(x) x.Direction = ItemFileSynchronizationDirection.ToItem).ToArray
+								Dim itemFileSynchronizationToFile = actionItem.ItemFileSyncronizationConfiguration.ItemFileSyncronizations.Where(Function(x) x.Direction = ItemFileSynchronizationDirection.ItemToFile).ToArray
+								Dim itemFileSynchronizationToItem = actionItem.ItemFileSyncronizationConfiguration.ItemFileSyncronizations.Where(Function(x) x.Direction = ItemFileSynchronizationDirection.FileToItem).ToArray
 								If itemFileSynchronizationToFile.Any OrElse itemFileSynchronizationToItem.Any Then
 									Dim fileEntities As IEnumerable(Of IEntity) = VaultService.GetItemLatestFiles(entity.ToSingleArray)
 									Dim conditionMetFileEntities = VaultService.ValidateConditions(fileEntities, actionItem.ItemFileSyncronizationConfiguration.ConditionLists).ToConditionMetEntities
@@ -243,7 +243,7 @@ Namespace Commands
 		Public Sub UpdateStateEventsGetRestrictions(sender As Object, args As Object)
 			_sender = sender
 			If VaultExplorer.VaultService.Instance Is Nothing OrElse Not VaultExplorer.VaultService.Instance.IsConnected Then
-				Call New VaultExplorer.VaultService(sender, Autodesk.DataManagement.Client.Framework.Vault.Currency.Connections.AuthenticationFlags.Standard)
+				Dim connected As New VaultExplorer.VaultService(CType(sender, IWebService), Autodesk.DataManagement.Client.Framework.Vault.Currency.Connections.AuthenticationFlags.Standard)
 			End If
 		End Sub
 

@@ -20,5 +20,12 @@ Namespace Models
 
 #End Region
 
+		''' <summary>
+		''' The configuration controls that edit this property.
+		''' </summary>
+		Public Function ToCommoniToolsConfigurationControls() As IEnumerable(Of Object)
+			Return Zalnomex.Extension.iTools.Services.ConfigurationService.ToCommoniToolsConfigurationControls(Me)
+		End Function
+
 	End Class
 End Namespace

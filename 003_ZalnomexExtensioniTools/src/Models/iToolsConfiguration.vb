@@ -25,7 +25,7 @@ Public Class iToolsConfiguration
             If String.Equals(_Version, Value, StringComparison.Ordinal) Then Return
             _Version = Value
             ' NameOf gives just the final member name, so listeners receive "Version".
-            RaisePropertyChanged(NameOf(dd.Version))
+            RaisePropertyChanged(NameOf(Version))
         End Set
     End Property
 
@@ -40,7 +40,7 @@ Public Class iToolsConfiguration
             ' raises only one notification.
             If Equals(_JobQueuer, Value) Then Return
             _JobQueuer = Value
-            RaisePropertyChanged(NameOf(dd.JobQueuer))
+            RaisePropertyChanged(NameOf(JobQueuer))
         End Set
     End Property
 
@@ -53,7 +53,7 @@ Public Class iToolsConfiguration
         Set
             If Equals(_JobProcessor, Value) Then Return
             _JobProcessor = Value
-            RaisePropertyChanged(NameOf(dd.JobProcessor))
+            RaisePropertyChanged(NameOf(JobProcessor))
         End Set
     End Property
 
@@ -66,7 +66,7 @@ Public Class iToolsConfiguration
         Set
             If Equals(_UsesFilter, Value) Then Return
             _UsesFilter = Value
-            RaisePropertyChanged(NameOf(dd.UsesFilter))
+            RaisePropertyChanged(NameOf(UsesFilter))
         End Set
     End Property
 
@@ -79,7 +79,7 @@ Public Class iToolsConfiguration
         Set
             If Equals(_Attachment, Value) Then Return
             _Attachment = Value
-            RaisePropertyChanged(NameOf(dd.Attachment))
+            RaisePropertyChanged(NameOf(Attachment))
         End Set
     End Property
 
@@ -92,7 +92,7 @@ Public Class iToolsConfiguration
         Set
             If Equals(_WorkFolder, Value) Then Return
             _WorkFolder = Value
-            RaisePropertyChanged(NameOf(dd.WorkFolder))
+            RaisePropertyChanged(NameOf(WorkFolder))
         End Set
     End Property
 
@@ -105,7 +105,7 @@ Public Class iToolsConfiguration
         Set
             If Equals(_General, Value) Then Return
             _General = Value
-            RaisePropertyChanged(NameOf(dd.General))
+            RaisePropertyChanged(NameOf(General))
         End Set
     End Property
 
@@ -118,7 +118,7 @@ Public Class iToolsConfiguration
         Set
             If Equals(_QuickProject, Value) Then Return
             _QuickProject = Value
-            RaisePropertyChanged(NameOf(dd.QuickProject))
+            RaisePropertyChanged(NameOf(QuickProject))
         End Set
     End Property
 
@@ -131,7 +131,7 @@ Public Class iToolsConfiguration
         Set
             If Equals(_QuickNew, Value) Then Return
             _QuickNew = Value
-            RaisePropertyChanged(NameOf(dd.QuickNew))
+            RaisePropertyChanged(NameOf(QuickNew))
         End Set
     End Property
 
@@ -144,7 +144,7 @@ Public Class iToolsConfiguration
         Set
             If Equals(_QuickProcess, Value) Then Return
             _QuickProcess = Value
-            RaisePropertyChanged(NameOf(dd.QuickProcess))
+            RaisePropertyChanged(NameOf(QuickProcess))
         End Set
     End Property
 
@@ -157,7 +157,7 @@ Public Class iToolsConfiguration
         Set
             If Equals(_DataCard, Value) Then Return
             _DataCard = Value
-            RaisePropertyChanged(NameOf(dd.DataCard))
+            RaisePropertyChanged(NameOf(DataCard))
         End Set
     End Property
 
@@ -170,7 +170,7 @@ Public Class iToolsConfiguration
         Set
             If Equals(_LifeCycleChangeBehavior, Value) Then Return
             _LifeCycleChangeBehavior = Value
-            RaisePropertyChanged(NameOf(dd.LifeCycleChangeBehavior))
+            RaisePropertyChanged(NameOf(LifeCycleChangeBehavior))
         End Set
     End Property
 
@@ -183,7 +183,7 @@ Public Class iToolsConfiguration
         Set
             If Equals(_Extension, Value) Then Return
             _Extension = Value
-            RaisePropertyChanged(NameOf(dd.Extension))
+            RaisePropertyChanged(NameOf(Extension))
         End Set
     End Property
 
@@ -196,7 +196,7 @@ Public Class iToolsConfiguration
         Set
             If Equals(_CommandsConfiguration, Value) Then Return
             _CommandsConfiguration = Value
-            RaisePropertyChanged(NameOf(dd.CommandsConfiguration))
+            RaisePropertyChanged(NameOf(CommandsConfiguration))
         End Set
     End Property
 #End Region

@@ -152,7 +152,7 @@ Namespace Services
                         End If
                     Next
 
-                    If File.Exists(iToolsJobsPath) Then
+                    If IO.File.Exists(iToolsJobsPath) Then
 
                         Dim local_StudioJobs = ConfigurationService.DeserializeJsonStringFromDisc(Of ObservableCollection(Of JobNameBase))(iToolsJobsPath)
 
@@ -264,7 +264,7 @@ Namespace Services
                 If _iToolsConfigurationsLocalDisc Is Nothing Then
                     ' A missing file leaves the cache as Nothing, so the file is checked again on
                     ' the next read.
-                    If File.Exists(iToolsLocalConfigurationPath) Then
+                    If IO.File.Exists(iToolsLocalConfigurationPath) Then
                         Dim s = ConfigurationService.DeserializeJsonStringFromDisc(Of ObservableCollection(Of iToolsConfiguration))(iToolsLocalConfigurationPath)
                         _iToolsConfigurationsLocalDisc = s
                     End If
@@ -309,7 +309,7 @@ Namespace Services
         ''' </summary>
         Public Shared Function ToCommoniToolsConfigurations(configurations As IEnumerable(Of Object)) As ObservableCollection(Of Object)
             Dim item As New ObservableCollection(Of Object)
-            For Each configuration In configurations
+            For Each configuration As Object In configurations
 
                 If TypeOf configuration Is ConfigurationBase Then
                     item.Add(configuration)
@@ -418,7 +418,7 @@ Namespace Services
             Dim assembly_file_path As String = Path.Combine($"C:\ProgramData\Fenlatra AB\iTools Vault {Version}\Extensions", $"{New AssemblyName(args.Name).Name}.dll")
 
 
-            If Not File.Exists(assembly_file_path) Then Return Nothing
+            If Not IO.File.Exists(assembly_file_path) Then Return Nothing
             Return System.Reflection.Assembly.LoadFrom(assembly_file_path)
 
         End Function

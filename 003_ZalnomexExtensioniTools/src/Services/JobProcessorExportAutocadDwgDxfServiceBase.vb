@@ -39,7 +39,7 @@ Public MustInherit Class JobProcessorExportAutocadDwgDxfServiceBase
     ''' </summary>
     Public Sub RemoveLockOnFile()
         Dim tempFile = Path.Combine(FileService.GetNewTempFolderFullName(), Path.GetFileName(TargetFileFullName))
-        File.Copy(TargetFileFullName, tempFile)
+        IO.File.Copy(TargetFileFullName, tempFile)
         TargetFileFullName = tempFile
     End Sub
 

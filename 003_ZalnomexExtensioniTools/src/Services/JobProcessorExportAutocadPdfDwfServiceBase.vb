@@ -251,13 +251,13 @@ SKIP:
                                 assignedBorder = True
                                 currPaperSize = border.PaperName
                                 Select Case border.PlotRotation
-                                    Case PlotRotation.rotation0
+                                    Case PlotRotation.ac0degrees
                                         oPlotConfig.PlotRotation = AcPlotRotation.ac0degrees
-                                    Case PlotRotation.rotation90
+                                    Case PlotRotation.ac90degrees
                                         oPlotConfig.PlotRotation = AcPlotRotation.ac90degrees
-                                    Case PlotRotation.rotation180
+                                    Case PlotRotation.ac180degrees
                                         oPlotConfig.PlotRotation = AcPlotRotation.ac180degrees
-                                    Case PlotRotation.rotation270
+                                    Case PlotRotation.ac270degrees
                                         oPlotConfig.PlotRotation = AcPlotRotation.ac270degrees
                                 End Select
                                 Try
@@ -316,7 +316,7 @@ SKIP:
             ' This is a case-insensitive prefix match on the localized name. For example, "A3"
             ' matches the first localized name that starts with "A3", in the order the device
             ' returns them.
-            For Each media In Layout.GetCanonicalMediaNames()
+            For Each media As String In Layout.GetCanonicalMediaNames()
                 Dim mediaName = Layout.GetLocaleMediaName(media)
                 If InStr(1, mediaName, PaperSizeName, CompareMethod.Text) = 1 Then
                     oPlotConfig.CanonicalMediaName = media

@@ -41,7 +41,7 @@ Namespace Services
 					' UTF8Encoding(False) writes the file without a byte order mark.
 					Dim utf8Encoder As System.Text.Encoding = New System.Text.UTF8Encoding(False)
 
-					File.WriteAllText(confFile, JobConfiguration.Configuration, utf8Encoder)
+					IO.File.WriteAllText(confFile, JobConfiguration.Configuration, utf8Encoder)
 
 					_options.Value("Export_Acad_IniFile") = confFile
 				End If

@@ -58,16 +58,16 @@ Namespace Services
 
                     ' Any other OutputFileType leaves this option unset.
                     Select Case JobConfiguration.OutputFileType
-                        Case JtExportOutput.jtc
+                        Case JtExportOutput.BrepAndFacets
                             _options.Value("OutputFileType") = 0
-                        Case JtExportOutput.xt
+                        Case JtExportOutput.BrepOnly
                             _options.Value("OutputFileType") = 1
-                        Case JtExportOutput.xt_jt
+                        Case JtExportOutput.FacetsOnly
                             _options.Value("OutputFileType") = 2
                     End Select
 
                     ' XTBrep is set only for NonB_ref and is otherwise left out of the map.
-                    If JobConfiguration.XTBrep = JtExportBredType.NonB_ref Then
+                    If JobConfiguration.XTBrep = JtExportBredType.XTBrep Then
                         _options.Value("XTBrep") = True
                     End If
 

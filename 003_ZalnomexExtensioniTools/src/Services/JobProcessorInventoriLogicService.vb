@@ -69,7 +69,7 @@ Namespace Services
         Private Sub DownloadiLogic()
             Try
                 Dim acquireFileSettings As AcquireFilesSettings
-                Dim folderList As New List(Of Folder)
+                Dim folderList As New List(Of Autodesk.Connectivity.WebServices.Folder)
 
                 If JobConfiguration.ExternalRuleDirectories.Count > 0 Then
                     folderList.AddRange(
@@ -146,7 +146,7 @@ Namespace Services
                     JobData.CheckOutFile(True)
                     fileCheckedOutByJob = True
                     ' Clears attributes such as read-only so the working file can be written.
-                    File.SetAttributes(JobData.EntityWorkFolderFullName, FileAttributes.Normal)
+                    IO.File.SetAttributes(JobData.EntityWorkFolderFullName, FileAttributes.Normal)
                 End If
 
                 ' Stops rules from firing by themselves while the job runs; only the rules run
@@ -200,13 +200,13 @@ Namespace Services
                 ' Configured names the document lacks are ignored, and duplicate names do not run
                 ' a rule twice.
                 Select Case JobConfiguration.InternalRuleOption
-                    Case iLogicInternalRuleOption.SelectedRules
+                    Case iLogicInternalRuleOption.Named
                         For Each Rule In rules
                             If JobConfiguration.InternalRules.Any(Function(x) Rule.Name = x) Then
                                 iLogicRules.Add(Rule)
                             End If
                         Next
-                    Case iLogicInternalRuleOption.ActiveRules
+                    Case iLogicInternalRuleOption.Active
                         ' A document without rules gives Nothing here; the list then stays empty
                         ' and no internal rule runs.
                         If rules IsNot Nothing Then
@@ -214,7 +214,7 @@ Namespace Services
                                 If Rule.IsActive = True Then iLogicRules.Add(Rule)
                             Next
                         End If
-                    Case iLogicInternalRuleOption.AllRules
+                    Case iLogicInternalRuleOption.All
                         If rules IsNot Nothing Then
                             For Each Rule In rules
                                 iLogicRules.Add(Rule)
@@ -265,7 +265,7 @@ Namespace Services
             Finally
                 ' Runs on success and failure alike, so the day's log also records the exception.
                 If Not String.IsNullOrWhiteSpace(logBuilder.ToString()) Then
-                    File.AppendAllText(LogFile, logBuilder.ToString())
+                    IO.File.AppendAllText(LogFile, logBuilder.ToString())
                 End If
             End Try
         End Sub

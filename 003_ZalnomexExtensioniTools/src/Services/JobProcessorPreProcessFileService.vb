@@ -97,7 +97,7 @@ Public Class JobProcessorPreProcessFileService
         Try
             Dim directory = Path.GetDirectoryName(Assembly.GetEntryAssembly().Location)
             Dim jobFullPath = Path.Combine(directory, "Connectivity.Services.Job.dll")
-            If Not File.Exists(jobFullPath) Then Throw New Exception($"Failed sync properties, file not found: {jobFullPath}")
+            If Not IO.File.Exists(jobFullPath) Then Throw New Exception($"Failed sync properties, file not found: {jobFullPath}")
 
             Dim jobAssembly = Assembly.LoadFile(jobFullPath)
 
@@ -117,7 +117,7 @@ Public Class JobProcessorPreProcessFileService
     Public Shared Sub UpdateRevisionTable(ByRef entity As IEntity, ByRef context As IJobProcessorServices)
         Dim directory = Path.GetDirectoryName(Assembly.GetEntryAssembly().Location)
         Dim jobFullPath = Path.Combine(directory, "Connectivity.Services.Job.dll")
-        If Not File.Exists(jobFullPath) Then Throw New Exception($"Failed update revision table, file not found: {jobFullPath}")
+        If Not IO.File.Exists(jobFullPath) Then Throw New Exception($"Failed update revision table, file not found: {jobFullPath}")
 
         Dim jobAssembly = Assembly.LoadFile(jobFullPath)
 

@@ -45,7 +45,7 @@ Namespace Services
                 Case "FILE"
                     Dim fileHistory = VaultService.Connection.WebServiceManager.DocumentService.GetFilesByHistoryType(JobData.Entity.EntityIterationId.ToSingleArray, 0)
                     Dim currentfileIteration = JobData.Entity.ToFileIteration
-                    Dim prevfile As File
+                    Dim prevfile As Autodesk.Connectivity.WebServices.File
                     ' Walks the history from the end of the list backwards, so the first match
                     ' found is the one nearest the end.
                     For Each prevfile In fileHistory.First.Files?.Reverse
@@ -117,9 +117,9 @@ Namespace Services
                 MyBase.PreProcess()
 
                 Dim itemSynchronizationsFileFilter = JobConfiguration.ItemFileSyncronizationConfiguration.
-                    ItemFileSyncronizations.Where(Function(x) x.Direction = ItemFileSynchronizationDirection.File_to_Item).ToArray
+                    ItemFileSyncronizations.Where(Function(x) x.Direction = ItemFileSynchronizationDirection.ItemToFile).ToArray
                 Dim itemSynchronizationsItemFilter = JobConfiguration.ItemFileSyncronizationConfiguration.
-                    ItemFileSyncronizations.Where(Function(x) x.Direction = ItemFileSynchronizationDirection.Item_to_File).ToArray
+                    ItemFileSyncronizations.Where(Function(x) x.Direction = ItemFileSynchronizationDirection.FileToItem).ToArray
                 ' The item's latest files are fetched only when at least one synchronization
                 ' direction is configured.
                 If itemSynchronizationsFileFilter.Any OrElse itemSynchronizationsItemFilter.Any Then
@@ -127,7 +127,7 @@ Namespace Services
                     ' Only files that meet the synchronization conditions are synchronized.
                     For Each conditionMetEntity In VaultService.ValidateConditions(latestFiles, JobConfiguration.ItemFileSyncronizationConfiguration.ConditionLists).ToConditionMetEntities
                         If itemSynchronizationsFileFilter.Any Then
-                            Try : conditionMetEntity = VaultService.SynchronizeItemFileProperties(JobData.Entity, conditionMetEntity, itemSynchronizationsFileFilter)
+                            Try : conditionMetEntity = JobData.VaultService.SynchronizeItemFileProperties(JobData.Entity, conditionMetEntity, itemSynchronizationsFileFilter)
                             Catch ex As Exception
                                 ' On failure, the file is reloaded by master id and its check-out
                                 ' is undone before the error is rethrown.
@@ -140,7 +140,7 @@ Namespace Services
                         If itemSynchronizationsItemFilter.Any Then
                             ' The updated item replaces the job entity, so later files and later
                             ' steps work on the new iteration.
-                            JobData.Entity = VaultService.SynchronizeItemFileProperties(conditionMetEntity, JobData.Entity, itemSynchronizationsItemFilter)
+                            JobData.Entity = JobData.VaultService.SynchronizeItemFileProperties(conditionMetEntity, JobData.Entity, itemSynchronizationsItemFilter)
                         End If
                     Next
                 End If

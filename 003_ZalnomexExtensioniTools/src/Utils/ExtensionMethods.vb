@@ -4,6 +4,7 @@ Imports Zalnomex.Common.Vault.Services
 Namespace Utils
     Public Module ExtensionMethods
 
+        <System.Runtime.CompilerServices.Extension>
         Public Function ToDataCardPropertyConfiguration(propertyDefinition As Autodesk.Connectivity.WebServices.PropDef)
             Select Case propertyDefinition.Typ
                 Case Autodesk.Connectivity.WebServices.DataType.Bool

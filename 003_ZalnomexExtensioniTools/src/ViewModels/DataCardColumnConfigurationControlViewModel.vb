@@ -33,7 +33,7 @@ Namespace ViewModels
                 ' Nothing selection leaves the panel empty.
                 DataCardColumnControls.Clear()
                 If _selectedDataCardColumn IsNot Nothing Then
-                    For Each c In ConfigurationService.ToCommoniToolsConfigurationControls(_selectedDataCardColumn)
+                    For Each c In Zalnomex.Extension.iTools.Services.ConfigurationService.ToCommoniToolsConfigurationControls(_selectedDataCardColumn)
                         DataCardColumnControls.Add(c)
                     Next
                 End If

@@ -52,10 +52,9 @@ Namespace ViewModels
                     Control = textbox
 
                 Case TypeOf vaultProperty Is DataCardPropertyVaultComboBox
-                    ' The list values come from the property's definition information.
-                    Dim propertyDefinitionInformation = propertyDefinitionInformations?.FirstOrDefault(Function(x) x.PropDef.Id = propertyDefinition.Id)
+                    ' The control reads the list values of the property from the vault.
                     Dim combobox As New PropertyCombobox
-                    combobox.Initialize(entity, propertyName, rule, propertyInstance, propertyDefinitionInformation)
+                    combobox.Initialize(entity, propertyName, rule, propertyInstance)
                     Control = combobox
 
                 Case TypeOf vaultProperty Is DataCardPropertyVaultCheckBox

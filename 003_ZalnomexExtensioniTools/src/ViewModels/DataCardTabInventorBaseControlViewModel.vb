@@ -169,7 +169,7 @@ Public Class DataCardTabInventorBaseControlViewModel
         ' Reading SelectedEntityContentProvider here also triggers the lazy property load, which
         ' fills the definition infos the indexer needs. For non-Inventor providers, the controls
         ' are left untouched.
-        If Not SelectedEntityContentProvider.DispName.Contains("Inventor", StringComparison.OrdinalIgnoreCase) Then Exit Sub
+        If Not SelectedEntityContentProvider.DispName.IndexOf("Inventor", StringComparison.OrdinalIgnoreCase) >= 0 Then Exit Sub
         For Each control As Object In AllDataCardControls
             Dim propertyName As String = GetPropertyName(control)
             ' First throws when no vault definition has this display name. That includes the empty
@@ -198,15 +198,15 @@ Public Class DataCardTabInventorBaseControlViewModel
 
                 ' Select Case True runs only the first branch whose type test matches.
                 Select Case True
-                    Case TypeOf control Is PropertyCheckbox
-                        CType(control, PropertyCheckbox).ViewModel.IsChecked = _propertyValue
-                    Case TypeOf control Is PropertyCombobox
-                        CType(control, PropertyCombobox).ViewModel.SelectedItemId = _propertyValue
-                    Case TypeOf control Is PropertyDatepicker
-                        CType(control, PropertyDatepicker).ViewModel.SelectedDate = _propertyValue
-                    Case TypeOf control Is PropertyTextbox
-                        CType(control, PropertyTextbox).ViewModel.Text = _propertyValue
-                    Case TypeOf control Is MaterialControl
+                    Case TypeOf control Is Zalnomex.Common.Vault.Views.Controls.PropertyCheckbox
+                        CType(control, Zalnomex.Common.Vault.Views.Controls.PropertyCheckbox).ViewModel.IsChecked = _propertyValue
+                    Case TypeOf control Is Zalnomex.Common.Vault.Views.Controls.PropertyCombobox
+                        CType(control, Zalnomex.Common.Vault.Views.Controls.PropertyCombobox).ViewModel.SelectedItemId = _propertyValue
+                    Case TypeOf control Is Zalnomex.Common.Vault.Views.Controls.PropertyDatepicker
+                        CType(control, Zalnomex.Common.Vault.Views.Controls.PropertyDatepicker).ViewModel.SelectedDate = _propertyValue
+                    Case TypeOf control Is Zalnomex.Common.Vault.Views.Controls.PropertyTextbox
+                        CType(control, Zalnomex.Common.Vault.Views.Controls.PropertyTextbox).ViewModel.Text = _propertyValue
+                    Case TypeOf control Is MaterialCombobox
                         CType(control, MaterialCombobox).ViewModel.SelectedAssetName = _propertyValue
                 End Select
             Next
@@ -256,7 +256,7 @@ Public Class DataCardTabInventorBaseControlViewModel
         End If
         ' For non-Inventor providers, nothing is written to the document and every writable
         ' control goes to the vault write.
-        If SelectedEntityContentProvider.DispName.Contains("Inventor", StringComparison.OrdinalIgnoreCase) Then
+        If SelectedEntityContentProvider.DispName.IndexOf("Inventor", StringComparison.OrdinalIgnoreCase) >= 0 Then
             For Each control As Object In AllWritebleDataCardControls
                 Dim propertyName As String = GetPropertyName(control)
                 Dim _propDef = VaultService.AllPropertyDefinitions.First(Function(x) x.DispName = propertyName)
