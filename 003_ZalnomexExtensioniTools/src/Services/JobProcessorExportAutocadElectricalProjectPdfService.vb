@@ -20,7 +20,7 @@ Namespace Services
         ''' <summary>
         ''' The job commands that own the AutoCAD application; set by SaveCopy(commands).
         ''' </summary>
-        Private Property Commands As JobProcessorCommandsBase
+        Private Property JobCommands As JobProcessorCommandsBase
 
         ''' <summary>
         ''' No drawing is open yet, so autocadDocument is usually Nothing: SaveCopy opens the
@@ -37,7 +37,7 @@ Namespace Services
         ''' does for the other exports.
         ''' </summary>
         Public Overloads Sub SaveCopy(commands As JobProcessorCommandsBase)
-            Me.Commands = commands
+            JobCommands = commands
             Translate()
         End Sub
 
@@ -53,7 +53,7 @@ Namespace Services
             Dim projectPdfFullName = TargetFileFullName
             Dim drawingPdfFullNames As New List(Of String)
             For Each drawingFullName In drawings
-                AutocadDocument = Commands.AutocadApplication(True, JobConfiguration.StartClassId).Documents.Open(drawingFullName)
+                AutocadDocument = JobCommands.AutocadApplication(True, JobConfiguration.StartClassId).Documents.Open(drawingFullName)
                 ' Gives AutoCAD time to finish loading the drawing, as OpenAutocadDocument does.
                 ProcessService.ProcessEvents(6)
                 TargetFileFullName = Path.Combine(FileService.CreateTempDir(False), Path.GetFileNameWithoutExtension(drawingFullName) & ".pdf")
