@@ -23,7 +23,6 @@ Imports Zalnomex.Common.Enums
 Namespace Commands
     Partial Public Class VaultExplorerCommands : Inherits VaultExplorerCommandsBase
 
-
 #Region " Synchronize Workfolder "
 
         Public Sub RunSynchronizeWorkfolderShutdownScripts()

@@ -77,7 +77,6 @@ Namespace Commands
 
 #Region "AttachmentCollector"
 
-
         Private Sub CreateAttachmentCollectors()
             If Zalnomex.Extension.iTools.Services.ConfigurationService.ActiveiToolsVaultProfileLocalDisc.Attachment.AttachmentCollectorMenuContainers.Any Then
                 For Each attachmentCollectorMenuContainer As AttachmentCollectorMenuContainer In Zalnomex.Extension.iTools.Services.ConfigurationService.ActiveiToolsVaultProfileLocalDisc.Attachment.AttachmentCollectorMenuContainers.Reverse
@@ -148,7 +147,6 @@ Namespace Commands
 #End Region
 
 #Region "JobQueuer"
-
 
         Private Sub CreateJobQueuers()
             If Zalnomex.Extension.iTools.Services.ConfigurationService.ActiveiToolsVaultProfileLocalDisc.JobQueuer.JobQueuerMenuContainers.Any Then

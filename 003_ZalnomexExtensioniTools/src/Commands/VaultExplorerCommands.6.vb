@@ -90,8 +90,6 @@ Namespace Commands
 
 #Region "Attachment tab"
 
-
-
         ''' <summary>
         ''' Adds the attachment tabs to the vault client.
         ''' </summary>
@@ -154,7 +152,6 @@ Namespace Commands
 
 #Region "ManageAttachmentsItem"
 
-
         ''' <summary>
         ''' Adds the Manage Attachments command to the item context menu.
         ''' </summary>
@@ -204,7 +201,6 @@ Namespace Commands
 
 #Region "ManageAttachmentsFile"
 
-
         ''' <summary>
         ''' Adds the Manage Attachments command to the file context menu.
         ''' </summary>
@@ -251,7 +247,6 @@ Namespace Commands
 #End Region
 
 #Region "WorkfolderManagement"
-
 
         ''' <summary>
         ''' Creates the Manage Workfolder command into the vault client.
@@ -312,7 +307,6 @@ Namespace Commands
 
 #Region "ReplicateFolders"
 
-
         ''' <summary>
         ''' Creates the Command to replicate not existing folders into the work folder
         ''' </summary>
@@ -348,7 +342,6 @@ Namespace Commands
 #End Region
 
 #Region "DataCard Tabs"
-
 
         ''' <summary>
         ''' Creates all defined DataCardTabs
