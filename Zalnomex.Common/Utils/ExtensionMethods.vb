@@ -31,6 +31,27 @@ Namespace Utils
         Public Function ShallowCopy(Of T)(source As List(Of T)) As List(Of T)
             Return New List(Of T)(source)
         End Function
+
+        ''' <summary>
+        ''' The elements with distinct keys; of several with the same key the first is kept.
+        ''' </summary>
+        <Extension()>
+        Public Iterator Function DistinctBy(Of T, TKey)(source As IEnumerable(Of T), keySelector As Func(Of T, TKey)) As IEnumerable(Of T)
+            Dim seenKeys As New HashSet(Of TKey)
+            For Each element In source
+                If seenKeys.Add(keySelector(element)) Then Yield element
+            Next
+        End Function
+#End Region
+
+#Region "Strings"
+        ''' <summary>
+        ''' Whether the text holds the value, compared as the comparison type says.
+        ''' </summary>
+        <Extension()>
+        Public Function Contains(source As String, value As String, comparisonType As StringComparison) As Boolean
+            Return source.IndexOf(value, comparisonType) >= 0
+        End Function
 #End Region
 
 #Region "Images"

@@ -7,7 +7,7 @@ Namespace Models
     ''' </summary>
     Public MustInherit Class CellBase
         Public Property Entity As IEntity
-        Public Property PropertyDefinition As PropertyDefinition
+        Public Property PropertyDefinition As Autodesk.DataManagement.Client.Framework.Vault.Currency.Properties.PropertyDefinition
         Public Property PropertyValue As Object
 
         Public Sub New(entity As IEntity)

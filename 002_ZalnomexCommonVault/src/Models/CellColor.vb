@@ -22,7 +22,7 @@ Namespace Models
         ''' Chains to the two-argument constructor, then sets the definition; the two-argument form
         ''' leaves PropertyDefinition Nothing.
         ''' </summary>
-        Public Sub New(entity As IEntity, PropertyDefinition As PropertyDefinition, color As Color)
+        Public Sub New(entity As IEntity, PropertyDefinition As Autodesk.DataManagement.Client.Framework.Vault.Currency.Properties.PropertyDefinition, color As Color)
             Me.New(entity, color)
             Me.PropertyDefinition = PropertyDefinition
         End Sub

@@ -16,7 +16,7 @@ Namespace Models
         ''' Chains to the two-argument constructor, then sets the definition; without it
         ''' PropertyDefinition stays Nothing.
         ''' </summary>
-        Public Sub New(entity As IEntity, PropertyDefinition As PropertyDefinition, toolTip As String)
+        Public Sub New(entity As IEntity, PropertyDefinition As Autodesk.DataManagement.Client.Framework.Vault.Currency.Properties.PropertyDefinition, toolTip As String)
             Me.New(entity, toolTip)
             Me.PropertyDefinition = PropertyDefinition
         End Sub

@@ -17,8 +17,8 @@ Namespace Models
                 ' Only entities whose class server id is "FILE" get a looked-up icon. A lookup
                 ' that returns Nothing is retried on the next read, because only a non-null result
                 ' is cached.
-                If _stateIcon Is Nothing AndAlso Item.EntityClass.ServerId = "FILE" Then
-                    _stateIcon = Me.Item.ToFileIteration().StateIcon()
+                If _stateIcon Is Nothing AndAlso Entity.EntityClass.ServerId = "FILE" Then
+                    _stateIcon = Me.Entity.ToFileIteration().StateIcon()
                 End If
 
                 Return _stateIcon

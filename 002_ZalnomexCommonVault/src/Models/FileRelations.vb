@@ -496,7 +496,7 @@ Public Class FileRelations
     End Sub
 
     Sub New(ent As File, gathering As Currency.VersionGatheringOption)
-        Me.New(ent.ToFileIteration(), gathering)
+        Me.New(ent.Entity.ToFileIteration(), gathering)
     End Sub
 
     ''' <summary>

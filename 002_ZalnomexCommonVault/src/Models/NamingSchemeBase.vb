@@ -34,7 +34,7 @@ Public Class NamingSchemeBase
 			' Assigned collections pass through ToCommonConfigurations, so the stored instance may
 			' differ from the one assigned.
 			If _schemeItems IsNot Nothing Then
-				_schemeItems = _schemeItems.ToCommonConfigurations
+				_schemeItems = ConfigurationService.ToCommonConfigurations(_schemeItems)
 
 			End If
 			NotifyPropertyChanged

@@ -45,8 +45,8 @@ Namespace Models
             If selectedEntities.IsNullOrEmpty() Then Return
         End Sub
 
-        Public Property PropertyDefinitions As New List(Of PropertyDefinition)
-        Public Property PropertyDefinitionsGroupedBySystemName As New Dictionary(Of String, PropertyDefinition)
+        Public Property PropertyDefinitions As New List(Of Properties.PropertyDefinition)
+        Public Property PropertyDefinitionsGroupedBySystemName As New Dictionary(Of String, Properties.PropertyDefinition)
 
         MustOverride ReadOnly Property SupportedEntityClasses As String() Implements IPropertyExtensionProvider.SupportedEntityClasses
 
@@ -69,7 +69,7 @@ Namespace Models
             ' Every entity gets a value for each requested definition this provider owns. An
             ' entity missing from the map gets False through the empty list.
             For Each ent As IEntity In entities
-                For Each propDef As PropertyDefinition In propDefs.Values
+                For Each propDef As Properties.PropertyDefinition In propDefs.Values
 
                     ' Definitions from other providers are skipped. The value is bound to this
                     ' provider's own definition instance, looked up by system name.

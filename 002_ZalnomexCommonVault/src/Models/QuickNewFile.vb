@@ -14,7 +14,7 @@ Public Class QuickNewFile
     ''' <summary>
     ''' Holds the Vault File object itself, not a path.
     ''' </summary>
-    Public Property Template As File
+    Public Property Template As Autodesk.Connectivity.WebServices.File
 
     Public Property PartNumberPropertyDefinition As PropDef
     

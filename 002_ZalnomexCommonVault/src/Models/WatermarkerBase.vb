@@ -89,17 +89,17 @@ Public Class WatermarkerBase
     Private _FontSize As Single
 
 
-    Public Property FontColor As Color
+    Public Property FontColor As Drawing.Color
         Get
             Return _FontColor
         End Get
-        Set(value As Color)
+        Set(value As Drawing.Color)
             If Equals(_FontColor, value) Then Return
             _FontColor = value
             OnPropertyChanged()
         End Set
     End Property
-    Private _FontColor As Color
+    Private _FontColor As Drawing.Color
 
     Public Property SelectedFont As String
         Get
@@ -150,7 +150,7 @@ Public Class WatermarkerBase
         Opacity = 0.8F
         TextUnderContent = False
         FontSize = 50.0F
-        FontColor = New Color()
+        FontColor = New Drawing.Color()
         SelectedFont = "Courier-Bold"
         Angle = 180
         SelectedFontType = Enums.FontType.Arial

@@ -140,7 +140,7 @@ Public Class WebserviceEntityInformation
     Dim _sourceApp As ExecutingAssembly = ExecutingAssembly.Undefined
 
     Public Sub New(sender As Object, webServiceCommandEventArguments As Object, entryAssembly As Assembly, callingAssembly As Assembly)
-        Me.New(New VaultService(sender, Autodesk.DataManagement.Client.Framework.Vault.Currency.Connections.AuthenticationFlags.ReadOnly), webServiceCommandEventArguments, entryAssembly, callingAssembly)
+        Me.New(New VaultService(DirectCast(sender, IWebService), Autodesk.DataManagement.Client.Framework.Vault.Currency.Connections.AuthenticationFlags.ReadOnly), webServiceCommandEventArguments, entryAssembly, callingAssembly)
     End Sub
 
     Public Sub New(vaultService As VaultService, webServiceCommandEventArguments As Object, entryAssembly As Assembly, callingAssembly As Assembly)

@@ -196,7 +196,7 @@ Partial Public Class ConfigurationService
     Public Shared Function ToCommonConfigurations(configurations As IEnumerable(Of Object)) As ObservableCollection(Of Object)
         Dim commonConfigurations As New ObservableCollection(Of Object)
 
-        For Each configuration In configurations
+        For Each configuration As Object In configurations
             ' Items already deriving from ConfigurationBase are added as the same instance.
             ' Everything else is converted. A Nothing element fails the TypeOf test, so it is
             ' passed to ToCommonConfiguration.

@@ -1,5 +1,4 @@
 Imports System.Collections.ObjectModel
-Imports System.Windows
 Imports Autodesk.Connectivity.Explorer.Extensibility
 Imports Autodesk.Connectivity.WebServices
 Imports Newtonsoft
@@ -27,7 +26,7 @@ Partial Public Class ConfigurationService
         ' DirectCast throws InvalidCastException if any entry is not a JobScheduledBase.
         For Each scheduledJob In JobsScheduled
             ' if scheduled job not active anymore -> create a new one
-            If Not scheduledJobs.Any(Function(n) n.JobTyp = DirectCast(scheduledJob, JobScheduledBase).JobTypeID) Then
+            If Not scheduledJobs.Any(Function(n) n.JobTyp = DirectCast(scheduledJob, JobScheduledBase).DisplayName) Then
                 AddScheduledJob(scheduledJob)
             End If
         Next
@@ -84,7 +83,7 @@ Partial Public Class ConfigurationService
 
     Public Shared Sub ShowNotImplementedMessage()
         ' Modal. The calling handler does not return until the user closes the box.
-        MessageBox.Show("Command not implemented until restart", "Not implemented until restart", MessageBoxButton.OK, MessageBoxImage.Error)
+        System.Windows.MessageBox.Show("Command not implemented until restart", "Not implemented until restart", System.Windows.MessageBoxButton.OK, System.Windows.MessageBoxImage.Error)
     End Sub
 #End Region
 
@@ -440,7 +439,6 @@ Partial Public Class ConfigurationService
 
 #Region "Category Condition List"
 
-    Private Shared Property _categoryConditionList As Dictionary(Of String, ConditionList)
 
 #End Region
 

@@ -22,22 +22,6 @@ Namespace Services
 #Region "Public event delegates"
 
         ''' <summary>
-        ''' ByRef lets a handler replace the caller's list outright as well as add to it. A handler
-        ''' that assigns Nothing leaves the caller holding Nothing.
-        ''' </summary>
-        Public Delegate Sub OnGetJobsListEventHandler(ByRef returList As List(Of JobBase))
-        Public Delegate Sub OnGetJobsScheduledListEventHandler(ByRef returList As List(Of JobScheduledBase))
-        Public Delegate Sub OnGetQuickNewsListEventHandler(ByRef returList As List(Of QuickNewBase))
-        Public Delegate Sub OnGetQuickProjectsListEventHandler(ByRef returList As List(Of QuickProjectBase))
-        Public Delegate Sub OnGetQuickProcessesListEventHandler(ByRef returList As List(Of QuickProcessBase))
-        Public Delegate Sub OnGetSynchronizationsListEventHandler(ByRef returList As List(Of SynchronizationBase))
-        Public Delegate Sub OnGetNamingSchemeItemsListEventHandler(ByRef returList As List(Of NamingSchemeItemBase))
-        Public Delegate Sub OnGetPathSchemeItemsListEventHandler(ByRef returList As List(Of PathSchemeItemBase))
-        Public Delegate Sub OnGetAttachmentCollectorsListEventHandler(ByRef returList As List(Of AttachmentCollectorBase))
-        Public Delegate Sub OnGetAttachmentValidateListEventHandler(ByRef returList As List(Of AttachmentValidatorBase))
-        Public Delegate Sub OnGetLifeCycleChangeActionsListEventHandler(ByRef returList As List(Of LifeCycleChangeActionBase))
-        Public Delegate Sub OnGetUsesFiltersListEventHandler(ByRef returList As List(Of UsesFilterBase))
-        ''' <summary>
         ''' The configuration is passed ByVal, so handlers return their controls only through
         ''' returnControls.
         ''' </summary>

@@ -57,7 +57,7 @@ Public MustInherit Class JobProcessorExportServiceBase : Inherits JobProcessorSe
     End Sub
 
     Public Function AddFileAsDesignRepresentation(targetFileFullName As String, jobConfiguration As JobProcessorExportBase) As IEntity
-        Dim folder As Folder = jobConfiguration.TargetFolder
+        Dim folder As Autodesk.Connectivity.WebServices.Folder = jobConfiguration.TargetFolder
 
         ' With no target folder configured, the output goes into the folder of the source file.
         If folder Is Nothing Then folder = Me.JobData.VaultService.Connection.WebServiceManager.DocumentService.GetFolderById(Me.JobData.Entity.ToFileIteration.FolderId)

@@ -79,7 +79,7 @@ Namespace Services
                     pdfReader.Close()
 
                     'Save the PDF with watermark
-                    File.WriteAllBytes(targetFile, fileStream.ToArray())
+                    IO.File.WriteAllBytes(targetFile, fileStream.ToArray())
                     Return fileStream.ToArray()
                 End Using
 

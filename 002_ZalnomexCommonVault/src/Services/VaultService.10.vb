@@ -165,7 +165,7 @@ Namespace Services
 					If parentProperties Is Nothing Then
 						stateProperty = GetPropertyValue(targetEntity, "State".ToPropertyDefinition().DispName)
 					Else
-						stateProperty = parentProperties?.FirstOrDefault(Function(propertyInstance) propertyInstance.PropDefId = PropertyDefinition.StateName.Id)
+						stateProperty = parentProperties?.FirstOrDefault(Function(propertyInstance) propertyInstance.PropDefId = "State".ToPropertyDefinition().Id)
 					End If
 					If stateProperty IsNot Nothing AndAlso Not String.IsNullOrWhiteSpace(stateProperty.Val) Then
 						targetState = stateProperty.Val.ToString

@@ -130,10 +130,10 @@ Partial Public Class VaultService
         For Each fJ In entityJobs
             ' The result list is shared across all entity types, so later calls extend relations
             ' added by earlier ones.
-            Dim entity = entityJobRelations.FirstOrDefault(Function(x) x.Entity.IdVal = fJ.EntityId)
+            Dim entity = entityJobRelations.FirstOrDefault(Function(x) x.Entity.EntityIterationId = fJ.EntityId)
             If entity Is Nothing Then
                 ' The fetched entities must include one with this id, or First throws.
-                entity = New EntityJobRelation(entities.First(Function(x) x.IdVal = fJ.EntityId))
+                entity = New EntityJobRelation(entities.First(Function(x) x.EntityIterationId = fJ.EntityId))
                 entityJobRelations.Add(entity)
             End If
             entity.Jobs.Add(New JobInformation(fJ.Job))

@@ -49,7 +49,7 @@ Partial Public Class VaultService
         Dim linkedEntities As New List(Of IEntity)
         ' Links are looked up with this entity as the target, so each link's ParentId is the
         ' iteration id of the entity that links to it.
-        Dim foundLinks As Lnk() = Connection.WebServiceManager.DocumentService.GetLinksByTargetEntityIds(ToSingleArray(parentEntity.EntityIterationId))
+        Dim foundLinks As Lnk() = Connection.WebServiceManager.DocumentService.GetLinksByTargetEntityIds(ExtensionMethods.ToSingleArray(parentEntity.EntityIterationId))
         If foundLinks IsNot Nothing AndAlso foundLinks.Any Then
             ' Grouping by the parent's class lets each class be fetched with one batch call
             ' instead of one call per link.
@@ -122,19 +122,19 @@ Partial Public Class VaultService
             Select Case entityToLinkTo.EntityClass.ServerId
                 Case "FLDR"
                     'Get Folder PersistableId
-                    Dim folderPersistableIds = Connection.PersistableIdManager.GetPersistableIds(ToSingleArray(entityToLinkTo), True)
+                    Dim folderPersistableIds = Connection.PersistableIdManager.GetPersistableIds(ExtensionMethods.ToSingleArray(entityToLinkTo), True)
                     ' The server name fills both the host and the first path segment.
                     Return String.Format("{0}://{1}/AutodeskTC/{1}/{2}/#/Entity/Entities?folder={3}&start=0",
                                         openConnectionUri.Scheme, Connection.Server, Connection.Vault, folderPersistableIds.Values.First.TrimEnd())
 
                 Case "FILE"
                     ' Only the first id of the single-entity result is used.
-                    Dim filePersistantId As String() = Connection.WebServiceManager.KnowledgeVaultService.GetPersistentIds(entityToLinkTo.EntityClass.ServerId, ToSingleArray(entityToLinkTo.EntityIterationId), EntPersistOpt.Latest)
+                    Dim filePersistantId As String() = Connection.WebServiceManager.KnowledgeVaultService.GetPersistentIds(entityToLinkTo.EntityClass.ServerId, ExtensionMethods.ToSingleArray(entityToLinkTo.EntityIterationId), EntPersistOpt.Latest)
                     Return String.Format("{0}://{1}/AutodeskTC/{1}/{2}/#/Entity/Details?id=m{3}&itemType=File",
                                          openConnectionUri.Scheme, Connection.Server, Connection.Vault, filePersistantId(0))
 
                 Case "ITEM"
-                    Dim itemPersistantId As String() = Connection.WebServiceManager.KnowledgeVaultService.GetPersistentIds(entityToLinkTo.EntityClass.ServerId, ToSingleArray(entityToLinkTo.EntityIterationId), EntPersistOpt.Latest)
+                    Dim itemPersistantId As String() = Connection.WebServiceManager.KnowledgeVaultService.GetPersistentIds(entityToLinkTo.EntityClass.ServerId, ExtensionMethods.ToSingleArray(entityToLinkTo.EntityIterationId), EntPersistOpt.Latest)
                     Return String.Format("{0}://{1}/AutodeskTC/{1}/{2}/#/Entity/Details?id=m{3}&itemtype=Item",
                                          openConnectionUri.Scheme, Connection.Server, Connection.Vault, itemPersistantId(0))
 
@@ -187,7 +187,7 @@ Partial Public Class VaultService
 
     Public Sub DeleteLinksInFolder(folderPath As String)
         ' A folder whose Name is Nothing is treated as not found, and nothing is deleted.
-        Dim folder As Autodesk.Connectivity.WebServices.Folder = Connection.WebServiceManager.DocumentService.FindFoldersByPaths(ToSingleArray(folderPath)).FirstOrDefault
+        Dim folder As Autodesk.Connectivity.WebServices.Folder = Connection.WebServiceManager.DocumentService.FindFoldersByPaths(ExtensionMethods.ToSingleArray(folderPath)).FirstOrDefault
         If folder IsNot Nothing AndAlso folder.Name IsNot Nothing Then
             ' Only links to files are removed. Links to other entity classes stay in the folder.
             Dim foundLinks As Lnk() = Connection.WebServiceManager.DocumentService.GetLinksByParentIds({folder.Id}, {"FILE"})
@@ -203,7 +203,7 @@ Partial Public Class VaultService
     ''' Single-entity overload. A parent id left at -1 is passed on unchanged.
     ''' </summary>
     Public Function QueueJobs(entity As IEntity, jobs As IEnumerable(Of Models.JobBase), parentJobParameters As Dictionary(Of String, String), Optional parentItemId As Long = -1, Optional parentFileId As Long = -1, Optional parentChangeOrderId As Long = -1, Optional parentCustomObjectId As Long = -1, Optional queuedByName As String = Nothing) As List(Of Autodesk.Connectivity.WebServices.Job)
-        Return QueueJobs(ToSingleArray(entity), jobs, parentJobParameters, parentItemId, parentFileId, parentChangeOrderId, parentCustomObjectId, queuedByName)
+        Return QueueJobs(ExtensionMethods.ToSingleArray(entity), jobs, parentJobParameters, parentItemId, parentFileId, parentChangeOrderId, parentCustomObjectId, queuedByName)
     End Function
 #End Region
 

@@ -219,7 +219,7 @@ Partial Public Class VaultService
     Public Function DownloadEntitiesLatest(ents As IEnumerable(Of IEntity)) As AcquireFilesResults
         Try
             ' Pending window messages are handled before the blocking acquire call runs.
-            Application.DoEvents()
+            System.Windows.Forms.Application.DoEvents()
             Dim settings = New AcquireFilesSettings(Connection, True)
             settings.OptionsResolution.SyncWithRemoteSiteSetting = AcquireFilesSettings.SyncWithRemoteSite.Always
             settings.OptionsResolution.OverwriteOption = AcquireFilesSettings.AcquireFileResolutionOptions.OverwriteOptions.ForceOverwriteAll

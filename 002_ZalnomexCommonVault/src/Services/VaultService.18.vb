@@ -73,13 +73,7 @@ Partial Public Class VaultService
             .Select(Function(a)
                         ' Six levels of "a" lead back to the local file from the first Select.
                         Dim file = a.a.a.a.a.a.file
-                        Return New WorkfolderEntity With {
-                            .Extension = file.Extension,
-                            .FileName = file.Name,
-                            .FullPath = file.FullName,
-                            .Name = file.Name,
-                            .IconObject = file.GetIconObject
-                        }
+                        Return New WorkfolderEntity(Nothing, file, Nothing, icons(file.Extension.ToUpperInvariant()))
                     End Function)
         ' The query is deferred, so the matching runs each time the caller enumerates the result.
         Return pairedFiles
@@ -121,17 +115,7 @@ Partial Public Class VaultService
         .Select(Function(a)
                     ' Five levels of "a" lead back to the local file from the first Select.
                     Dim file = a.a.a.a.a.file
-                    Return New WorkfolderEntity With {
-                        .Extension = file.Extension,
-                        .FileName = file.Name,
-                        .FullPath = file.FullName,
-                        .Name = file.Name,
-                        .VaultId = a.vaultFile.EntityMasterId,
-                        .VersionNumber = a.vaultFile.VersionNumber,
-                        .State = a.vaultFile.EntityLifeCycleDefinition.DisplayName,
-                        .ParentEntity = a.vaultFile,
-                        .IconObject = file.GetIconObject
-                    }
+                    Return New WorkfolderEntity(a.vaultFile, file, Nothing, icons(file.Extension.ToUpperInvariant()))
                 End Function)
 
 

@@ -187,7 +187,7 @@ Partial Public Class VaultService
                     If fileNames.Any() AndAlso attachmentCollector.Zip Then
                         ' The suggested zip name is the first file's name without its extension.
                         Dim userInput = DialogService.GetStringFromUser("Enter name for zipfile", Path.GetFileNameWithoutExtension(fileNames.First()))
-                        If userInput.Item1 <> Enums.DialogResult.OK Then
+                        If userInput.Item1 <> Common.Enums.DialogResult.OK Then
                             Return Enumerable.Empty(Of IEntity)()
                         End If
                         Dim zipFileName As String = userInput.Item2
@@ -220,7 +220,7 @@ Partial Public Class VaultService
                         End If
                         ' The clipboard gets the zip's final location, either the temp folder or
                         ' the target folder.
-                        FileService.AddToClipboard(zipFileName.ToSingleArray(), Enums.AddToClipboard.Copy)
+                        FileService.AddToClipboard(zipFileName.ToSingleArray(), Common.Enums.AddToClipboard.Copy)
                         FileService.DeleteDir(downloadFolder)
                         FileService.DeleteDir(zipSourceFolder)
                     Else
@@ -235,7 +235,7 @@ Partial Public Class VaultService
                             Next
                             fileNames = targetFileNames
                         End If
-                        FileService.AddToClipboard(fileNames.ToArray(), Enums.AddToClipboard.Copy)
+                        FileService.AddToClipboard(fileNames.ToArray(), Common.Enums.AddToClipboard.Copy)
                     End If
                 End If
             End If

@@ -127,7 +127,7 @@ Partial Public Class VaultService
                         ' The property is matched by display name and the first match wins. A
                         ' missing property or null value leaves that key as an empty string, which
                         ' sorts ahead of non-empty keys in ascending order.
-                        Dim parentProeprty = AttachmentsAndParent.AllParentsProperties.FirstOrDefault(Function(Prop) Prop.Def.DispName = attachmentCollector.MergePdfSorters(i).Value)
+                        Dim parentProeprty = AttachmentsAndParent.AllParentsProperties.FirstOrDefault(Function(Prop) Prop.Def.DispName = attachmentCollector.MergePdfSorters(i).PropertyDefinition.DispName)
                         If parentProeprty IsNot Nothing AndAlso parentProeprty.Val IsNot Nothing Then
                             Select Case i
                                 Case 0
@@ -203,7 +203,7 @@ Partial Public Class VaultService
         ' A Nothing or empty input returns an empty sequence without a service call. Null
         ' associations returned by the service are filtered out.
         If parentFiles IsNot Nothing AndAlso parentFiles.Any Then
-            Return GetFileAssociationLites(parentFiles, , includeHidden, False, False, True, True, False, True).Where(Function(x) x IsNot Nothing).ToArray
+            Return GetFileAssociationLites(parentFiles, Nothing, includeHidden, False, False, True, True, False, True).Where(Function(x) x IsNot Nothing).ToArray
         Else
             Return Enumerable.Empty(Of FileAssocLite)
         End If
@@ -269,7 +269,7 @@ Partial Public Class VaultService
     ''' an enumerable of <see cref="IEntity"/>. It processes the change order groups and checks
     ''' for attachment IDs before retrieving the corresponding file iterations.
     ''' </remarks>
-    Public Function GetChangeOrderAttachments(changeOrder As ChangeOrder) As IEnumerable(Of IEntity)
+    Public Function GetChangeOrderAttachments(changeOrder As Autodesk.DataManagement.Client.Framework.Vault.Currency.Entities.ChangeOrder) As IEnumerable(Of IEntity)
         ' The change order's EntityIterationId is passed as the change order id.
         Dim changeOrderGroup As ChangeOrderGrp = Connection.WebServiceManager.ChangeOrderService.GetChangeOrderGroupByChangeOrderId(changeOrder.EntityIterationId)
         If changeOrderGroup.AttmtIdArray IsNot Nothing AndAlso changeOrderGroup.AttmtIdArray.Any Then
@@ -310,11 +310,11 @@ Partial Public Class VaultService
             For Each fileAssocLite As FileAssocLite In fileAssocLiteArray
 
                 'Get the actual atachment
-                Dim attachmentFileIteration As FileIteration = attachmentFileIterations.First(Function(f) f.EntityIterationId = fileAssocLite.CldFile Or f.EntityIterationId = fileAssocLite.CldFileIter)
+                Dim attachmentFileIteration As FileIteration = attachmentFileIterations.First(Function(f) f.EntityIterationId = fileAssocLite.CldFileId)
 
                 ' Every association was fetched for selectedEntities, so its ParFile is expected
                 ' among them; First throws otherwise.
-                Dim parent As IEntity = selectedEntities.First(Function(f) f.EntityIterationId = fileAssocLite.ParFile)
+                Dim parent As IEntity = selectedEntities.First(Function(f) f.EntityIterationId = fileAssocLite.ParFileId)
                 ' AndAlso binds tighter than OrElse, so a design-visualization file whose
                 ' extension contains DWF (.dwf or .dwfx) always passes. Any other attachment must
                 ' match the parent's revision.
@@ -325,7 +325,7 @@ Partial Public Class VaultService
                 End If
 
                 'Add it to the list
-                Dim attachmentRelation = parentFileRelationship.FirstOrDefault(Function(f) f.Parent.EntityIterationId = fileAssocLite.ParFile)
+                Dim attachmentRelation = parentFileRelationship.FirstOrDefault(Function(f) f.Parent.EntityIterationId = fileAssocLite.ParFileId)
                 ' A parent entry is created on its first surviving attachment, so parents whose
                 ' attachments were all filtered out do not appear in the result.
                 If attachmentRelation Is Nothing Then

@@ -13,7 +13,6 @@ Imports Autodesk.DataManagement.Client.Framework.Vault.Currency.Connections
 
 Namespace Services
 Partial Public Class VaultService
-    Private _folderById As Dictionary(Of Long, Entities.Folder) = New Dictionary(Of Long, Entities.Folder)()
 
     ''' <summary>
     ''' Promotes the item's revision, commits the items the promotion left open for edit, and
@@ -344,7 +343,7 @@ Partial Public Class VaultService
     ''' Builds credentials from an existing session id and the given servers instead of logging in.
     ''' </summary>
     Public Sub New(dataServer As String, fileServer As String, vaultName As String, userId As Long, sessionId As String)
-        Dim ser As New ServerIdentities()
+        Dim ser As New Autodesk.Connectivity.WebServicesTools.ServerIdentities()
         ser.DataServer = dataServer
         ser.FileServer = fileServer
         Dim credentials As New Autodesk.Connectivity.WebServicesTools.SessionCredentials(ser, vaultName, sessionId)

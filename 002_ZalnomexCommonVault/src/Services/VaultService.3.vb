@@ -55,7 +55,7 @@ Partial Public Class VaultService
                                ' Every entity in the group receives the property ids and values of
                                ' the first entity only, so entities grouped together are expected
                                ' to carry the same changes.
-                               For Each pv In entVals.Values.First
+                               For Each pv As KeyValuePair(Of PropDef, Object) In entVals.Values.First
                                    propDefIds.Add(pv.Key.Id)
                                    values.Add(pv.Value)
                                Next

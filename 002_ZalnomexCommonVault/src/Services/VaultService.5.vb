@@ -135,7 +135,7 @@ Namespace Services
          Dim allProperties As IEnumerable(Of PropInst) = Connection.WebServiceManager.PropertyService.GetPropertiesByEntityIds(ents.First.EntityClass.ServerId, ents.ToIds)
          Dim returnFiles As New List(Of IEntity)
 
-         Dim groupByIdeal = (From e In ents Select New EntityPropertyInformation With {.Entity = e}).ToList
+         Dim groupByIdeal = (From e In ents Select New EntityPropertyInformation(e, allProperties, definitions, definitions)).ToList
 
          Dim groupsForLater As New List(Of (IEnumerable(Of IEntity), IEnumerable(Of PropDef), IEnumerable(Of PropDef)))
 
@@ -148,12 +148,12 @@ Namespace Services
                ' of order.
                If addOrRemove = Enums.AddOrRemove.Remove Then
                   sameFiles = groupByIdeal.Where(Function(x) _
-                                                        (From t In entityInformation.PropertyInstances Order By t.DefId Select t.DefId).SequenceEqual(From q In x.PropertyInstances Order By q.DefId Select q.DefId) _
+                                                        (From t In entityInformation.PropertyInstances Order By t.PropDefId Select t.PropDefId).SequenceEqual(From q In x.PropertyInstances Order By q.PropDefId Select q.PropDefId) _
                                                         AndAlso (From t In entityInformation.PropertyDefintionsToRemove Order By t.Id Select t.Id).SequenceEqual(From q In x.PropertyDefintionsToRemove Order By q.Id Select q.Id)
                                                         ).ToList
                Else
                   sameFiles = groupByIdeal.Where(Function(x) _
-                                                         (From t In entityInformation.PropertyInstances Order By t.DefId Select t.DefId).SequenceEqual(From q In x.PropertyInstances Order By q.DefId Select q.DefId) _
+                                                         (From t In entityInformation.PropertyInstances Order By t.PropDefId Select t.PropDefId).SequenceEqual(From q In x.PropertyInstances Order By q.PropDefId Select q.PropDefId) _
                                                          AndAlso (From t In entityInformation.PropertyDefintionsToAdd Order By t.Id Select t.Id).SequenceEqual(From q In x.PropertyDefintionsToAdd Order By q.Id Select q.Id)
                                                          ).ToList
                End If

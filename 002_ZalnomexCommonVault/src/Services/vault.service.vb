@@ -29,13 +29,13 @@ Namespace Services
             Return results.ToArray
         End Function
 
-        Public Function GetCategoryIcon(category As EntityCategory, entityClassId As String) As Image
+        Public Function GetCategoryIcon(category As EntityCategory, entityClassId As String) As Drawing.Image
             ' If no category matches, FirstOrDefault gives Nothing. The overload below then throws
             ' on category.Id inside its Try and returns the fallback icon.
             Return GetCategoryIcon(Categories(entityClassId).FirstOrDefault(Function(c) c.Id = category.Id))
         End Function
 
-        Public Function GetCategoryIcon(category As Cat) As Image
+        Public Function GetCategoryIcon(category As Cat) As Drawing.Image
             Try
                 Dim foundCategory = Connection.CategoryManager.FindCategory(category.Id)
                 Return Connection.CategoryManager.GetCategoryGlyph(foundCategory).GetImage()
@@ -46,7 +46,7 @@ Namespace Services
             End Try
         End Function
 
-        Public Function GetEntityStateIcon(ent As IEntity, Optional iconSize As ShellIconSize = ShellIconSize.Small) As Image
+        Public Function GetEntityStateIcon(ent As IEntity, Optional iconSize As Autodesk.DataManagement.Client.Framework.Currency.ShellIconSize = Autodesk.DataManagement.Client.Framework.Currency.ShellIconSize.Small) As Drawing.Image
             Dim propertySettings As New PropertyValueSettings()
             propertySettings.SetPropertyIconSize("File!VaultStatus", iconSize)
             Dim retImg As EntityStatusImageInfo = Connection.PropertyManager.GetPropertyValues(
@@ -59,7 +59,7 @@ Namespace Services
             Return retImg?.GetImage
         End Function
 
-        Public Function GetEntityStateInfo(ents As IEnumerable(Of IEntity), Optional iconSize As ShellIconSize = ShellIconSize.Small) As Dictionary(Of IEntity, PropertyValue)
+        Public Function GetEntityStateInfo(ents As IEnumerable(Of IEntity), Optional iconSize As Autodesk.DataManagement.Client.Framework.Currency.ShellIconSize = Autodesk.DataManagement.Client.Framework.Currency.ShellIconSize.Small) As Dictionary(Of IEntity, PropertyValue)
             Dim propertySettings As New PropertyValueSettings()
             propertySettings.SetPropertyIconSize("File!VaultStatus", iconSize)
             Dim result = Connection.PropertyManager.GetPropertyValues(
@@ -70,7 +70,7 @@ Namespace Services
             Return result
         End Function
 
-        Public Function GetEntityStateIcons(ents As IEnumerable(Of IEntity), Optional iconSize As ShellIconSize = ShellIconSize.Small) As Dictionary(Of IEntity, Image)
+        Public Function GetEntityStateIcons(ents As IEnumerable(Of IEntity), Optional iconSize As Autodesk.DataManagement.Client.Framework.Currency.ShellIconSize = Autodesk.DataManagement.Client.Framework.Currency.ShellIconSize.Small) As Dictionary(Of IEntity, Drawing.Image)
             Dim propInfoDict = GetEntityStateInfo(ents, iconSize)
             Dim result = propInfoDict _
                 .Where(Function(x) x.Value IsNot Nothing) _
@@ -78,7 +78,7 @@ Namespace Services
             Return result
         End Function
 
-        Public Function GetEntityIcon(ent As IEntity, Optional iconSize As ShellIconSize = ShellIconSize.Small) As Image
+        Public Function GetEntityIcon(ent As IEntity, Optional iconSize As Autodesk.DataManagement.Client.Framework.Currency.ShellIconSize = Autodesk.DataManagement.Client.Framework.Currency.ShellIconSize.Small) As Drawing.Image
             Dim propertySettings As New PropertyValueSettings()
             propertySettings.SetPropertyIconSize("EntityIcon", iconSize)
             Dim retImg As ImageInfo = Connection.PropertyManager.GetPropertyValues(
@@ -90,7 +90,7 @@ Namespace Services
             Return retImg.GetImage
         End Function
 
-        Public Function GetEntityIcons(ents As IEnumerable(Of IEntity), Optional iconSize As ShellIconSize = ShellIconSize.Small) As Dictionary(Of IEntity, Image)
+        Public Function GetEntityIcons(ents As IEnumerable(Of IEntity), Optional iconSize As Autodesk.DataManagement.Client.Framework.Currency.ShellIconSize = Autodesk.DataManagement.Client.Framework.Currency.ShellIconSize.Small) As Dictionary(Of IEntity, Drawing.Image)
             Dim propertySettings As New PropertyValueSettings()
             propertySettings.SetPropertyIconSize("EntityIcon", iconSize)
             Dim propDict = Connection.PropertyManager.GetPropertyValues(
@@ -107,7 +107,7 @@ Namespace Services
         ''' <summary>
         ''' Get the thumbnail for the specified file
         ''' </summary>
-        Public Function GetThumbnail(ent As IEntity, Optional width As Long = 200, Optional height As Long = 200) As Image
+        Public Function GetThumbnail(ent As IEntity, Optional width As Long = 200, Optional height As Long = 200) As Drawing.Image
             Dim entinfo = Nothing
             ' https://api-connectivity.readthedocs.io/en/latest/vault_api/Thumbnails.html?highlight=thumbnail%20property
             Select Case ent.EntityClass.ServerId
@@ -123,7 +123,7 @@ Namespace Services
                 Return ImageService.ThumbnailToImage(entinfo, CInt(width), CInt(height))
             Else
                 ' Used for other entity classes and for files or items without a stored thumbnail.
-                Return GetEntityIcon(ent, ShellIconSize.Thumbnail)
+                Return GetEntityIcon(ent, Autodesk.DataManagement.Client.Framework.Currency.ShellIconSize.Thumbnail)
             End If
         End Function
 

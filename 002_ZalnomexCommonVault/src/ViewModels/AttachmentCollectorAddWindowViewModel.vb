@@ -34,7 +34,7 @@ Public Class AttachmentCollectorAddWindowViewModel
 
                 _attachmentCollectors = New ObservableCollection(Of AttachmentCollectorBase)
 
-                ConfigurationService.GetNewAttachmentCollectorsList().ForEach(Sub(x) _attachmentCollectors.Add(x))
+                Services.ConfigurationService.GetNewAttachmentCollectorsList().ForEach(Sub(x) _attachmentCollectors.Add(x))
 
             End If
 

@@ -39,22 +39,22 @@ Namespace ViewModels
 
 		Public Event PropertyChanged As PropertyChangedEventHandler Implements INotifyPropertyChanged.PropertyChanged
 
-		<AlsoNotify(NameOf(RemoveParentExtensionCommand))>
-		Public Property SelectedParentExtension As Extension
+		<AlsoNotifyFor(NameOf(RemoveParentExtensionCommand))>
+		Public Property SelectedParentExtension As Models.Extension
 
 		''' <summary>
 		''' PropertyChanged.Fody raises change notifications for every name listed here when this
 		''' property changes, so bindings on the commands and browsers re-read them.
 		''' </summary>
-		<AlsoNotify(NameOf(Configuration))>
-		<AlsoNotify(NameOf(VaultBrowserAttachmentsNotInTargetFolder))>
-		<AlsoNotify(NameOf(StartValidationCommand))>
-		<AlsoNotify(NameOf(ClearLogCommand))>
-		<AlsoNotify(NameOf(AddParentExtensionCommand))>
-		<AlsoNotify(NameOf(RemoveParentExtensionCommand))>
-		<AlsoNotify(NameOf(SelectScanFolderCommand))>
-		<AlsoNotify(NameOf(BrowseScanFolderCommand))>
-		<AlsoNotify(NameOf(BrowseAttachmentTargetFolderCommand))>
+		<AlsoNotifyFor(NameOf(Configuration),
+			NameOf(VaultBrowserAttachmentsNotInTargetFolder),
+			NameOf(StartValidationCommand),
+			NameOf(ClearLogCommand),
+			NameOf(AddParentExtensionCommand),
+			NameOf(RemoveParentExtensionCommand),
+			NameOf(SelectScanFolderCommand),
+			NameOf(BrowseScanFolderCommand),
+			NameOf(BrowseAttachmentTargetFolderCommand))>
 		Private Property _configuration As AttachmentValidatorFile
 
 		''' <summary>
@@ -96,38 +96,38 @@ Namespace ViewModels
 
 		Public Property MainControl As AttachmentValidateFileConfigurationControl
 
-		<AlsoNotify(NameOf(VaultBrowserAttachmentsNotInParentFolder))>
-		<AlsoNotify(NameOf(StartValidationCommand))>
-		<AlsoNotify(NameOf(ClearLogCommand))>
-		<AlsoNotify(NameOf(VaultBrowserAttachmentsNotInTargetFolder))>
-		<AlsoNotify(NameOf(SelectScanFolderCommand))>
-		<AlsoNotify(NameOf(BrowseScanFolderCommand))>
-		<AlsoNotify(NameOf(BrowseAttachmentTargetFolderCommand))>
+		<AlsoNotifyFor(NameOf(VaultBrowserAttachmentsNotInParentFolder),
+			NameOf(StartValidationCommand),
+			NameOf(ClearLogCommand),
+			NameOf(VaultBrowserAttachmentsNotInTargetFolder),
+			NameOf(SelectScanFolderCommand),
+			NameOf(BrowseScanFolderCommand),
+			NameOf(BrowseAttachmentTargetFolderCommand))>
 		Public Property VaultService As VaultService = VaultService.Instance
 
-		<AlsoNotify(NameOf(StartValidationCommand))>
+		<AlsoNotifyFor(NameOf(StartValidationCommand))>
 		Public Property CancelValidation As Boolean
 
-		<AlsoNotify(NameOf(VaultBrowserAttachmentsNotInParentFolder))>
-		<AlsoNotify(NameOf(StartValidationCommand))>
-		<AlsoNotify(NameOf(ClearLogCommand))>
-		<AlsoNotify(NameOf(VaultBrowserAttachmentsNotInTargetFolder))>
-		<AlsoNotify(NameOf(ExportLogCommand))>
+		<AlsoNotifyFor(NameOf(VaultBrowserAttachmentsNotInParentFolder),
+			NameOf(StartValidationCommand),
+			NameOf(ClearLogCommand),
+			NameOf(VaultBrowserAttachmentsNotInTargetFolder),
+			NameOf(ExportLogCommand))>
 		Public Property LogItems As New ObservableCollection(Of AttachmentValidatorFileLogItem)
 
-		<AlsoNotify(NameOf(VaultBrowserAttachmentsNotInParentFolder))>
-		<AlsoNotify(NameOf(StartValidationCommand))>
-		<AlsoNotify(NameOf(ClearLogCommand))>
+		<AlsoNotifyFor(NameOf(VaultBrowserAttachmentsNotInParentFolder),
+			NameOf(StartValidationCommand),
+			NameOf(ClearLogCommand))>
 		Public Property VaultBrowserAttachmentsNotInParentFolderWindowsFormsHost As New WindowsFormsHost With {.HorizontalAlignment = HorizontalAlignment.Stretch, .VerticalAlignment = VerticalAlignment.Stretch}
 
-		<AlsoNotify(NameOf(VaultBrowserAttachmentsNotInTargetFolder))>
-		<AlsoNotify(NameOf(StartValidationCommand))>
-		<AlsoNotify(NameOf(ClearLogCommand))>
+		<AlsoNotifyFor(NameOf(VaultBrowserAttachmentsNotInTargetFolder),
+			NameOf(StartValidationCommand),
+			NameOf(ClearLogCommand))>
 		Public Property VaultBrowserAttachmentsNotInTargetFolderWindowsFormsHost As New WindowsFormsHost With {.HorizontalAlignment = HorizontalAlignment.Stretch, .VerticalAlignment = VerticalAlignment.Stretch}
 
-		<AlsoNotify(NameOf(VaultBrowserAttachmentsNotInParentFolder))>
-		<AlsoNotify(NameOf(StartValidationCommand))>
-		<AlsoNotify(NameOf(ClearLogCommand))>
+		<AlsoNotifyFor(NameOf(VaultBrowserAttachmentsNotInParentFolder),
+			NameOf(StartValidationCommand),
+			NameOf(ClearLogCommand))>
 		Private Property _vaultBrowserAttachmentsNotInParentFolder As VaultBrowserControl
 
 		''' <summary>
@@ -211,9 +211,9 @@ Namespace ViewModels
 			End Set
 		End Property
 
-		<AlsoNotify(NameOf(VaultBrowserAttachmentsNotInTargetFolder))>
-		<AlsoNotify(NameOf(StartValidationCommand))>
-		<AlsoNotify(NameOf(ClearLogCommand))>
+		<AlsoNotifyFor(NameOf(VaultBrowserAttachmentsNotInTargetFolder),
+			NameOf(StartValidationCommand),
+			NameOf(ClearLogCommand))>
 		Private Property _vaultBrowserAttachmentsNotInTargetFolder As VaultBrowserControl
 
 		Public Property VaultBrowserAttachmentsNotInTargetFolder As VaultBrowserControl
@@ -347,7 +347,7 @@ Namespace ViewModels
 			If dlg.result = DialogResult.OK Then
 				' New extensions are added checked so the next scan uses them. Matching is a
 				' case-insensitive suffix test on the file name, so the value is stored as typed.
-				Configuration.ParentExtensions.Add(New Extension(dlg.input) With {.IsChecked = True})
+				Configuration.ParentExtensions.Add(New Models.Extension(dlg.input) With {.IsChecked = True})
 			End If
 		End Sub
 
@@ -419,7 +419,7 @@ Namespace ViewModels
 				Try
 					processedFolders += 1
 					ProcessService.DoEvents
-					Dim filesInFolder As New List(Of File)
+					Dim filesInFolder As New List(Of Autodesk.Connectivity.WebServices.File)
 					' False excludes hidden files, so hidden files are never scanned as parents.
 					Dim newFiles = VaultService.Connection.WebServiceManager.DocumentService.GetLatestFilesByFolderId(rootFolder.Id, False)
 					If newFiles IsNot Nothing AndAlso newFiles.Any Then

@@ -181,7 +181,7 @@ Namespace ViewModels
                 For Each cat In categories
                     ' New categories are appended at the end, so the name order from
                     ' LoadCategories holds only for the first load.
-                    If Not allCategories.Any(Function(x) x.Category.ID = cat.Id) Then
+                    If Not allCategories.Any(Function(x) x.VaultCategory.ID = cat.Id) Then
                         allCategories.Add(New Category(cat, entityClassId))
                     End If
                 Next
@@ -201,7 +201,7 @@ Namespace ViewModels
                 Case Else
                     ' First throws InvalidOperationException when no category reports IsDefault,
                     ' including when the list is empty.
-                    Me.SelectedCategory = Me.Categories.First(Function(x) x.Category.IsDefault())
+                    Me.SelectedCategory = Me.Categories.First(Function(x) x.VaultCategory.IsDefault())
             End Select
         End Sub
 

@@ -18,11 +18,11 @@ Namespace ViewModels
 		''' <summary>
 		''' Entries built so far, by the key the subclass chooses (an entity id or a search name).
 		''' </summary>
-		Public Property PreviousEntities As New Dictionary(Of Object, EntityBase())
+		Public Property PreviousEntities As New Dictionary(Of Object, Entity())
 
-		Public Property Entities As New ObservableCollection(Of EntityBase)
+		Public Property Entities As New ObservableCollection(Of Entity)
 
-		Public Property SelectedEntity As EntityBase
+		Public Property SelectedEntity As Entity
 
 		''' <summary>
 		''' The iteration id of the selected entity (0 when none); setting it selects the listed

@@ -116,7 +116,7 @@ Namespace ViewModels
         Sub CopyName()
             If SelectedEntity IsNot Nothing Then
                 ' Clipboard access must run on an STA thread, such as the WPF UI thread.
-                System.Windows.Clipboard.SetText(SelectedEntity.Details.EntityName)
+                System.Windows.Clipboard.SetText(SelectedEntity.Entity.EntityName)
             End If
         End Sub
 

@@ -34,7 +34,7 @@ Namespace ViewModels
                     ' rebuilt.
                     If Not PreviousEntities.ContainsKey(newEntsIcon.Key.EntityMasterId) Then
                         PreviousEntities.Add(newEntsIcon.Key.EntityMasterId,
-                                             New RCVM.EntityBase() {New RCVM.EntityBase(newEntsIcon.Key, newEntsIcon.Value, Nothing)})
+                                             New RCVM.Entity() {New RCVM.Entity(newEntsIcon.Key, newEntsIcon.Value, Nothing)})
                     End If
                     ' Each file returned with an icon is added, whether its entry is new or
                     ' reused.

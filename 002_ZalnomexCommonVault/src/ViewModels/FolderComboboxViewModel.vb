@@ -22,7 +22,7 @@ Namespace ViewModels
                 If newEnts.Any Then
                     Dim newEntsIcons = VaultService.GetEntityIcons(newEnts, ADSKD.Currency.ShellIconSize.Small)
                     For Each newEntsIcon In newEntsIcons
-                        PreviousEntities.Add(newEntsIcon.Key.EntityIterationId, New RCVM.EntityBase() {New RCVM.EntityBase(newEntsIcon.Key, newEntsIcon.Value)})
+                        PreviousEntities.Add(newEntsIcon.Key.EntityIterationId, New RCVM.Entity() {New RCVM.Entity(newEntsIcon.Key, newEntsIcon.Value)})
                     Next
                 End If
 
@@ -44,7 +44,7 @@ Namespace ViewModels
         ''' <summary>
         ''' Each Entity must be a Folder; DirectCast throws otherwise.
         ''' </summary>
-        Public Overloads Sub AddFolders(ents As IEnumerable(Of RCVM.EntityBase))
+        Public Overloads Sub AddFolders(ents As IEnumerable(Of RCVM.Entity))
             AddFolders(ents.Select(Function(x) DirectCast(x.Entity, ADSK.Currency.Entities.Folder)).ToArray)
         End Sub
 

@@ -12,18 +12,18 @@ Namespace ViewModels
         ''' <summary>
         ''' Adds the entries as given, with no caching or icon lookup.
         ''' </summary>
-        Public Overloads Sub AddItems(items As IEnumerable(Of RCVM.EntityBase))
+        Public Overloads Sub AddItems(items As IEnumerable(Of RCVM.Entity))
             For Each item In items
                 Entities.Add(item)
             Next
         End Sub
 
         Public Overloads Sub AddItems(items As IEnumerable(Of ACW.Item))
-            AddItems(items.Select(Function(x) New RCVM.EntityBase(x)).ToArray)
+            AddItems(items.Select(Function(x) New RCVM.Entity(x.ToItemRevision)).ToArray)
         End Sub
 
         Public Overloads Sub AddItems(items As IEnumerable(Of ADSK.Currency.Entities.ItemRevision))
-            AddItems(items.Select(Function(x) New RCVM.EntityBase(x)).ToArray)
+            AddItems(items.Select(Function(x) New RCVM.Entity(x)).ToArray)
         End Sub
 
         Public Overloads Sub AddItems(searchCondition As RCVM.SearchConditionList)

@@ -88,7 +88,7 @@ Namespace ViewModels
                 If _selectedJobProcessor IsNot Nothing Then
                     ' The editor shows only the controls built for the current processor. Controls
                     ' from the previous selection were cleared just above.
-                    For Each control In ConfigurationService.ToCommonConfigurationControls(_selectedJobProcessor)
+                    For Each control In Services.ConfigurationService.ToCommonConfigurationControls(_selectedJobProcessor)
                         Controls.Add(control)
                     Next
                 End If
@@ -141,7 +141,7 @@ Namespace ViewModels
         Private Sub AddJobProcessor()
             ' Without a container there is no list to add to, so the command does nothing.
             If SelectedJobProcessorContainer IsNot Nothing Then
-                SelectedJobProcessorContainer.JobProcessors.Add(ConfigurationService.ToNewCommonConfiguration(SelectedJobProcessorContainer.Name))
+                SelectedJobProcessorContainer.JobProcessors.Add(Services.ConfigurationService.ToNewCommonConfiguration(SelectedJobProcessorContainer.Name))
                 ' The new entry is appended at the end, so Last picks it and its controls are
                 ' shown straight away.
                 SelectedJobProcessor = SelectedJobProcessorContainer.JobProcessors.Last

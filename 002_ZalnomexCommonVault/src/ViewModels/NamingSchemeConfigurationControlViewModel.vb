@@ -84,7 +84,7 @@ Public Class NamingSchemeConfigurationControlViewModel
             ' Process configuration controls.
             NamingSchemeItemControls.Clear()
             If _selectedNamingSchemeItem IsNot Nothing Then
-                For Each _configurationControl In ConfigurationService.ToCommonConfigurationControls(_selectedNamingSchemeItem)
+                For Each _configurationControl In Services.ConfigurationService.ToCommonConfigurationControls(_selectedNamingSchemeItem)
                     NamingSchemeItemControls.Add(_configurationControl)
                 Next
             End If

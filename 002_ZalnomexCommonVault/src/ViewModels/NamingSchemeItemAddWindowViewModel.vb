@@ -37,7 +37,7 @@ Namespace ViewModels
                 ' the first read, because changing them later does not refilter it.
                 If _namingSchemeItems Is Nothing Then
                     _namingSchemeItems = New ObjectModel.ObservableCollection(Of NamingSchemeItemBase)
-                    For Each item As NamingSchemeItemBase In ConfigurationService.GetNewNamingSchemeItemsList()
+                    For Each item As NamingSchemeItemBase In Services.ConfigurationService.GetNewNamingSchemeItemsList()
                         ' Model state name items are offered only when
                         ' EnableModelStateNamingSchemeItem is set. The next check does the same
                         ' for Vault parent item property items.

@@ -59,7 +59,7 @@ Public Class NewFolderControlViewModel
         If baseFolder.Id <> -1L Then
             Me.NewFolder = baseFolder.ToFolder
         Else
-            Me.NewFolder = service.Connection.FolderManager.CreateFolder(Me.ParentFolder, Me.NewFolderName.Trim, Me.NewFolderIsLibrary, MainControl.CategoryCombobox.ViewModel.SelectedCategory.dlv)
+            Me.NewFolder = service.Connection.FolderManager.CreateFolder(Me.ParentFolder, Me.NewFolderName.Trim, Me.NewFolderIsLibrary, MainControl.CategoryCombobox.ViewModel.SelectedCategory.VaultCategory)
         End If
     End Sub
 

@@ -237,7 +237,7 @@ Public Class NumberingSchemeComboboxViewModel
     Public Function GenerateNumber(entityClassId As String) As String
         If Not String.IsNullOrWhiteSpace(SelectedSchemeName) Then
             Dim props As New List(Of String)
-            For Each input In SchemeInputControls
+            For Each input As SchemeInputControl In SchemeInputControls
                 Select Case input.NumSchemeField.FieldTyp
                     Case FieldType.FreeText
                         Dim freeTextInput = CType(input.Control, TextBox)

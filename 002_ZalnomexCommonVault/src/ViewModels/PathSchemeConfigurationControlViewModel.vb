@@ -70,7 +70,7 @@ Namespace ViewModels
                 ' empty.
                 PathSchemeItemControls.Clear()
                 If _selectedPathSchemeItem IsNot Nothing Then
-                    For Each item In ConfigurationService.ToCommonConfigurationControls(_selectedPathSchemeItem)
+                    For Each item In Services.ConfigurationService.ToCommonConfigurationControls(_selectedPathSchemeItem)
                         PathSchemeItemControls.Add(item)
                     Next
                 End If

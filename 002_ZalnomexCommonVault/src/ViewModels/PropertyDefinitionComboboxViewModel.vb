@@ -24,7 +24,7 @@ Public Class PropertyDefinitionComboboxViewModel
 
     Public Sub LoadDefinitions(entityClassId As String)
         Me.EntityClassId = entityClassId
-        Dim definitions = VaultService.GetPropertyDefinitions(entityClassId)
+        Dim definitions = VaultService.PropertyDefinitions(entityClassId)
         ' Appends to the current list without clearing it, sorted by display name.
         definitions.OrderBy(Function(x) x.DispName).ToList.ForEach(Sub(x) Me.PropertyDefinitions.Add(x))
     End Sub

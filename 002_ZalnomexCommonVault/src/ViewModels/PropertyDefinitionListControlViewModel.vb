@@ -70,7 +70,7 @@ Namespace ViewModels
                     For Each propertyDefinition In Me._propertyDefinitions
                         ' A definition with no PropDef, or whose display name is no longer among
                         ' the vault definitions, ends up with Nothing.
-                        propertyDefinition.PropDef = Me.VaultService.AllPropertyDefinitions.FirstOrDefault(Function(x) x.DispName = propertyDefinition.PropDef?.DispName)
+                        propertyDefinition.PropertyDefinition = Me.VaultService.AllPropertyDefinitions.FirstOrDefault(Function(x) x.DispName = propertyDefinition.PropertyDefinition?.DispName)
                     Next
                 End If
 
@@ -186,7 +186,7 @@ Namespace ViewModels
             ' collection being enumerated.
             For Each item In PropertyDefinitionListControlViewModel.CopiedPropertyDefinitions.ToList
                 ' Appends new entries that share the copied PropDef; existing entries are kept.
-                Me.PropertyDefinitions.Add(New PropertyDefinition(item.PropDef))
+                Me.PropertyDefinitions.Add(New PropertyDefinition(item.PropertyDefinition))
             Next
 
         End Sub

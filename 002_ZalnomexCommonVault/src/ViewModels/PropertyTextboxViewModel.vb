@@ -1,6 +1,5 @@
 Imports INS = System.ComponentModel.INotifyPropertyChanged
 Imports PCF = System.ComponentModel.PropertyChangedEventArgs
-Imports PCH = System.ComponentModel.PropertyChangedEventHandler
 Imports Zalnomex.Common.Vault.Views.Controls
 Imports Zalnomex.Common.Services.StringService
 Imports Autodesk.Connectivity.WebServices

@@ -71,7 +71,7 @@ Namespace ViewModels
                 ' is empty.
                 If _quickProcesses Is Nothing Then
                     _quickProcesses = New ObservableCollection(Of QuickProcessBase)
-                    ConfigurationService.GetNewQuickPocessesList.ForEach(Sub(x)
+                    Services.ConfigurationService.GetNewQuickPocessesList.ForEach(Sub(x)
                                                                              _quickProcesses.Add(x)
                                                                          End Sub)
                     SelectedQuickProcess = _quickProcesses.FirstOrDefault()

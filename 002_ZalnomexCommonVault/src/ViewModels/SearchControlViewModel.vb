@@ -336,7 +336,7 @@ Namespace ViewModels
         ''' dropped in memory; the file only changes on the next save or delete.
         ''' </summary>
         Public Sub LoadSavedConfiguration(config As SearchControlConfiguration)
-            If File.Exists(ConfigurationPath) Then
+            If IO.File.Exists(ConfigurationPath) Then
                 Dim parsedConfig As SearchControlConfiguration = DeserializeJsonStringFromDisc(Of SearchControlConfiguration)(ConfigurationPath)
                 parsedConfig.SavedAdvancedSearches.RemoveAll(Function(x) Not config.SupportedSearchEntities.Any(Function(x1) x.EntityClassId = x1.Id AndAlso x.InternalEntityClassId = x1.InternalId))
                 Me.Configuration = parsedConfig

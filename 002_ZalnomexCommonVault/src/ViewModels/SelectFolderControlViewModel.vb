@@ -70,12 +70,12 @@ Public Class SelectFolderControlViewModel
     ''' Keyed by Vault path. A cached EntityBase is added again to the start combobox of later
     ''' instances instead of being looked up again.
     ''' </summary>
-    Public Shared Property StartFolders As Dictionary(Of String, EntityBase) = New Dictionary(Of String, EntityBase)
+    Public Shared Property StartFolders As Dictionary(Of String, Models.Entity) = New Dictionary(Of String, Models.Entity)
 
     ''' <summary>
     ''' Keyed by the static path of the shortcut XML file.
     ''' </summary>
-    Public Shared Property VaultExplorerLinkedFolders As Dictionary(Of String, IEnumerable(Of EntityBase)) = New Dictionary(Of String, IEnumerable(Of EntityBase))
+    Public Shared Property VaultExplorerLinkedFolders As Dictionary(Of String, IEnumerable(Of Models.Entity)) = New Dictionary(Of String, IEnumerable(Of Models.Entity))
 
     Private _StartFoldersComboBox As FolderCombobox
 
@@ -403,7 +403,7 @@ Public Class SelectFolderControlViewModel
             Dim linkedFoldersDictionary As Dictionary(Of Folder, String) = VaultService.GetLinkedFoldersAndDisplayNames(shortCutsXmlPath)
             shortcutCombobox.ViewModel.AddFolders(linkedFoldersDictionary.Keys.ToArray)
 
-            For Each entity As EntityBase In shortcutCombobox.ViewModel.Entities
+            For Each entity As Models.Entity In shortcutCombobox.ViewModel.Entities
                 ' First throws if a listed entity has no matching key in the dictionary.
                 entity.EntityDisplayName = linkedFoldersDictionary.First(Function(x) x.Key.EntityIterationId = entity.Entity.EntityIterationId).Value
             Next
@@ -616,7 +616,7 @@ Public Class SelectFolderControlViewModel
             'If the last combobox does not hold the selected folder, it lists the subfolders of the
             ' selected folder, so the new folder is added there. Otherwise a new combobox is added.
             If Not VaultFolderComboboxes.Last.ViewModel.Entities.Any(Function(x) x.Entity.EntityIterationId = SelectedFolder.EntityIterationId) Then
-                VaultFolderComboboxes.Last.ViewModel.Entities.Add(New EntityBase(newFolder))
+                VaultFolderComboboxes.Last.ViewModel.Entities.Add(New Models.Entity(newFolder))
                 VaultFolderComboboxes.Last.ViewModel.SelectedEntityId = newFolder.EntityIterationId
             Else
                 Dim newCombobox = New FolderCombobox

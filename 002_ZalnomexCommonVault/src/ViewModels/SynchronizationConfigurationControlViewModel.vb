@@ -41,7 +41,7 @@ Public Class SynchronizationConfigurationControlViewModel
             ' leaves it empty.
             SynchronizationControls.Clear()
             If _selectedSynchronization IsNot Nothing Then
-                For Each contr In ConfigurationService.ToCommonConfigurationControls(_selectedSynchronization)
+                For Each contr In Services.ConfigurationService.ToCommonConfigurationControls(_selectedSynchronization)
                     SynchronizationControls.Add(contr)
                 Next
             End If
@@ -67,7 +67,7 @@ Public Class SynchronizationConfigurationControlViewModel
         wnd.ShowDialog()
 
         ' Any result other than OK adds nothing.
-        If wnd.ViewModel.DialogResult <> Enums.DialogResult.OK Then Return
+        If wnd.ViewModel.DialogResult <> Common.Enums.DialogResult.OK Then Return
 
         Dim newSynchronization As Models.SynchronizationBase = wnd.ViewModel.SelectedSynchronization
 

@@ -29,7 +29,7 @@ Namespace ViewModels
                 End Sub)
 
             ' Preselects the default unit. First throws if no unit's SysName matches the default.
-            SelectedUnit = Units.First(Function(x) x.v_UnitOfMeasure.SysName = service.DefaultUnitOfMeasure.SysName)
+            SelectedUnit = Units.First(Function(x) x.Unit.SysName = service.DefaultUnitOfMeasure.SysName)
 
             If ent IsNot Nothing Then
                 Dim propertyInstance = service.GetPropertyValue(ent, propertyName)

@@ -37,7 +37,7 @@ Namespace ViewModels
                 UserMembers.Clear()
                 If _selectedUserGroup Is Nothing Then Exit Property
 
-                For Each obj In ConfigurationService.ToCommonConfigurationControls(_selectedUserGroup)
+                For Each obj In Services.ConfigurationService.ToCommonConfigurationControls(_selectedUserGroup)
                     UserGroupControls.Add(obj)
                 Next
 
@@ -60,7 +60,7 @@ Namespace ViewModels
                 _selectedUser = Value
                 UserControls.Clear()
                 If _selectedUser Is Nothing Then Exit Property
-                For Each obj In ConfigurationService.ToCommonConfigurationControls(_selectedUser)
+                For Each obj In Services.ConfigurationService.ToCommonConfigurationControls(_selectedUser)
                     UserControls.Add(obj)
                 Next
             End Set
@@ -75,7 +75,7 @@ Namespace ViewModels
                 _selectedUserMember = Value
                 UserMemberControls.Clear()
                 If _selectedUserMember Is Nothing Then Exit Property
-                For Each obj In ConfigurationService.ToCommonConfigurationControls(_selectedUserMember)
+                For Each obj In Services.ConfigurationService.ToCommonConfigurationControls(_selectedUserMember)
                     UserMemberControls.Add(obj)
                 Next
             End Set

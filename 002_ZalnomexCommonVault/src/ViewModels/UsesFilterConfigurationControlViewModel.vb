@@ -51,11 +51,11 @@ Public Class UsesFilterConfigurationControlViewModel
 
 #Region "Commands"
 #Region "Add Tab"
-    Private _addTabCommand As Utils.RelayCommand
+    Private _addTabCommand As Common.Utils.RelayCommand
 
-    Public ReadOnly Property AddTabCommand As Utils.RelayCommand
+    Public ReadOnly Property AddTabCommand As Common.Utils.RelayCommand
         Get
-            Return If(_addTabCommand, Zalnomex.Common.Services.ProcessService.AssignCommand(_addTabCommand, New Utils.RelayCommand(Sub(param) AddTab())))
+            Return If(_addTabCommand, Zalnomex.Common.Services.ProcessService.AssignCommand(_addTabCommand, New Common.Utils.RelayCommand(Sub(param) AddTab())))
         End Get
     End Property
 
@@ -73,11 +73,11 @@ Public Class UsesFilterConfigurationControlViewModel
 #End Region 'Add Tab
 
 #Region "Remove Tab"
-    Private _removeTabCommand As Utils.RelayCommand
+    Private _removeTabCommand As Common.Utils.RelayCommand
 
-    Public ReadOnly Property RemoveTabCommand As Utils.RelayCommand
+    Public ReadOnly Property RemoveTabCommand As Common.Utils.RelayCommand
         Get
-            Return If(_removeTabCommand, Zalnomex.Common.Services.ProcessService.AssignCommand(_removeTabCommand, New Utils.RelayCommand(Sub(param) RemoveTab())))
+            Return If(_removeTabCommand, Zalnomex.Common.Services.ProcessService.AssignCommand(_removeTabCommand, New Common.Utils.RelayCommand(Sub(param) RemoveTab())))
         End Get
     End Property
 
@@ -94,11 +94,11 @@ Public Class UsesFilterConfigurationControlViewModel
 #End Region 'Remove Tab
 
 #Region "Move Tab Up"
-    Private _moveTabUpCommand As Utils.RelayCommand
+    Private _moveTabUpCommand As Common.Utils.RelayCommand
 
-    Public ReadOnly Property MoveTabUpCommand As Utils.RelayCommand
+    Public ReadOnly Property MoveTabUpCommand As Common.Utils.RelayCommand
         Get
-            Return If(_moveTabUpCommand, Zalnomex.Common.Services.ProcessService.AssignCommand(_moveTabUpCommand, New Utils.RelayCommand(Sub(param) MoveTabUp())))
+            Return If(_moveTabUpCommand, Zalnomex.Common.Services.ProcessService.AssignCommand(_moveTabUpCommand, New Common.Utils.RelayCommand(Sub(param) MoveTabUp())))
         End Get
     End Property
 
@@ -108,11 +108,11 @@ Public Class UsesFilterConfigurationControlViewModel
 #End Region 'Move Tab Up
 
 #Region "Move Tab Down"
-    Private _moveTabDownCommand As Utils.RelayCommand
+    Private _moveTabDownCommand As Common.Utils.RelayCommand
 
-    Public ReadOnly Property MoveTabDownCommand As Utils.RelayCommand
+    Public ReadOnly Property MoveTabDownCommand As Common.Utils.RelayCommand
         Get
-            Return If(_moveTabDownCommand, Zalnomex.Common.Services.ProcessService.AssignCommand(_moveTabDownCommand, New Utils.RelayCommand(Sub(param) MoveTabDown())))
+            Return If(_moveTabDownCommand, Zalnomex.Common.Services.ProcessService.AssignCommand(_moveTabDownCommand, New Common.Utils.RelayCommand(Sub(param) MoveTabDown())))
         End Get
     End Property
 

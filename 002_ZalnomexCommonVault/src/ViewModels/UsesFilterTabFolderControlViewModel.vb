@@ -144,7 +144,7 @@ Public Class UsesFilterTabFolderControlViewModel
             ' adds children before the loop, then two more levels in the loop.
             If SelectedTab.Configuration.NumberOfLevelsRecurse > 0 Then
 
-                Dim childFolders As Folder() = VaultService.Connection.WebServiceManager.DocumentService.GetFoldersByParentId(folderIds.First(), False)
+                Dim childFolders As Autodesk.Connectivity.WebServices.Folder() = VaultService.Connection.WebServiceManager.DocumentService.GetFoldersByParentId(folderIds.First(), False)
 
                 If Not childFolders.IsNullOrEmpty() Then
 

@@ -62,7 +62,7 @@ Public Class UsesFilterTabItemControlViewModel
 
     ' Reset
     Public Sub ResetEntities()
-        For Each tab In Tabs
+        For Each tab As UsesFilterTabItemViewModel In Tabs
             tab.VaultBrowser.ClearEntities()
         Next
         LoadEntities()

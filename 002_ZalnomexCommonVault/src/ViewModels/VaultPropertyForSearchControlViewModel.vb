@@ -1,7 +1,6 @@
 Imports System.ComponentModel
 Imports INS = System.ComponentModel.INotifyPropertyChanged
 Imports PCF = System.ComponentModel.PropertyChangedEventArgs
-Imports PCH = System.ComponentModel.PropertyChangedEventHandler
 Imports System.Collections.ObjectModel
 Imports VT = Zalnomex.Common.Vault
 

@@ -166,9 +166,9 @@ Public Class WatermarkConfigurationControlViewModel
     End Property
 
     Private Sub AddNewWatermark()
-        Dim watermarkerNameResult As (Enums.DialogResult, String) = DialogService.GetStringFromUser("Enter name", Nothing)
+        Dim watermarkerNameResult As (Common.Enums.DialogResult, String) = DialogService.GetStringFromUser("Enter name", Nothing)
         ' Any answer other than Yes aborts without adding a watermark.
-        If watermarkerNameResult.Item1 <> Enums.DialogResult.Yes Then Return
+        If watermarkerNameResult.Item1 <> Common.Enums.DialogResult.Yes Then Return
 
         Watermarkers.Add(New WatermarkerBase(watermarkerNameResult.Item2))
         ' Add appends at the end, so this selects the watermark just created.

@@ -6,6 +6,7 @@ Namespace Views.Windows
     ''' Asks the user for one line of text.
     ''' </summary>
     Partial Public Class GetStringFromUserWindow
+        Inherits Window
 
         Public Property ViewModel As GetStringFromUserWindowViewModel
 

@@ -70,7 +70,7 @@ Namespace Autodesk.DataManagement.Client.Framework.Vault.Currency.Entities
 		Friend ReadOnly Property SystemName As String
 		Friend ReadOnly Property Description As String
 		Friend ReadOnly Property EntityClassIds As String()
-		Friend ReadOnly Property IsDefault As Boolean
+		Public ReadOnly Property IsDefault As Boolean
 		Friend ReadOnly Property IsActive As Boolean
 	End Class
 

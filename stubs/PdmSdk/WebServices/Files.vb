@@ -106,6 +106,20 @@ Namespace Autodesk.Connectivity.WebServices
 		Public Property Locked As Boolean
 		Public Property Cat As CatInfo
 		Public Property LfCyc As EntLfCyc
+		''' <summary>The id of the folder's lifecycle definition; 0 for a folder without one.</summary>
+		<Newtonsoft.Json.JsonIgnore>
+		Public ReadOnly Property FldLfCycId As Long
+			Get
+				Return If(LfCyc?.LfCycDefId, 0L)
+			End Get
+		End Property
+		''' <summary>The id of the folder's lifecycle state; 0 for a folder without a lifecycle.</summary>
+		<Newtonsoft.Json.JsonIgnore>
+		Public ReadOnly Property LfCycStateId As Long
+			Get
+				Return If(LfCyc?.LfCycStateId, 0L)
+			End Get
+		End Property
 	End Class
 
 	Public Class FolderArray

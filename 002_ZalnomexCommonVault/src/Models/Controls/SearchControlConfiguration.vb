@@ -13,6 +13,6 @@ Namespace Models.Controls
         Public Property RecentBasicSearches As New List(Of String)
         Public Property SavedAdvancedSearches As New List(Of SearchConditionList)
         Public Property SupportedSearchEntities As New List(Of EntityType)
-        Public Property SearchConditionValidators As New List(Of SearchConditionValidator)
+        Public Property SearchConditionValidators As New List(Of Common.Utils.SearchConditionValidator)
     End Class
 End Namespace

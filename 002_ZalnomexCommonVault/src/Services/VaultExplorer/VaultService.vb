@@ -97,7 +97,7 @@ Namespace Services.VaultExplorer
         Public Function SetPropertyValue(ByRef ent As VE.IEntity, pName As String, val As Object) As IEnumerable(Of VE.IEntity)
             ' Display names are compared case-insensitively. First throws if no definition for
             ' this entity class has that name.
-            Dim pDef = Zalnomex.Common.Vault.Services.VaultService.Instance.PropertyDefinitionDictionary(ent.EntityClass.ServerId).First(Function(pd) pd.DispName.ToUpper = pName.ToUpper)
+            Dim pDef = Zalnomex.Common.Vault.Services.VaultService.Instance.PropertyDefinitions(ent.EntityClass.ServerId).First(Function(pd) pd.DispName.ToUpper = pName.ToUpper)
 
             Dim pDict = New Dictionary(Of AWS.PropDef, Object)
             pDict(pDef) = val

@@ -54,7 +54,7 @@ Namespace Views.Controls
                 Select Case e.PropertyName
                     Case "SelectedEntity"
                         If ViewModel.PropertiesVisible = True Then
-                            PropertyDataGrid.ViewModel.LoadProperties(vm.SelectedEntity.VaultEntity)
+                            PropertyDataGrid.ViewModel.LoadProperties(vm.SelectedEntity.Entity)
                         End If
                         If ViewModel.WhereUsedVisible = True Then
                             EntityTreeViewReverse.ViewModel.Entities.Clear()
@@ -65,14 +65,14 @@ Namespace Views.Controls
 
                             ' Only FILE and ITEM get a where-used tree. Any other class leaves it
                             ' empty after the clear above.
-                            If vm.SelectedEntity.VaultEntity.EntityClass.ServerId = "FILE" Then
-                                Dim fileEntity As New Models.File(vm.SelectedEntity.VaultEntity)
+                            If vm.SelectedEntity.Entity.EntityClass.ServerId = "FILE" Then
+                                Dim fileEntity As New Models.File(vm.SelectedEntity.Entity)
                                 fileEntity.Reverse = True
                                 fileEntity.IsExpanded = True
                                 EntityTreeViewReverse.ViewModel.Load(fileEntity)
 
-                            ElseIf vm.SelectedEntity.VaultEntity.EntityClass.ServerId = "ITEM" Then
-                                Dim itemEntity As New Models.Entity(vm.SelectedEntity.VaultEntity)
+                            ElseIf vm.SelectedEntity.Entity.EntityClass.ServerId = "ITEM" Then
+                                Dim itemEntity As New Models.Entity(vm.SelectedEntity.Entity)
                                 itemEntity.Reverse = True
                                 itemEntity.IsExpanded = True
                                 EntityTreeViewReverse.ViewModel.Load(itemEntity)
@@ -94,7 +94,7 @@ Namespace Views.Controls
                 Select Case e.PropertyName
                     Case "SelectedEntity"
                         If ViewModel.PropertiesVisible = True Then
-                            PropertyDataGrid.ViewModel.LoadProperties(vm.SelectedEntity.VaultEntity)
+                            PropertyDataGrid.ViewModel.LoadProperties(vm.SelectedEntity.Entity)
                         End If
                 End Select
             End If

@@ -16,7 +16,7 @@ Namespace Views.Controls
         ''' non-JobBase entries are dropped, and no selection gives an empty one.
         ''' </summary>
         Private Sub ListView_SelectionChanged(sender As Object, e As SelectionChangedEventArgs)
-            Dim selectedItems = CType(sender, Windows.Controls.ListView).SelectedItems
+            Dim selectedItems = CType(sender, System.Windows.Controls.ListView).SelectedItems
             ViewModel.SelectedJobs = selectedItems.OfType(Of JobBase)().ToArray()
 
         End Sub

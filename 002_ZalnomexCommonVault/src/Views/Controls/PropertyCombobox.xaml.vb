@@ -32,7 +32,7 @@ Namespace Views.Controls
 		''' <summary>
 		''' The arguments are kept first, so the view model and a later Reload find them.
 		''' </summary>
-		Public Sub Initialize(ent As IEntity, propertyName As String, Optional inputValidationRule As InputValidationRule = InputValidationRule.None, Optional propinst As PropInst = Nothing) Implements IVaultControlExtension2.Initialize
+		Public Sub Initialize(ent As IEntity, propertyName As String, Optional inputValidationRule As InputValidationRule = InputValidationRule.None, Optional propinst As PropInst = Nothing)
 			Entity = ent
 			Me.PropertyName = propertyName
 			DataType = inputValidationRule

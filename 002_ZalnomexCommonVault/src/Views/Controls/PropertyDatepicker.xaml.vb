@@ -27,7 +27,7 @@ Partial Public Class PropertyDatepicker : Implements IVaultControlExtension2
 
 
     'Optional param-inst is required when we'd like to connect this control with a mapping control (PropInst is null when we didn't want to apply mapping.)
-    Public Sub Initialize(ent As IEntity, propertyName As String, Optional propinst As PropInst = Nothing) Implements IVaultControlExtension.Initialize
+    Public Sub Initialize(ent As IEntity, propertyName As String, Optional propinst As PropInst = Nothing)
         ' Entity and PropertyName are set before the view model receives this control.
         Entity = ent
         Me.PropertyName = propertyName

@@ -42,7 +42,7 @@ Public Class PropertyImage
     ''' The arguments are stored here, then passed with this control to the view model. When left
     ''' out, validation defaults to EmptyAllowed and propinst to Nothing.
     ''' </summary>
-    Public Sub Initialize(ent As IEntity, propertyName As String, Optional inputValidationRule As InputValidationRule = InputValidationRule.EmptyAllowed, Optional propinst As PropInst = Nothing) Implements IVaultControlExtension2.Initialize
+    Public Sub Initialize(ent As IEntity, propertyName As String, Optional inputValidationRule As InputValidationRule = InputValidationRule.EmptyAllowed, Optional propinst As PropInst = Nothing)
         Me.PropertyName = propertyName
         Me.DataType = inputValidationRule
         Me.Entity = ent

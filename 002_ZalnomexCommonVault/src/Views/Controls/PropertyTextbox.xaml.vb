@@ -33,7 +33,7 @@ Partial Public Class PropertyTextbox : Implements IVaultControlExtension2
 
 
     'Optional param-inst is required when we'd like to connect this control with a mapping control (PropInst is null when we didn't want to apply mapping.)
-    Public Sub Initialize(ent As IEntity, propertyName As String, Optional ByVal inputValidationRule As InputValidationRule = InputValidationRule.None, Optional propinst As PropInst = Nothing) Implements IVaultControlExtension2.Initialize
+    Public Sub Initialize(ent As IEntity, propertyName As String, Optional ByVal inputValidationRule As InputValidationRule = InputValidationRule.None, Optional propinst As PropInst = Nothing)
         Entity = ent
         Me.PropertyName = propertyName
         Me.DataType = inputValidationRule

@@ -57,7 +57,7 @@ Partial Public Class UnitsCombobox
     ''' Both properties are set before the view model receives this control, so they already hold
     ''' the new entity and name during its initialization.
     ''' </summary>
-    Public Sub Initialize(ByVal ent As IEntity, propertyName As String) Implements IVaultControlExtension2.Initialize
+    Public Sub Initialize(ByVal ent As IEntity, propertyName As String)
         Entity = ent
         Me.PropertyName = propertyName
         ViewModel.Initialize(Me, ent, propertyName)

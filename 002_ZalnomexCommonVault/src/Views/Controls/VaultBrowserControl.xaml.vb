@@ -70,7 +70,7 @@ Public Class VaultBrowserControl
     ''' </summary>
     Public Sub New(config As VaultBrowserConfiguration)
         ' An empty array skips the AddContent call in the other constructor.
-        Me.New(New List(Of IEntity).ToArray(), config)
+        Me.New((New List(Of IEntity)).ToArray(), config)
     End Sub
 
     ''' <summary>
@@ -111,13 +111,13 @@ Public Class VaultBrowserControl
             End Sub
 
         Me.OptionsCustomizations.GetCustomTooltipHandler =
-            Function(ent As IEntity, propdef As PropertyDefinition, propertyValue As Object, tooltip As String) As String
+            Function(ent As IEntity, propdef As Autodesk.DataManagement.Client.Framework.Vault.Currency.Properties.PropertyDefinition, propertyValue As Object, tooltip As String) As String
                 Return SetEntityControlTooltip(ent, propdef, propertyValue, tooltip, config.CellOrRowToolTips)
             End Function
 
 
         Me.OptionsCustomizations.GetCellStyleHandler =
-            Sub(style As Style, ent As IEntity, propDef As PropertyDefinition, propertyValue As Object)
+            Sub(style As Style, ent As IEntity, propDef As Autodesk.DataManagement.Client.Framework.Vault.Currency.Properties.PropertyDefinition, propertyValue As Object)
                 SetEntityControlCellBackColor(ent, style, propDef, propertyValue, config.CellColors)
             End Sub
 
@@ -133,7 +133,7 @@ Public Class VaultBrowserControl
             End Sub
 
         If (config.DragSource) Then
-            Me.OptionsDragDrop.DragSource = Function(ent As IEntity, propDef As PropertyDefinition, entityName As Object) DragFiles(ent, propDef, entityName)
+            Me.OptionsDragDrop.DragSource = Function(ent As IEntity, propDef As Autodesk.DataManagement.Client.Framework.Vault.Currency.Properties.PropertyDefinition, entityName As Object) DragFiles(ent, propDef, entityName)
         End If
 
         Me.OptionsBehavior.EmptyGridMessage = config.EmptyGridMessage
@@ -284,7 +284,7 @@ Public Class VaultBrowserControl
         Next
     End Sub
 
-    Public Sub SetEntityControlCellBackColor(ent As IEntity, style As Style, propDef As PropertyDefinition, propertyValue As Object, cellColors As List(Of CellColor))
+    Public Sub SetEntityControlCellBackColor(ent As IEntity, style As Style, propDef As Autodesk.DataManagement.Client.Framework.Vault.Currency.Properties.PropertyDefinition, propertyValue As Object, cellColors As List(Of CellColor))
         ' The last matching entry wins. An entry with no PropertyValue colours the cell whatever
         ' its value.
         For Each cellColor In cellColors
@@ -300,7 +300,7 @@ Public Class VaultBrowserControl
     ''' <summary>
     ''' The first entry with the same EntityIterationId wins. Otherwise an empty string is returned.
     ''' </summary>
-    Public Function SetEntityControlRowTooltip(ent As IEntity, propDef As PropertyDefinition, propertyValue As Object, currentToolTip As String, toolTips As Dictionary(Of IEntity, String)) As String
+    Public Function SetEntityControlRowTooltip(ent As IEntity, propDef As Autodesk.DataManagement.Client.Framework.Vault.Currency.Properties.PropertyDefinition, propertyValue As Object, currentToolTip As String, toolTips As Dictionary(Of IEntity, String)) As String
         For Each keyValuePair As KeyValuePair(Of IEntity, String) In toolTips
             If keyValuePair.Key.EntityIterationId = ent.EntityIterationId Then
                 Return keyValuePair.Value
@@ -310,7 +310,7 @@ Public Class VaultBrowserControl
         Return String.Empty
     End Function
 
-    Public Function SetEntityControlTooltip(ent As IEntity, propDef As PropertyDefinition, propertyValue As Object, currentToolTip As String, cellToolTips As List(Of CellOrRowToolTip)) As String
+    Public Function SetEntityControlTooltip(ent As IEntity, propDef As Autodesk.DataManagement.Client.Framework.Vault.Currency.Properties.PropertyDefinition, propertyValue As Object, currentToolTip As String, cellToolTips As List(Of CellOrRowToolTip)) As String
         ' The first match wins. An entry without a PropertyDefinition applies to every cell of the
         ' row.
         For Each cellOrRowToolTip In cellToolTips
@@ -408,7 +408,7 @@ Public Class VaultBrowserControl
         End If
 
         If config.JobQueuerMenuContainers IsNot Nothing AndAlso config.JobQueuerMenuContainers.Any Then
-            For Each container In config.JobQueuerMenuContainers
+            For Each container As JobQueuerMenuContainer In config.JobQueuerMenuContainers
                 ' Every selected entity's class must appear as a checked class in the container.
                 ' An empty selection passes this test.
                 If container.IsActive AndAlso selectedEntities.All(Function(ent) container.EntityClasses.Any(Function(x) x.ClassIdChecked AndAlso x.ClassId = ent.EntityClass.ServerId)) Then
@@ -510,7 +510,7 @@ Public Class VaultBrowserControl
 
 
 #Region "Drag and Drop"
-    Private Function DragFiles(ent As IEntity, propDef As PropertyDefinition, entityName As String) As DragDropSourceArgs
+    Private Function DragFiles(ent As IEntity, propDef As Autodesk.DataManagement.Client.Framework.Vault.Currency.Properties.PropertyDefinition, entityName As String) As DragDropSourceArgs
         Dim dataObject As DataObject = Nothing
         ' Dragging starts if any selected entity's class Id is "FILE". Only the FileIteration
         ' entries are downloaded and listed.

@@ -65,7 +65,7 @@ Public Class VaultTreeControl
                 Me.OptionsCustomizations.CustomizeClipboardDataHandler = Function(obj, ents2)
                                                                              If Me.SelectedEntities.Any(Function(sc) sc.EntityClass.Id = "FILE") Then
 
-                                                                                 Dim data = New DataObject()
+                                                                                 Dim data = New System.Windows.Forms.DataObject()
                                                                                  Dim fileList = New Specialized.StringCollection()
 
                                                                                  ' Im Sinne der UPS vorher runterladen. Das Copy dauert sonst ewig.
