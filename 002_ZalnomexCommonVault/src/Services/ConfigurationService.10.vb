@@ -1,6 +1,7 @@
 Imports System.Collections.ObjectModel
 Imports Newtonsoft.Json
 Imports Newtonsoft.Json.Linq
+Imports Zalnomex.Common.Models
 Imports Zalnomex.Common.Vault.Models
 Imports Zalnomex.Common.Vault.Utils
 
@@ -10,10 +11,55 @@ Namespace Services
 #Region "Configuration from JSON"
 
 		''' <summary>
-		''' The configuration class of each Name a configuration is stored with. The job processors
-		''' and attachment collectors are found through ToNewCommonConfiguration.
+		''' The configuration class of each Name a configuration is stored with.
 		''' </summary>
 		Private Shared ReadOnly ConfigurationTypes As New Dictionary(Of String, Type) From {
+			{"PreProcessor - File", GetType(JobProcessorPreProcessorFile)},
+			{"PreProcessor - Item", GetType(JobProcessorPreProcessorItem)},
+			{"PreProcessor - Change Order", GetType(JobProcessorPreProcessorChangeOrder)},
+			{"PreProcessor - Custom Object", GetType(JobProcessorPreProcessorCustomObject)},
+			{"Inventor pdf", GetType(JobProcessorExportInventorPdf)},
+			{"Inventor pdf3d", GetType(JobProcessorExportInventorPdf3d)},
+			{"Inventor dwg", GetType(JobProcessorExportInventorDwg)},
+			{"Inventor dwg3d", GetType(JobProcessorExportInventorDwg3d)},
+			{"Inventor dxf", GetType(JobProcessorExportInventorDxf)},
+			{"Inventor dwf", GetType(JobProcessorExportInventorDwf)},
+			{"Inventor rfa", GetType(JobProcessorExportInventorRfa)},
+			{"Inventor ifc", GetType(JobProcessorExportInventorIfc)},
+			{"Inventor adsk", GetType(JobProcessorExportInventorAdsk)},
+			{"Inventor stp", GetType(JobProcessorExportInventorStp)},
+			{"Inventor sat", GetType(JobProcessorExportInventorSat)},
+			{"Inventor igs", GetType(JobProcessorExportInventorIgs)},
+			{"Inventor jt", GetType(JobProcessorExportInventorJt)},
+			{"Inventor x_t", GetType(JobProcessorExportInventorXt)},
+			{"Inventor x_b", GetType(JobProcessorExportInventorXb)},
+			{"Inventor stl", GetType(JobProcessorExportInventorStl)},
+			{"Inventor obj", GetType(JobProcessorExportInventorObj)},
+			{"Inventor sheet metal dxf", GetType(JobProcessorExportInventorSheetMetalDxf)},
+			{"Inventor image", GetType(JobProcessorExportInventorImage)},
+			{"Inventor print", GetType(JobProcessorInventorPrint)},
+			{"Item update", GetType(JobProcessorItemUpdate)},
+			{"Item update definition", GetType(JobProcessorItemUpdateDefinition)},
+			{"Inventor iLogic", GetType(JobProcessorInventoriLogic)},
+			{"Image", GetType(JobProcessorExportImage)},
+			{"Entity to disc - file", GetType(JobProcessorCopyFileToDisc)},
+			{"Watermark - pdf", GetType(JobProcessorWatermarkPdf)},
+			{"Autocad dwg", GetType(JobProcessorExportAutocadDwg)},
+			{"Autocad dxf", GetType(JobProcessorExportAutocadDxf)},
+			{"Autocad pdf", GetType(JobProcessorExportAutocadPdf)},
+			{"Autocad electrical project pdf", GetType(JobProcessorExportAutocadElectricalProjectPdf)},
+			{"Autocad dwf", GetType(JobProcessorExportAutocadDwf)},
+			{"Entity delete - attachment", GetType(JobProcessorDeleteAttachment)},
+			{"Detach attachments from item", GetType(JobProcessorDetachAttachmentFromItem)},
+			{"Detach attachments from file", GetType(JobProcessorDetachAttachmentFromFile)},
+			{"Synchronize attachment with item", GetType(JobProcessorSynchronizeAttachmentWithItem)},
+			{"Word pdf", GetType(JobProcessorExportWordPdf)},
+			{"Excel pdf", GetType(JobProcessorExportExcelPdf)},
+			{"Visio pdf", GetType(JobProcessorExportVisioPdf)},
+			{"Powerpoint pdf", GetType(JobProcessorExportPowerpointPdf)},
+			{"Queue jobgroup", GetType(JobProcessorQueueJobGroup)},
+			{"AttachmentCollectorBase", GetType(AttachmentCollectorBase)},
+			{"AttachmentCollectorPdf", GetType(AttachmentCollectorPdf)},
 			{"JobQueuerBase", GetType(JobQueuerBase)},
 			{"JobRouter", GetType(JobRouter)},
 			{"JobRouting", GetType(JobRouting)},
@@ -57,10 +103,14 @@ Namespace Services
 
 		''' <summary>
 		''' Turns a configuration read from JSON without its class (its ToString gives the JSON) into
-		''' the class its Name stands for. A Name no class stands for gives Nothing, unless a handler
-		''' of OnToCommonConfiguration supplies the configuration.
+		''' the class its Name stands for; a Name not listed is asked of ToNewCommonConfiguration and
+		''' its handlers. Nothing when no class stands for the Name, unless a handler of
+		''' OnToCommonConfiguration supplies the configuration. A configuration that already has its
+		''' class is returned as it is.
 		''' </summary>
 		Public Shared Function ToCommonConfiguration(configuration As Object) As Object
+			If TypeOf configuration Is ConfigurationBase Then Return configuration
+
 			Dim json = configuration.ToString()
 			Dim jsonData = JObject.Parse(json)
 			Dim name = jsonData.Value(Of String)("Name")

@@ -13,9 +13,12 @@ Namespace ViewModels
 
 		Public Property Configuration As JobProcessorExportInventorJt
 
-		Public ReadOnly Property OutputFileTypes As Array = [Enum].GetValues(GetType(JtExportOutput))
+		''' <summary>
+		''' Each value once: the enum also has other names for the same values.
+		''' </summary>
+		Public ReadOnly Property OutputFileTypes As Array = [Enum].GetValues(GetType(JtExportOutput)).Cast(Of JtExportOutput)().Distinct().ToArray()
 
-		Public ReadOnly Property XTBreps As Array = [Enum].GetValues(GetType(JtExportBredType))
+		Public ReadOnly Property XTBreps As Array = [Enum].GetValues(GetType(JtExportBredType)).Cast(Of JtExportBredType)().Distinct().ToArray()
 
 	End Class
 End Namespace
