@@ -215,8 +215,8 @@ Namespace Models
                             Case "ITEM"
                                 If Reverse Then
                                     ' The BOM is taken as of today's date with the Latest view.
-                                    ' Parents are omitted from the returned structure.
-                                    Dim bom = VaultService.Connection.WebServiceManager.ItemService.GetItemBOMByItemIdAndDate(Me.Entity.EntityIterationId, Date.Today, BOMTyp.Latest, BOMViewEditOptions.OmitParents)
+                                    ' Parents are kept in the returned structure: they are what this view lists.
+                                    Dim bom = VaultService.Connection.WebServiceManager.ItemService.GetItemBOMByItemIdAndDate(Me.Entity.EntityIterationId, Date.Today, BOMTyp.Latest, BOMViewEditOptions.None)
                                     If Not bom.ItemAssocArray Is Nothing AndAlso bom.ItemAssocArray.Any Then
                                         ' Keeps only links where this item is the child. The
                                         ' parent revisions of those links become the children
