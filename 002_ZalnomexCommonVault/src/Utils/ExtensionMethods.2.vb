@@ -9,6 +9,14 @@ Namespace Utils
 	Partial Public Module ExtensionMethods
 
 		''' <summary>
+		''' The explorer's selection type of a kind of selection.
+		''' </summary>
+		<Extension()>
+		Public Function ToSelectionTypeId(selectionType As Enums.SelectionType) As Autodesk.Connectivity.Explorer.Extensibility.SelectionTypeId
+			Return If(selectionType = Enums.SelectionType.File, "FILE", "ITEM").ToSelectionTypeId()
+		End Function
+
+		''' <summary>
 		''' The names of the categories of an entity class (FILE, FLDR, ITEM, CUSTENT).
 		''' </summary>
 		<Extension()>

@@ -89,7 +89,7 @@ Namespace Commands
                             ' SynchronizationId.
                             If syncStatus.LastSynchronizedId <> syncConfig.SynchronizationId OrElse syncConfig.SynchronizeAlways OrElse
                            (syncConfig.RunForAllWindowsUsers _
-                               AndAlso syncStatus.IsSynchronizedForWindowsUsers.Any(Function(user) user.WindowsIdentity = CurentUser AndAlso user.SynchronizationId = syncConfig.SynchronizationId) = False) Then
+                               AndAlso syncStatus.IsSynchronizedForWindowsUsers.Any(Function(user) user.Name = CurentUser AndAlso user.LastSynchronizedId = syncConfig.SynchronizationId) = False) Then
 
 
                                 ' The status is updated before the scripts and download run, but
@@ -99,7 +99,7 @@ Namespace Commands
                                 syncStatus.LastSynchronizedId = syncConfig.SynchronizationId
                                 ' Keeps at most one record per Windows user, holding the latest
                                 ' SynchronizationId.
-                                syncStatus.IsSynchronizedForWindowsUsers.RemoveAll(Function(x) x.WindowsIdentity = CurentUser)
+                                syncStatus.IsSynchronizedForWindowsUsers.RemoveAll(Function(x) x.Name = CurentUser)
                                 syncStatus.IsSynchronizedForWindowsUsers.Add(New SynchronizationUser(CurentUser, syncConfig.SynchronizationId))
                                 'Run PreScripts
 

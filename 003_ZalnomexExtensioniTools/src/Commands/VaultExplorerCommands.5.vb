@@ -59,7 +59,7 @@ Namespace Commands
 						_newFileDialog.QuickNewFileTemplateCombobox.FileCombobox.ViewModel.AddFiles(file.ToSingleArray())
 						' The template is picked by DefNumber from the single file loaded by
 						' master id. First throws if the latest version's DefNumber differs.
-						_newFileDialog.QuickNewFileTemplateCombobox.FileCombobox.ViewModel.SelectedEntity = _newFileDialog.QuickNewFileTemplateCombobox.FileCombobox.ViewModel.Entities.First(Function(x) x.DefNumber = _quickNewFile.Template.DefNumber)
+						_newFileDialog.QuickNewFileTemplateCombobox.FileCombobox.ViewModel.SelectedEntity = _newFileDialog.QuickNewFileTemplateCombobox.FileCombobox.ViewModel.Entities.First(Function(x) x.Entity.EntityMasterId = _quickNewFile.Template.MasterId)
 						_newFileDialog.QuickNewFileNumberingSchemeCombobox.NumberingSchemeCombobox.ViewModel.SelectedSchemeName = _quickNewFile.NumberingSchemeName
 						_newFileDialog.QuickNewFileCategoryCombobox.CategoryCombobox.ViewModel.SelectedCategoryName = _quickNewFile.Category.Name
 						' The path is loaded before SelectedFolder is set, so the selection can

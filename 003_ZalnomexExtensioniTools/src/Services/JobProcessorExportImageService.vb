@@ -18,7 +18,7 @@ Public Class JobProcessorExportImageService
 
         ' A missing thumbnail fails the job instead of leaving no output file.
         If Not thumb Is Nothing Then
-            thumb.SaveAs(TargetFileFullName)
+            thumb.Save(TargetFileFullName)
         Else
             Throw New Exception("No thumbnail image in vault")
         End If

@@ -6,7 +6,7 @@ Imports Zalnomex.Common.Vault.Logic.Vault
 #End Region
 
 Namespace Views.Controls
-Partial Public Class CategoryComboBox
+Partial Public Class CategoryCombobox
 
     Public Property ViewModel As CategoryComboboxViewModel
 
