@@ -31,11 +31,20 @@ Namespace Zalnomex.Loader.Vault
 					' Types that can't load here (views, where no WPF is installed) are no entries.
 					types = ex.Types.Where(Function(x) x IsNot Nothing).ToArray()
 				End Try
-				For Each entryType In types.Where(Function(x) GetType(T).IsAssignableFrom(x) AndAlso Not x.IsAbstract AndAlso x IsNot GetType(T))
+				For Each entryType In types.Where(Function(x) IsEntry(GetType(T), x))
 					entries.Add(CType(Activator.CreateInstance(entryType), T))
 				Next
 			Next
 			Return entries
+		End Function
+
+		Private Shared Function IsEntry(entryBase As Type, candidate As Type) As Boolean
+			Try
+				Return entryBase.IsAssignableFrom(candidate) AndAlso Not candidate.IsAbstract AndAlso candidate IsNot entryBase
+			Catch ex As TypeLoadException
+				' A type whose fields need what is not installed here (WPF) is no entry of this host.
+				Return False
+			End Try
 		End Function
 
 	End Class

@@ -25,7 +25,11 @@ Namespace Models
 
         Public Property Description As String
 
-        Public Property IsActive As Boolean
+        ''' <summary>
+        ''' A configuration is in use until it is switched off: a job type the job processor has
+        ''' registered stays supported until the job list marks it inactive.
+        ''' </summary>
+        Public Property IsActive As Boolean = True
 #End Region
 
 #Region "Constructors"

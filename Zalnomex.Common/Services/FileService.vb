@@ -22,7 +22,7 @@ Namespace Services
         ''' kept as it is.
         ''' </summary>
         Public Shared Function CreateDir(path As String, Optional setAllUsersFullAccess As Boolean = False) As String
-            Directory.CreateDirectory(path)
+            Directory.CreateDirectory(IO.Path.GetFullPath(path))
             If setAllUsersFullAccess Then
                 Dim security = Directory.GetAccessControl(path)
                 security.AddAccessRule(AllUsersFullAccessRule(InheritanceFlags.ContainerInherit Or InheritanceFlags.ObjectInherit))

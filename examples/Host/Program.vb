@@ -9,7 +9,7 @@ Imports Zalnomex.Common.Vault.Models
 Imports Zalnomex.Loader.Vault
 Imports VDF = Autodesk.DataManagement.Client.Framework
 
-Module Program
+Public Module Program
 
 	Const Usage = "usage: Host STORE-FOLDER VERB ARGUMENTS
   add LOCAL-FILE VAULT-FOLDER          add a local file to a vault folder
@@ -17,6 +17,7 @@ Module Program
   new co NUMBER | new custent DEFINITION NAME
                                        create a change order or a custom object
   option NAME LOCAL-FILE               set a vault option from a local file
+  project VAULT-FILE                   enforce the working folder and this Inventor project file
   state ENTITY STATE                   change the lifecycle state (the server extension is loaded)
   queue JOB-TYPE ENTITY [NAME=VALUE]   queue a job for an entity
   jobs                                 act as the job processor: run every queued job
@@ -62,6 +63,9 @@ ENTITY: a vault path ($/Folder/File.ipt or $/Folder), item:NUMBER, co:NUMBER or 
 				Case "option"
 					ws.KnowledgeVaultService.SetVaultOption(args(2), IO.File.ReadAllText(Path.Combine(Environment.CurrentDirectory, args(3))))
 					Console.WriteLine($"vault option {args(2)} set")
+				Case "project"
+					UseProjectFile(ws, args(2))
+					Console.WriteLine($"working folder and project file {args(2)} enforced")
 				Case "state"
 					Call New LoaderWebService().OnLoad()
 					Dim entity = Resolve(ws, args(2))
@@ -88,7 +92,7 @@ ENTITY: a vault path ($/Folder/File.ipt or $/Folder), item:NUMBER, co:NUMBER or 
 			End Select
 			Return 0
 		Catch ex As Exception
-			Console.WriteLine($"failed: {ex.Message}")
+			Console.WriteLine($"failed: {ex}")
 			Return 2
 		End Try
 	End Function
@@ -98,6 +102,14 @@ ENTITY: a vault path ($/Folder/File.ipt or $/Folder), item:NUMBER, co:NUMBER or 
 		If Not result.Success Then Throw New Exception(result.ErrorMessage)
 		Return result.Connection
 	End Function
+
+	''' <summary>The administrator's settings the Inventor jobs need: an enforced working folder and project file.</summary>
+	Public Sub UseProjectFile(ws As Autodesk.Connectivity.WebServicesTools.WebServiceManager, projectFilePath As String)
+		ws.DocumentService.SetEnforceWorkingFolder(True)
+		ws.DocumentService.SetRequiredWorkingFolderLocation(Environment.GetEnvironmentVariable("PDM_WORKING_FOLDER"))
+		ws.DocumentService.SetEnforceInventorProjectFile(True)
+		ws.DocumentService.SetInventorProjectFileLocation(projectFilePath)
+	End Sub
 
 	''' <summary>The entity class and the id of an entity named on the command line.</summary>
 	Function Resolve(ws As Autodesk.Connectivity.WebServicesTools.WebServiceManager, name As String) As KeyValuePair(Of String, Long)
@@ -143,6 +155,7 @@ ENTITY: a vault path ($/Folder/File.ipt or $/Folder), item:NUMBER, co:NUMBER or 
 				Catch ex As Exception
 					ws.JobService.UpdateJobFailure(job.Id, ex.Message)
 					Console.WriteLine($"job {job.Id} {job.Typ}: Failure: {ex.Message}")
+					If Environment.GetEnvironmentVariable("HOST_DEBUG") IsNot Nothing Then Console.WriteLine(ex.ToString())
 				End Try
 			End If
 			job = ws.JobService.ReserveNextJob(Nothing)

@@ -324,6 +324,23 @@ Namespace Autodesk.Connectivity.WebServices
 			Return Store.Read(Function(d) d.Settings.BlockExplorerDesignFileCheckin)
 		End Function
 
+		''' <summary>The administrator's settings of the working folder and the Inventor project file (set by hosts).</summary>
+		Public Sub SetEnforceWorkingFolder(enforce As Boolean)
+			Store.Write(Sub(d) d.Settings.EnforceWorkingFolder = enforce)
+		End Sub
+
+		Public Sub SetRequiredWorkingFolderLocation(location As String)
+			Store.Write(Sub(d) d.Settings.WorkingFolder = location)
+		End Sub
+
+		Public Sub SetEnforceInventorProjectFile(enforce As Boolean)
+			Store.Write(Sub(d) d.Settings.EnforceInventorProjectFile = enforce)
+		End Sub
+
+		Public Sub SetInventorProjectFileLocation(location As String)
+			Store.Write(Sub(d) d.Settings.InventorProjectFile = location)
+		End Sub
+
 #End Region
 
 #Region "Associations"
