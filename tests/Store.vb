@@ -44,12 +44,23 @@ Public Class Store
 		IO.File.WriteAllText(local, content)
 		Dim folderPath = vaultPath.Substring(0, vaultPath.LastIndexOf("/"c))
 		Dim vaultFolder = WebServices.DocumentService.GetFolderRoot()
-		For Each name In folderPath.Split("/"c).Skip(1)
+		For Each name In folderPath.Split({"/"c}, StringSplitOptions.RemoveEmptyEntries).Skip(1)
 			Dim parent = vaultFolder
 			vaultFolder = If(WebServices.DocumentService.GetFoldersByParentId(parent.Id, False).FirstOrDefault(Function(x) x.Name = name), WebServices.DocumentService.AddFolder(name, parent.Id, False))
 		Next
 		Dim added = Connection.FileManager.AddFile(Connection.FolderManager.GetFoldersByIds({vaultFolder.Id}).Values.First(), "test", Nothing, Nothing, FileClassification.None, False, New FilePathAbsolute(local))
 		Return WebServices.DocumentService.GetFileById(added.EntityIterationId)
+	End Function
+
+	''' <summary>Moves a file to a state of its lifecycle, as a user does in the explorer.</summary>
+	Public Function ChangeState(file As Autodesk.Connectivity.WebServices.File, stateName As String) As Autodesk.Connectivity.WebServices.File
+		Dim state = WebServices.LifeCycleService.GetAllLifeCycleDefinitions().First(Function(x) x.Id = file.FileLfCyc.LfCycDefId).StateArray.First(Function(x) x.DispName = stateName)
+		Return WebServices.DocumentServiceExtensions.UpdateFileLifeCycleStates({file.MasterId}, {state.Id}, "test").Single()
+	End Function
+
+	''' <summary>The content of a file version.</summary>
+	Public Function Download(file As Autodesk.Connectivity.WebServices.File) As Byte()
+		Return WebServices.FilestoreService.DownloadFile(WebServices.DocumentService.GetDownloadTicketsByFileIds({file.Id}).Single())
 	End Function
 
 	''' <summary>Stores the profile, active, as the vault's iTools configuration.</summary>

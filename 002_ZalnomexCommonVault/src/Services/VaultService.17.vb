@@ -195,9 +195,9 @@ Namespace Services
     Public Function SyncState(sourceEntity As IEntity, targetEntity As IEntity) As IEntity
       Try
         If Not String.IsNullOrWhiteSpace(sourceEntity.ToFileIteration.LifecycleInfo.StateName) Then
-          targetEntity = UpdateLifeCycleState(targetEntity.ToSingleArray, targetEntity.ToFileIteration.LifecycleInfo.DefinitionId,
+          targetEntity = If(UpdateLifeCycleState(targetEntity.ToSingleArray, targetEntity.ToFileIteration.LifecycleInfo.DefinitionId,
                                               sourceEntity.ToFileIteration.LifecycleInfo.StateName,
-                                              $"Updated state to {sourceEntity.ToFileIteration.LifecycleInfo.StateName}").First
+                                              $"Updated state to {sourceEntity.ToFileIteration.LifecycleInfo.StateName}").FirstOrDefault, targetEntity)
         End If
         Return targetEntity
       Catch ex As Exception

@@ -65,11 +65,11 @@ Namespace Services
                 ' cast to that class. An empty input makes First throw, which is caught below.
                 Select Case ents.First.EntityClass.ServerId
                     Case "ITEM"
-                        ' Only iterations whose LatestIteration is false are sent; the others are
+                        ' Only iterations whose LatestIteration is true are sent; the others are
                         ' not in the result.
                         Dim items = ents.
                             Select(Function(item) DirectCast(item, ItemRevision)).
-                            Where(Function(f) Not f.LatestIteration).
+                            Where(Function(f) f.LatestIteration).
                             Select(Function(item) item.EntityIterationId).ToArray
 
                         If items.Any Then
@@ -88,7 +88,7 @@ Namespace Services
                     Case "FILE"
                         Dim files = ents.
                             Select(Function(file) DirectCast(file, FileIteration)).
-                            Where(Function(f) Not f.LatestIteration).
+                            Where(Function(f) f.LatestIteration).
                             Select(Function(file) file.EntityIterationId).ToArray
 
                         If files.Any Then

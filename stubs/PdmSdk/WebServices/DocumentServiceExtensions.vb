@@ -44,14 +44,17 @@ Namespace Autodesk.Connectivity.WebServices
 																	   Dim category = d.CategoryById(categoryIds(i))
 																	   Dim file = d.NewFileVersion(masterId, comment, UserId).File
 																	   file.Cat = d.CatInfoOf(category)
+																	   ' The file takes the category's lifecycle (in its first state) and revision scheme.
+																	   file.FileLfCyc = d.LfCycOf(category.LfCycDefId, 0)
+																	   file.FileRev = New FileRev With {.RevId = d.NewId(), .Label = d.FirstRevisionLabel(category.RevDefId), .RevDefId = category.RevDefId, .MaxFileId = file.Id}
 																	   Return file
 																   End Function).ToArray())
 		End Function
 
-		''' <summary>Gives files another revision scheme and revision label (scheme id 0: none): a new version each.</summary>
-		Public Function UpdateRevisionDefinitionAndNumbers(fileMasterIds As Long(), revisionDefinitionIds As Long(), revisions As String(), comment As String) As File()
-			Return Store.Write(Function(d) fileMasterIds.Select(Function(masterId, i)
-																	   Dim file = d.NewFileVersion(masterId, comment, UserId).File
+		''' <summary>Gives the files of these versions another revision scheme and revision label (scheme id 0: none): a new version each.</summary>
+		Public Function UpdateRevisionDefinitionAndNumbers(fileIds As Long(), revisionDefinitionIds As Long(), revisions As String(), comment As String) As File()
+			Return Store.Write(Function(d) fileIds.Select(Function(fileId, i)
+																	   Dim file = d.NewFileVersion(d.FileVersion(fileId).File.MasterId, comment, UserId).File
 																	   file.FileRev = New FileRev With {.RevId = d.NewId(), .RevDefId = revisionDefinitionIds(i), .Label = revisions(i), .MaxFileId = file.Id}
 																	   Return file
 																   End Function).ToArray())

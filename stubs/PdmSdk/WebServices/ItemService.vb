@@ -192,9 +192,9 @@ Namespace Autodesk.Connectivity.WebServices
 		End Function
 
 		''' <summary>Starts new revisions of items with the given scheme and label: the first iteration of each.</summary>
-		Public Function UpdateRevisionDefinitionAndNumbers(itemMasterIds As Long(), revisionDefinitionIds As Long(), revisions As String(), comment As String) As Item()
-			Return Store.Write(Function(d) itemMasterIds.Select(Function(masterId, i)
-																		Dim record = d.NewItemIteration(d.LatestItem(masterId), True, UserId, newRevision:=True)
+		Public Function UpdateRevisionDefinitionAndNumbers(itemIds As Long(), revisionDefinitionIds As Long(), revisions As String(), comment As String) As Item()
+			Return Store.Write(Function(d) itemIds.Select(Function(itemId, i)
+																		Dim record = d.NewItemIteration(d.LatestItem(d.ItemIteration(itemId).Item.MasterId), True, UserId, newRevision:=True)
 																		record.Item.RevDefId = revisionDefinitionIds(i)
 																		record.Item.RevNum = revisions(i)
 																		record.Item.Comm = comment
