@@ -1,0 +1,74 @@
+Imports System.Collections.ObjectModel
+Imports System.IO
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports Xunit
+Imports Zalnomex.Common.Vault.Models
+Imports Zalnomex.Extension.iTools.Models
+Imports Zalnomex.Extension.iTools.ViewModels
+Imports VaultConfigurationService = Zalnomex.Common.Vault.Services.ConfigurationService
+Imports iToolsConfigurationService = Zalnomex.Extension.iTools.Services.ConfigurationService
+
+''' <summary>
+''' The configuration jobs, run from the view models behind the configuration windows (WPF views can't
+''' be created here). Where the code asks the user for a file, the test answers the file dialog.
+''' </summary>
+Public Class ConfigurationTests
+
+	''' <summary>
+	''' Selects a profile in the editor's list as a click does. The selection's setter also binds the
+	''' section editors of the view, which can't be created here, so only the selection is set.
+	''' </summary>
+	Private Shared Sub SelectProfile(editor As iToolsConfigurationControlViewModel, profile As iToolsConfiguration)
+		GetType(iToolsConfigurationControlViewModel).GetProperty("_selectedConfiguration", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(editor, profile)
+	End Sub
+
+	''' <summary>
+	''' Answers the next file dialog the code opens as a user does: types the file name and presses
+	''' Save or Open.
+	''' </summary>
+	Private Shared Sub AnswerFileDialog(fileName As String)
+		Dim timer As New Timer With {.Interval = 100}
+		AddHandler timer.Tick, Sub()
+								   Dim dialog = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(x) x.Controls.OfType(Of ComboBox)().Any(Function(y) y.DropDownStyle = ComboBoxStyle.DropDown))
+								   If dialog Is Nothing Then Return
+								   timer.Dispose()
+								   dialog.Controls.OfType(Of ComboBox)().First(Function(x) x.DropDownStyle = ComboBoxStyle.DropDown).Text = fileName
+								   dialog.Controls.OfType(Of Button)().First(Function(x) x.Text = "Save" OrElse x.Text = "Open").PerformClick()
+							   End Sub
+		timer.Start()
+	End Sub
+
+	''' <summary>The configurations stored in the vault option.</summary>
+	Private Shared Function StoredProfiles() As ObservableCollection(Of iToolsConfiguration)
+		Return VaultConfigurationService.GetVaultData(Of ObservableCollection(Of iToolsConfiguration))(iToolsConfigurationService.iToolsConfigurationVaultStorageKey)
+	End Function
+
+	''' <summary>The job types saved in this machine's iTools.Jobs file.</summary>
+	Private Shared Function SavedJobTypes() As List(Of JobNameBase)
+		Return Zalnomex.Common.Services.ConfigurationService.DeserializeJsonStringFromDisc(Of List(Of JobNameBase))(iToolsConfigurationService.iToolsJobsPath)
+	End Function
+
+	<Fact>
+	Public Sub SavingStoresTheProfilesWithTheSelectedOneActiveAndCreatesTheMissingScheduledJobs()
+		Dim store As New Store()
+		VaultConfigurationService.JobsScheduled = Nothing
+		store.WebServices.JobService.AddScheduledJob("Scheduled.Job.Purge", "Scheduled.Job.Purge", {}, 100, DateTime.Now, 10)
+		For Each job In VaultConfigurationService.GetNewJobsScheduledList()
+			VaultConfigurationService.JobsScheduled.Add(job)
+		Next
+		Dim editor As New iToolsConfigurationControlViewModel()
+		editor.Configurations.Add(New iToolsConfiguration("First"))
+		editor.Configurations.Add(New iToolsConfiguration("Second"))
+		SelectProfile(editor, editor.Configurations(1))
+
+		editor.SaveConfigurationsCommand.Execute(Nothing)
+
+		Assert.Equal({"First False", "Second True"}, StoredProfiles().Select(Function(x) $"{x.Name} {x.IsActive}"))
+		Assert.Equal("Second", Zalnomex.Common.Services.ConfigurationService.DeserializeJsonStringFromDisc(Of ObservableCollection(Of iToolsConfiguration))(iToolsConfigurationService.iToolsLocalConfigurationPath).Single(Function(x) x.IsActive).Name)
+		Assert.Equal({"Scheduled.Job.Purge", "Scheduled.Job.Route"}, store.WebServices.JobService.GetScheduledJobs().Select(Function(x) x.JobTyp).OrderBy(Function(x) x))
+		Assert.Equal(2, VaultConfigurationService.GetVaultData(Of List(Of JobScheduledBase))(VaultConfigurationService.JobsScheduledConfigurationVaultStorageKey).Where(Function(x) x.IsReadOnly).Count())
+		Assert.Contains("Inventor.Create.pdf", SavedJobTypes().Select(Function(x) x.Name))
+	End Sub
+
+End Class
