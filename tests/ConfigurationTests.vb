@@ -71,4 +71,90 @@ Public Class ConfigurationTests
 		Assert.Contains("Inventor.Create.pdf", SavedJobTypes().Select(Function(x) x.Name))
 	End Sub
 
+	<Fact>
+	Public Sub ExportWritesTheProfilesToTheFileChosen()
+		Dim store As New Store()
+		Dim editor As New iToolsConfigurationControlViewModel()
+		editor.Configurations.Add(New iToolsConfiguration("Exported"))
+		Dim file = Path.Combine(store.Folder, "export.json")
+
+		AnswerFileDialog(file)
+		editor.ExportConfigurationsCommand.Execute(Nothing)
+
+		Assert.Equal("Exported", Zalnomex.Common.Services.ConfigurationService.DeserializeJsonStringFromDisc(Of List(Of iToolsConfiguration))(file).Single().Name)
+	End Sub
+
+	<Fact>
+	Public Sub ImportReplacesTheProfilesInTheEditorOnly()
+		Dim store As New Store()
+		Dim file = Path.Combine(store.Folder, "import.json")
+		Zalnomex.Common.Services.ConfigurationService.SerializeToJsonString({New iToolsConfiguration("Imported")}, file)
+		Dim editor As New iToolsConfigurationControlViewModel()
+		editor.Configurations.Add(New iToolsConfiguration("Before"))
+
+		AnswerFileDialog(file)
+		editor.ImportConfigurationsCommand.Execute(Nothing)
+
+		Assert.Equal("Imported", editor.Configurations.Single().Name)
+		Assert.Null(StoredProfiles())
+	End Sub
+
+	<Fact>
+	Public Sub PreviousVersionsStoredInTheVaultAreOfferedForImport()
+		Dim store As New Store()
+		VaultConfigurationService.SaveVaultData({New iToolsConfiguration("Old")}, iToolsConfigurationService.iToolsConfigurationVaultStorageBaseKey & "2021")
+
+		Dim offered = New iToolsConfigurationImportControlViewModel(Nothing).Configurations
+
+		Assert.Equal("2021 Old", offered.Select(Function(x) $"{x.Name} {x.Configurations.Single().Name}").Single())
+	End Sub
+
+	<Fact>
+	Public Sub DeletingAllScheduledJobsEmptiesTheServerAndTheStoredList()
+		Dim store As New Store()
+		store.WebServices.JobService.AddScheduledJob("Scheduled.Job.Purge", "Scheduled.Job.Purge", {}, 100, DateTime.Now, 10)
+		store.WebServices.JobService.AddScheduledJob("Other.Job", "Other.Job", {}, 100, DateTime.Now, 10)
+		VaultConfigurationService.SaveVaultData({New JobScheduledJobPurge()}, VaultConfigurationService.JobsScheduledConfigurationVaultStorageKey)
+
+		Call New iToolsConfigurationControlViewModel().DeleteAllScheduledJobs()
+
+		Assert.Empty(store.WebServices.JobService.GetScheduledJobs())
+		Assert.Null(VaultConfigurationService.GetVaultData(Of List(Of JobScheduledBase))(VaultConfigurationService.JobsScheduledConfigurationVaultStorageKey))
+	End Sub
+
+	<Fact>
+	Public Sub RawModeSavesTheStoredConfigurationToTheFileChosen()
+		Dim store As New Store()
+		store.Configure(New iToolsConfiguration("Stored"))
+		Dim file = Path.Combine(store.Folder, "raw.json")
+
+		AnswerFileDialog(file)
+		Call New iToolsConfigurationRawModeWindowViewModel().SaveConfigurationToDiscCommand.Execute(Nothing)
+
+		Assert.Equal("Stored", Zalnomex.Common.Services.ConfigurationService.DeserializeJsonStringFromDisc(Of List(Of iToolsConfiguration))(file).Single().Name)
+	End Sub
+
+	<Fact>
+	Public Sub RawModeUploadsTheFileChosenToTheVault()
+		Dim store As New Store()
+		store.Configure(New iToolsConfiguration("Stored"))
+		Dim file = Path.Combine(store.Folder, "upload.json")
+		Zalnomex.Common.Services.ConfigurationService.SerializeToJsonString({New iToolsConfiguration("Uploaded")}, file)
+
+		AnswerFileDialog(file)
+		Call New iToolsConfigurationRawModeWindowViewModel().UploadConfigurationToVaultCommand.Execute(Nothing)
+
+		Assert.Equal("Uploaded", StoredProfiles().Single().Name)
+	End Sub
+
+	<Fact>
+	Public Sub RawModeClearsTheStoredConfiguration()
+		Dim store As New Store()
+		store.Configure(New iToolsConfiguration("Stored"))
+
+		Call New iToolsConfigurationRawModeWindowViewModel().ClearConfigurationCommand.Execute(Nothing)
+
+		Assert.Equal(String.Empty, store.WebServices.KnowledgeVaultService.GetVaultOption(iToolsConfigurationService.iToolsConfigurationVaultStorageKey))
+	End Sub
+
 End Class

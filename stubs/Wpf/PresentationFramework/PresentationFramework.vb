@@ -31,7 +31,8 @@ Namespace System.Windows
 
 	''' <summary>
 	''' A message box: with no one to answer it, the text is written to the error output and the box
-	''' closes with its default result.
+	''' closes with its default result, or, when none is given, with its default button (the first: OK
+	''' or Yes), as when Enter is pressed.
 	''' </summary>
 	Public NotInheritable Class MessageBox
 		Public Shared Function Show(messageBoxText As String) As MessageBoxResult
@@ -84,7 +85,8 @@ Namespace System.Windows
 
 		Private Shared Function Answer(messageBoxText As String, caption As String, button As MessageBoxButton, icon As MessageBoxImage, defaultResult As MessageBoxResult) As MessageBoxResult
 			Console.Error.WriteLine($"{caption}: {messageBoxText}")
-			Return defaultResult
+			If defaultResult <> MessageBoxResult.None Then Return defaultResult
+			Return If(button = MessageBoxButton.YesNo OrElse button = MessageBoxButton.YesNoCancel, MessageBoxResult.Yes, MessageBoxResult.OK)
 		End Function
 	End Class
 
