@@ -2,15 +2,19 @@ Imports System.Collections.ObjectModel
 Imports System.IO
 Imports System.Reflection
 Imports System.Windows.Forms
+Imports Autodesk.Connectivity.Explorer.Extensibility
+Imports Autodesk.DataManagement.Client.Framework.Vault.Currency.Connections
+Imports Cadcraft.CLS
 Imports Xunit
 Imports Zalnomex.Common.Vault.Models
 Imports Zalnomex.Extension.iTools.Models
+Imports Zalnomex.Extension.iTools.Services
 Imports Zalnomex.Extension.iTools.ViewModels
 Imports VaultConfigurationService = Zalnomex.Common.Vault.Services.ConfigurationService
 Imports iToolsConfigurationService = Zalnomex.Extension.iTools.Services.ConfigurationService
 
 ''' <summary>
-''' The configuration jobs, run from the view models behind the configuration windows (WPF views can't
+''' The configuration and licence jobs. The configuration jobs run from the view models behind the configuration windows (WPF views can't
 ''' be created here). Where the code asks the user for a file, the test answers the file dialog.
 ''' </summary>
 Public Class ConfigurationTests
@@ -155,6 +159,66 @@ Public Class ConfigurationTests
 		Call New iToolsConfigurationRawModeWindowViewModel().ClearConfigurationCommand.Execute(Nothing)
 
 		Assert.Equal(String.Empty, store.WebServices.KnowledgeVaultService.GetVaultOption(iToolsConfigurationService.iToolsConfigurationVaultStorageKey))
+	End Sub
+
+	<Fact>
+	Public Sub AJobTypeSwitchedOffIsSavedInactive()
+		Dim store As New Store()
+		Dim jobType = New iToolsManageJobsConfigurationControlViewModel().Jobs.Single(Function(x) x.Name = "Word.Create.pdf")
+		jobType.IsActive = False
+		Try
+			iToolsConfigurationService.SaveJobs()
+
+			Assert.False(SavedJobTypes().Single(Function(x) x.Name = "Word.Create.pdf").IsActive)
+			Assert.True(SavedJobTypes().Single(Function(x) x.Name = "Excel.Create.pdf").IsActive)
+		Finally
+			' The job types are kept for the whole process, as in the job processor.
+			jobType.IsActive = True
+		End Try
+	End Sub
+
+	''' <summary>The explorer as its extensions see it, logged on to the store.</summary>
+	Private Class Explorer
+		Implements IApplication
+
+		Public Sub New(connection As Connection)
+			Me.Connection = connection
+		End Sub
+
+		Public ReadOnly Property Connection As Connection Implements IApplication.Connection
+		Public ReadOnly Property Icon As Drawing.Icon Implements IApplication.Icon
+		Public ReadOnly Property CommandIds As IEnumerable(Of String) = {} Implements IApplication.CommandIds
+	End Class
+
+	<Fact>
+	Public Sub WithoutLicenceTheExplorerDoesNothingAtLogOnAndTheLicenceStaysRefused()
+		Dim store As New Store()
+		store.Configure(New iToolsConfiguration("Stored"))
+		Dim explorer As New Explorer(store.Connection)
+		Dim extension As IExplorerExtension = New Zalnomex.Loader.Vault.LoaderExplorer()
+
+		extension.OnStartup(explorer)
+		extension.OnLogOn(explorer)
+		extension.OnShutdown(explorer)
+
+		' The log-on mirrors the vault's configuration only with a licence.
+		Assert.ThrowsAny(Of IOException)(New Action(Sub() IO.File.ReadAllText(iToolsConfigurationService.iToolsLocalConfigurationPath)))
+		Assert.Equal(Code.ValidResult.NoLicense, Protect.Validate(LicenseService.ProductName))
+	End Sub
+
+	<Fact>
+	Public Sub LicenceInformationReportsThatThereIsNoLicence()
+		Assert.False(LicenseService.ValidateLicense())
+		Dim output As New StringWriter()
+		Dim standardOutput = Console.Out
+		Console.SetOut(output)
+		Try
+			Call New iToolsAboutWindowViewModel().LicenseInformationCommand.Execute(Nothing)
+		Finally
+			Console.SetOut(standardOutput)
+		End Try
+
+		Assert.Contains("ITOOLS_VAULT, product 150): no licence present", output.ToString())
 	End Sub
 
 End Class
