@@ -221,4 +221,19 @@ Public Class ConfigurationTests
 		Assert.Contains("ITOOLS_VAULT, product 150): no licence present", output.ToString())
 	End Sub
 
+	<Fact>
+	Public Sub TheInventorEntryPutsEditPropertiesOnTheDocumentRibbons()
+		' As the Inventor add-in's host would: its Inventor service with the environment, then the entry.
+		Dim application As New Inventor.Application()
+		Dim inventorService As New Zalnomex.Common.Inventor.Services.InventorService(application)
+		Dim entry As New Zalnomex.Extension.iTools.Entries.Inventor()
+		entry.Load(application)
+
+		Dim command = DirectCast(application.CommandManager.ControlDefinitions.Item("iTools.EditPropertiesCommandId"), Inventor.ButtonDefinition)
+		Assert.Equal("Edit Properties", command.DisplayName)
+		For Each ribbon In {"Part", "Assembly", "Drawing", "Presentation"}
+			Assert.Equal(command.InternalName, application.UserInterfaceManager.Ribbons.Item(ribbon).QuickAccessControls.Item(command.InternalName).InternalName)
+		Next
+	End Sub
+
 End Class

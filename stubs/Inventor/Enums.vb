@@ -114,6 +114,10 @@ Namespace Inventor
 		kPopUpCommandBar = 1
 	End Enum
 
+	Public Enum CommandTypesEnum
+		kFilePropertyEditCmdType
+	End Enum
+
 	Public Enum PropertyTypeEnum
 		kFileProperty = 1
 	End Enum

@@ -39,6 +39,13 @@ Namespace Inventor
 			End Get
 		End Property
 
+		''' <summary>An add-in's button; running it raises its OnExecute.</summary>
+		Public Function AddButtonDefinition(displayName As String, internalName As String, classification As CommandTypesEnum, clientId As Object) As ButtonDefinition
+			Dim definition As New ButtonDefinition(Me, internalName, False) With {.DisplayName = displayName, .ClientId = clientId}
+			List.Add(definition)
+			Return definition
+		End Function
+
 		Public Function AddMacroControlDefinition(macroName As String) As MacroControlDefinition
 			Dim definition As New MacroControlDefinition(Me, macroName)
 			List.Add(definition)
@@ -87,8 +94,13 @@ Namespace Inventor
 		End Sub
 
 		Public ReadOnly Property Pressed As Boolean
+		Public Property DisplayName As String
+		''' <summary>The add-in the button belongs to; Nothing for the application's own commands.</summary>
+		Friend ClientId As Object
 
-		''' <summary>A toggle flips; the view commands turn or fit the active view.</summary>
+		Public Event OnExecute(context As NameValueMap)
+
+		''' <summary>A toggle flips; the view commands turn or fit the active view; an add-in's button raises OnExecute.</summary>
 		Public Overrides Sub Execute()
 			If IsToggle Then
 				_Pressed = Not _Pressed
@@ -99,6 +111,7 @@ Namespace Inventor
 				Case "AppIsometricViewCmd" : If view IsNot Nothing Then view.Camera.Orientation = "isometric"
 				Case "AppZoomAllCmd" : view?.Fit()
 			End Select
+			If ClientId IsNot Nothing Then RaiseEvent OnExecute(New NameValueMap())
 		End Sub
 
 	End Class

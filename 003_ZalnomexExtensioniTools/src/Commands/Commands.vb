@@ -27,6 +27,29 @@ Namespace Commands
   Public Class InventorCommands
     Inherits InventorCommandsBase
 
+    Private WithEvents _editPropertiesButton As ButtonDefinition
+
+    ''' <summary>
+    ''' The command goes on the quick-access bars of the document ribbons. The host has made the
+    ''' Inventor service with its environment before the entry is loaded.
+    ''' </summary>
+    Public Sub New()
+      _editPropertiesButton = InventorService.InventorApplication.CommandManager.ControlDefinitions.AddButtonDefinition(Constants.InventorCommandNames.EditPropertiesCommandName, Constants.InventorCommandNames.EditPropertiesCommandId, CommandTypesEnum.kFilePropertyEditCmdType, GetType(Entries.Inventor).GUID.ToString("B"))
+      InventorService.EnvironmentService.AddButtonToQuickAccessPanel(_editPropertiesButton, InventorService.EnvironmentService.RibbonPanelNameMixed)
+    End Sub
+
+    ''' <summary>
+    ''' Opens the data card of the active document's vault file.
+    ''' </summary>
+    Private Sub EditProperties(context As NameValueMap) Handles _editPropertiesButton.OnExecute
+      Try
+        Dim document = InventorService.InventorApplication.ActiveDocument
+        Dim file = DataCardService.VaultService.GetVaultFileByWorkFolderName(document.FullFileName).ToFileIteration()
+        DataCardService.CreateDataCardWindow(file, document).ShowDialog()
+      Catch ex As Exception
+        Zalnomex.Common.Services.ProcessService.ShowErrorMessagebox(ex.Message.ToErrorDescription)
+      End Try
+    End Sub
 
   End Class
   Public MustInherit Class InventorCommandsBase
