@@ -14,8 +14,9 @@ Imports VaultConfigurationService = Zalnomex.Common.Vault.Services.Configuration
 Imports iToolsConfigurationService = Zalnomex.Extension.iTools.Services.ConfigurationService
 
 ''' <summary>
-''' The configuration and licence jobs. The configuration jobs run from the view models behind the configuration windows (WPF views can't
-''' be created here). Where the code asks the user for a file, the test answers the file dialog.
+''' The configuration and licence jobs, and the Inventor entry's command. The configuration jobs run
+''' from the view models behind the configuration windows (WPF views can't be created here); where the
+''' code asks the user for a file, the test answers the file dialog.
 ''' </summary>
 Public Class ConfigurationTests
 
@@ -73,6 +74,9 @@ Public Class ConfigurationTests
 		Assert.Equal({"Scheduled.Job.Purge", "Scheduled.Job.Route"}, store.WebServices.JobService.GetScheduledJobs().Select(Function(x) x.JobTyp).OrderBy(Function(x) x))
 		Assert.Equal(2, VaultConfigurationService.GetVaultData(Of List(Of JobScheduledBase))(VaultConfigurationService.JobsScheduledConfigurationVaultStorageKey).Where(Function(x) x.IsReadOnly).Count())
 		Assert.Contains("Inventor.Create.pdf", SavedJobTypes().Select(Function(x) x.Name))
+		' The session's caches, which the save filled, go with this store.
+		iToolsConfigurationService.iToolsConfigurations = Nothing
+		VaultConfigurationService.JobsScheduled = Nothing
 	End Sub
 
 	<Fact>
@@ -232,7 +236,7 @@ Public Class ConfigurationTests
 		Dim command = DirectCast(application.CommandManager.ControlDefinitions.Item("iTools.EditPropertiesCommandId"), Inventor.ButtonDefinition)
 		Assert.Equal("Edit Properties", command.DisplayName)
 		For Each ribbon In {"Part", "Assembly", "Drawing", "Presentation"}
-			Assert.Equal(command.InternalName, application.UserInterfaceManager.Ribbons.Item(ribbon).QuickAccessControls.Item(command.InternalName).InternalName)
+			Assert.Contains(command.InternalName, application.UserInterfaceManager.Ribbons.Item(ribbon).QuickAccessControls.Select(Function(x) x.InternalName))
 		Next
 	End Sub
 
