@@ -170,7 +170,7 @@ Partial Public Class VaultService
 
         For Each pd In copyProperties
             Dim value = SourceProperties.FirstOrDefault(
-                Function(p) p.PropDefId = pd.ToPropertyDefinition.Id)
+                Function(p) p.PropDefId = pd.FromPropertyDefinition.Id)
             ' Copy properties with no value on the source are skipped, so the result can have
             ' fewer entries than copyProperties. Two copy properties with the same definition make
             ' Add throw.
