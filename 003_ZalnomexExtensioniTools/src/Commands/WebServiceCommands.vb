@@ -203,7 +203,7 @@ Namespace Commands
 							postValidateEntiy.Key.SetProperties.ToList.ForEach(Sub(x) overwriteProperties.Add(x.PropertyDefinition, x.PropertyValue))
 							' Later steps work on the iteration returned by the update, not on the
 							' one read before it.
-							If overwriteProperties.Any Then entity = VaultService.SetPropertyValue(entity, overwriteProperties).First
+							If overwriteProperties.Any Then entity = If(VaultService.SetPropertyValue(entity, overwriteProperties).FirstOrDefault(), entity)
 							If TypeOf postValidateEntiy.Key Is LifeCycleChangeActionItem Then
 								' Is Item
 								Dim actionItem As LifeCycleChangeActionItem = CType(postValidateEntiy.Key, LifeCycleChangeActionItem)
