@@ -102,7 +102,7 @@ Public Class ServerExtensionTests
 	<Fact>
 	Public Sub ItemReleaseIsRefusedWithTheRestrictionMessage()
 		Dim store As New Store()
-		Dim item = store.AssignItem(store.AddFile("$/Designs/Bracket.ipt"))
+		Dim item = Host.Program.AssignItem(store.WebServices, store.AddFile("$/Designs/Bracket.ipt"))
 		Configure(Of LifeCycleChangeActionItem)(store, Sub(x)
 														   x.RestrictionToStates.Add(New RestrictionToState("Released"))
 														   x.RestrictionMessage = "Not without a review"
@@ -117,7 +117,7 @@ Public Class ServerExtensionTests
 	<Fact>
 	Public Sub ItemReopenedGetsItsPropertiesFileSynchronisationAndJob()
 		Dim store As New Store()
-		Dim item = store.ChangeState(store.AssignItem(store.AddFile("$/Designs/Bracket.ipt")), "Released")
+		Dim item = store.ChangeState(Host.Program.AssignItem(store.WebServices, store.AddFile("$/Designs/Bracket.ipt")), "Released")
 		store.WebServices.PropertyService.AddPropertyDefinition("Approved By", DataType.Text, {"ITEM"})
 		store.WebServices.PropertyService.AddPropertyDefinition("Model File", DataType.Text, {"ITEM"})
 		store.WebServices.PropertyService.AddPropertyDefinition("Item Title", DataType.Text, {"FILE"})

@@ -61,16 +61,6 @@ Public Class Store
 		Return WebServices.DocumentServiceExtensions.UpdateFileLifeCycleStates({file.MasterId}, {state.Id}, "test").Single()
 	End Function
 
-	''' <summary>Assigns a new item (number from the default item scheme) to a file, as the host example's item verb does.</summary>
-	Public Function AssignItem(file As Autodesk.Connectivity.WebServices.File) As Item
-		Dim item = WebServices.ItemService.AddItemRevision(0)
-		Dim restrictions As ProductRestric() = Nothing
-		item.ItemNum = WebServices.ItemService.AddItemNumbers({item.MasterId}, {WebServices.NumberingService.GetNumberingSchemes("ITEM", NumSchmType.Activated).First(Function(x) x.IsDflt).SchmID}, {New StringArray()}, restrictions).First().ItemNum1
-		item.Title = Path.GetFileNameWithoutExtension(file.Name)
-		WebServices.ItemService.AddFileLinks(item.Id, {file.Id}, ItemFileLnkTypOpt.Primary)
-		Return WebServices.ItemService.UpdateAndCommitItems({item}).First()
-	End Function
-
 	''' <summary>Moves an item to a state of its lifecycle, as a user does in the explorer.</summary>
 	Public Function ChangeState(item As Item, stateName As String) As Item
 		Dim state = WebServices.LifeCycleService.GetAllLifeCycleDefinitions().First(Function(x) x.Id = item.LfCyc.LfCycDefId).StateArray.First(Function(x) x.DispName = stateName)

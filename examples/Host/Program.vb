@@ -17,6 +17,7 @@ Public Module Program
   new co NUMBER | new custent DEFINITION NAME
                                        create a change order or a custom object
   option NAME LOCAL-FILE               set a vault option from a local file
+  property NAME CLASS[,CLASS...]       add a text property definition for entity classes (FILE, ITEM, CUSTENT, ...)
   project VAULT-FILE                   enforce the working folder and this Inventor project file
   state ENTITY STATE                   change the lifecycle state (the server extension is loaded)
   queue JOB-TYPE ENTITY [NAME=VALUE]   queue a job for an entity
@@ -46,12 +47,7 @@ ENTITY: a vault path ($/Folder/File.ipt or $/Folder), item:NUMBER, co:NUMBER or 
 					Console.WriteLine($"added {file.EntityName} (file id {file.EntityIterationId})")
 				Case "item"
 					Dim file = ws.DocumentService.FindLatestFilesByPaths({args(2)}).First()
-					Dim item = ws.ItemService.AddItemRevision(0)
-					Dim restrictions As ProductRestric() = Nothing
-					item.ItemNum = ws.ItemService.AddItemNumbers({item.MasterId}, {ws.NumberingService.GetNumberingSchemes("ITEM", NumSchmType.Activated).First(Function(x) x.IsDflt).SchmID}, {New StringArray()}, restrictions).First().ItemNum1
-					item.Title = Path.GetFileNameWithoutExtension(file.Name)
-					ws.ItemService.AddFileLinks(item.Id, {file.Id}, ItemFileLnkTypOpt.Primary)
-					Console.WriteLine($"item {ws.ItemService.UpdateAndCommitItems({item}).First().ItemNum} assigned to {file.Name}")
+					Console.WriteLine($"item {AssignItem(ws, file).ItemNum} assigned to {file.Name}")
 				Case "new"
 					If args(2) = "co" Then
 						Console.WriteLine($"change order {ws.ChangeOrderService.AddChangeOrder(args(3), args(3), String.Empty, DateTime.Now.AddDays(30)).Num} created")
@@ -63,6 +59,8 @@ ENTITY: a vault path ($/Folder/File.ipt or $/Folder), item:NUMBER, co:NUMBER or 
 				Case "option"
 					ws.KnowledgeVaultService.SetVaultOption(args(2), IO.File.ReadAllText(Path.Combine(Environment.CurrentDirectory, args(3))))
 					Console.WriteLine($"vault option {args(2)} set")
+				Case "property"
+					Console.WriteLine($"property {ws.PropertyService.AddPropertyDefinition(args(2), DataType.Text, args(3).Split(","c)).DispName} added for {args(3)}")
 				Case "project"
 					UseProjectFile(ws, args(2))
 					Console.WriteLine($"working folder and project file {args(2)} enforced")
@@ -110,6 +108,16 @@ ENTITY: a vault path ($/Folder/File.ipt or $/Folder), item:NUMBER, co:NUMBER or 
 		ws.DocumentService.SetEnforceInventorProjectFile(True)
 		ws.DocumentService.SetInventorProjectFileLocation(projectFilePath)
 	End Sub
+
+	''' <summary>Assigns a new item (number from the default item scheme, title from the file name) to a file.</summary>
+	Public Function AssignItem(ws As Autodesk.Connectivity.WebServicesTools.WebServiceManager, file As Autodesk.Connectivity.WebServices.File) As Item
+		Dim item = ws.ItemService.AddItemRevision(0)
+		Dim restrictions As ProductRestric() = Nothing
+		item.ItemNum = ws.ItemService.AddItemNumbers({item.MasterId}, {ws.NumberingService.GetNumberingSchemes("ITEM", NumSchmType.Activated).First(Function(x) x.IsDflt).SchmID}, {New StringArray()}, restrictions).First().ItemNum1
+		item.Title = Path.GetFileNameWithoutExtension(file.Name)
+		ws.ItemService.AddFileLinks(item.Id, {file.Id}, ItemFileLnkTypOpt.Primary)
+		Return ws.ItemService.UpdateAndCommitItems({item}).First()
+	End Function
 
 	''' <summary>The entity class and the id of an entity named on the command line.</summary>
 	Function Resolve(ws As Autodesk.Connectivity.WebServicesTools.WebServiceManager, name As String) As KeyValuePair(Of String, Long)
