@@ -20,7 +20,8 @@ Public Class ServerExtensionTests
 
 	''' <summary>
 	''' The server stops: the handlers its extensions added to the shared events go with it, so the next
-	''' test's server (and other tests' lifecycle changes) run without them.
+	''' test's server (and other tests' lifecycle changes) run without them. Left in place, each test's
+	''' load adds one more set, and a change is refused, or acted on, once per set.
 	''' </summary>
 	Public Sub Dispose() Implements IDisposable.Dispose
 		For Each events As Object In {DocumentServiceExtensions.UpdateFileLifecycleStateEvents, ItemService.UpdateItemLifecycleStateEvents, CustomEntityService.UpdateCustomEntityLifecycleStateEvents}
