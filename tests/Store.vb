@@ -21,6 +21,9 @@ Public Class Store
 	Public ReadOnly Property Connection As Connection
 
 	Public Sub New()
+		' The previous store's session ends first, so the program drops what it cached of that store (as on a log-out).
+		Dim previous = Autodesk.DataManagement.Client.Framework.Vault.Library.ConnectionManager.Current
+		If previous IsNot Nothing Then Autodesk.DataManagement.Client.Framework.Vault.Library.ConnectionManager.LogOut(previous)
 		Directory.CreateDirectory(Folder)
 		Environment.SetEnvironmentVariable("PDM_STORE", Folder)
 		Environment.SetEnvironmentVariable("PDM_WORKING_FOLDER", Path.Combine(Folder, "WorkingFolder"))
@@ -56,6 +59,18 @@ Public Class Store
 	Public Function ChangeState(file As Autodesk.Connectivity.WebServices.File, stateName As String) As Autodesk.Connectivity.WebServices.File
 		Dim state = WebServices.LifeCycleService.GetAllLifeCycleDefinitions().First(Function(x) x.Id = file.FileLfCyc.LfCycDefId).StateArray.First(Function(x) x.DispName = stateName)
 		Return WebServices.DocumentServiceExtensions.UpdateFileLifeCycleStates({file.MasterId}, {state.Id}, "test").Single()
+	End Function
+
+	''' <summary>Moves an item to a state of its lifecycle, as a user does in the explorer.</summary>
+	Public Function ChangeState(item As Item, stateName As String) As Item
+		Dim state = WebServices.LifeCycleService.GetAllLifeCycleDefinitions().First(Function(x) x.Id = item.LfCyc.LfCycDefId).StateArray.First(Function(x) x.DispName = stateName)
+		Return WebServices.ItemService.UpdateItemLifeCycleStates({item.MasterId}, {state.Id}, "test").Single()
+	End Function
+
+	''' <summary>Moves a custom object to a state of its lifecycle, as a user does in the explorer.</summary>
+	Public Function ChangeState(customObject As CustEnt, stateName As String) As CustEnt
+		Dim state = WebServices.LifeCycleService.GetAllLifeCycleDefinitions().First(Function(x) x.Id = customObject.LfCycDefId).StateArray.First(Function(x) x.DispName = stateName)
+		Return WebServices.CustomEntityService.UpdateCustomEntityLifeCycleStates({customObject.Id}, {state.Id}, "test").Single()
 	End Function
 
 	''' <summary>The content of a file version.</summary>
