@@ -24,10 +24,7 @@ Public Class Store
 		' The previous store's session ends first, so the program drops what it cached of that store (as on a log-out).
 		Dim previous = Autodesk.DataManagement.Client.Framework.Vault.Library.ConnectionManager.Current
 		If previous IsNot Nothing Then Autodesk.DataManagement.Client.Framework.Vault.Library.ConnectionManager.LogOut(previous)
-		Directory.CreateDirectory(Folder)
-		Environment.SetEnvironmentVariable("PDM_STORE", Folder)
-		Environment.SetEnvironmentVariable("PDM_WORKING_FOLDER", Path.Combine(Folder, "WorkingFolder"))
-		Environment.CurrentDirectory = Folder
+		Host.Program.UseStore(Folder)
 		Connection = Host.Program.LogOn()
 		VaultService = New Zalnomex.Common.Vault.Services.VaultExplorer.VaultService(Connection)
 	End Sub

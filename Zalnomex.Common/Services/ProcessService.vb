@@ -85,7 +85,7 @@ Namespace Services
         End Sub
 
         Public Sub ShowErrorMessagebox(message As String)
-            System.Windows.Forms.MessageBox.Show(message, "Error", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
+            System.Windows.MessageBox.Show(message, "Error", System.Windows.MessageBoxButton.OK, System.Windows.MessageBoxImage.Error)
         End Sub
 #End Region
 

@@ -8,6 +8,7 @@ Imports Autodesk.DataManagement.Client.Framework.Vault.Currency.Connections
 Imports Zalnomex.Common.Vault.Models
 Imports Zalnomex.Loader.Vault
 Imports VDF = Autodesk.DataManagement.Client.Framework
+Imports iToolsConfigurationService = Zalnomex.Extension.iTools.Services.ConfigurationService
 
 Public Module Program
 
@@ -30,13 +31,7 @@ ENTITY: a vault path ($/Folder/File.ipt or $/Folder), item:NUMBER, co:NUMBER or 
 			Console.WriteLine(Usage)
 			Return 1
 		End If
-		' The store of the server "localhost" lies in the folder given; the local files of this
-		' machine (configuration mirror, work folder) beside it.
-		Dim storeFolder = Path.GetFullPath(args(0))
-		Directory.CreateDirectory(storeFolder)
-		Environment.SetEnvironmentVariable("PDM_STORE", storeFolder)
-		Environment.SetEnvironmentVariable("PDM_WORKING_FOLDER", Path.Combine(storeFolder, "WorkingFolder"))
-		Environment.CurrentDirectory = storeFolder
+		UseStore(Path.GetFullPath(args(0)))
 		Try
 			Dim connection = LogOn()
 			Dim ws = connection.WebServiceManager
@@ -95,7 +90,25 @@ ENTITY: a vault path ($/Folder/File.ipt or $/Folder), item:NUMBER, co:NUMBER or 
 		End Try
 	End Function
 
-	Function LogOn() As Connection
+	''' <summary>
+	''' This machine: the store of the server "localhost" lies in the folder given, and the program's
+	''' local files (configuration mirror, job list, work-folder states, work folder) beside it, where
+	''' on Windows they lie under C:\ProgramData.
+	''' </summary>
+	Public Sub UseStore(storeFolder As String)
+		Directory.CreateDirectory(storeFolder)
+		Environment.SetEnvironmentVariable("PDM_STORE", storeFolder)
+		Environment.SetEnvironmentVariable("PDM_WORKING_FOLDER", Path.Combine(storeFolder, "WorkingFolder"))
+		Environment.CurrentDirectory = storeFolder
+		Dim programData = Path.Combine(storeFolder, "ProgramData")
+		iToolsConfigurationService.iToolsLocalConfigurationPath = Path.Combine(programData, "Configuration", iToolsConfigurationService.iToolsConfigurationVaultStorageKey)
+		iToolsConfigurationService.iToolsJobsPath = Path.Combine(programData, "Configuration", iToolsConfigurationService.iToolsJobsStorageKey)
+		iToolsConfigurationService.iToolsWorkfolderSynchronizationStatesPath = Path.Combine(programData, "Configuration", iToolsConfigurationService.iToolsWorkfolderSynchronizationStatesStorageKey)
+		iToolsConfigurationService.ExtensionsPath = Path.Combine(programData, "Extensions")
+		Zalnomex.Common.Vault.Services.ConfigurationService.ErrorCodesPath = Path.Combine(programData, "ErrorCodes", "Vault error-codes.txt")
+	End Sub
+
+	Public Function LogOn() As Connection
 		Dim result = VDF.Vault.Library.ConnectionManager.LogIn("localhost", "Vault", "Administrator", String.Empty)
 		If Not result.Success Then Throw New Exception(result.ErrorMessage)
 		Return result.Connection
