@@ -73,4 +73,23 @@ EOF
 		Assert.StartsWith(format, Text.Encoding.ASCII.GetString(store.Download(output)))
 	End Sub
 
+	<Fact>
+	Public Sub AutocadElectricalProjectPdfHoldsAPageForEachDrawingOfTheProject()
+		Dim store = NewStore()
+		Dim drawings = {store.AddFile("$/Designs/Plant/E1.dwg", Drawing), store.AddFile("$/Designs/Plant/E2.dwg", Drawing)}
+		Dim local = IO.Path.Combine(store.Folder, "upload", "Plant.wdp")
+		IO.File.WriteAllText(local, "*[1]Plant" & vbCrLf & "Sheets\E1.dwg" & vbCrLf & "Sheets\E2.dwg" & vbCrLf)
+		store.Connection.FileManager.AddFile(store.Connection.FolderManager.GetFoldersByIds({drawings(0).FolderId}).Values.Single(), "test",
+											 drawings.Select(Function(x) New Autodesk.Connectivity.WebServices.FileAssocParam With {.CldFileId = x.Id, .Typ = Autodesk.Connectivity.WebServices.AssociationType.Dependency}).ToArray(),
+											 Nothing, Autodesk.Connectivity.WebServices.FileClassification.None, False, New Autodesk.DataManagement.Client.Framework.Currency.FilePathAbsolute(local))
+		store.Configure(JobProcessorTests.Profile("Autocad electrical project pdf"))
+
+		Dim failed = store.RunJob("Autocad.Create.ElectricalProject.pdf", "$/Designs/Plant/Plant.wdp")
+
+		Assert.True(failed Is Nothing, failed?.StatusMsg)
+		Dim pdf = store.WebServices.DocumentService.FindLatestFilesByPaths({"$/Designs/Plant/Plant.wdp.pdf"}).Single()
+		Assert.Equal(Autodesk.Connectivity.WebServices.FileClassification.DesignRepresentation, pdf.FileClass)
+		Assert.Equal(2, New iTextSharp.text.pdf.PdfReader(store.Download(pdf)).NumberOfPages)
+	End Sub
+
 End Class
