@@ -1,3 +1,8 @@
+Imports System.IO
+Imports System.IO.Compression
+Imports Autodesk.Connectivity.WebServices
+Imports Autodesk.DataManagement.Client.Framework.Currency
+Imports iTextSharp.text.pdf
 Imports Xunit
 Imports Zalnomex.Common.Vault.Models
 
@@ -34,13 +39,62 @@ ENDSEC
 EOF
 "
 
-	''' <summary>A new store whose vault enforces its working folder and Inventor project file, as every job needs.</summary>
+#Region "Input and results"
+
+	''' <summary>A new store whose vault enforces its working folder and Inventor project file, as every job needs, and has the folder $/Designs.</summary>
 	Private Shared Function NewStore() As Store
 		Dim store As New Store()
 		store.AddFile("$/Designs.ipj")
 		Host.Program.UseProjectFile(store.WebServices, "$/Designs.ipj")
+		store.WebServices.DocumentService.AddFolder("Designs", store.WebServices.DocumentService.GetFolderRoot().Id, False)
 		Return store
 	End Function
+
+	''' <summary>Adds a file with the given content to $/Designs, with dependencies on the given files.</summary>
+	Private Shared Function AddFile(store As Store, name As String, content As Byte(), ParamArray children As Autodesk.Connectivity.WebServices.File()) As Autodesk.Connectivity.WebServices.File
+		Dim local = Path.Combine(store.Folder, "upload", name)
+		IO.File.WriteAllBytes(local, content)
+		Dim folder = store.Connection.FolderManager.GetFoldersByIds({store.WebServices.DocumentService.GetFolderByPath("$/Designs").Id}).Values.Single()
+		Dim added = store.Connection.FileManager.AddFile(folder, "test", children.Select(Function(x) New FileAssocParam With {.CldFileId = x.Id, .Typ = AssociationType.Dependency}).ToArray(),
+														 Nothing, FileClassification.None, False, New FilePathAbsolute(local))
+		Return store.WebServices.DocumentService.GetFileById(added.EntityIterationId)
+	End Function
+
+	''' <summary>
+	''' An Office Open XML package of XML parts given as name and content; the first is the main part, which the
+	''' package's relationship points at.
+	''' </summary>
+	Private Shared Function Package(ParamArray parts As String()) As Byte()
+		Using stream As New MemoryStream()
+			Using archive As New ZipArchive(stream, ZipArchiveMode.Create, True)
+				Dim relationships = "<Relationships xmlns=""http://schemas.openxmlformats.org/package/2006/relationships""><Relationship Id=""rId1"" Type=""http://schemas.openxmlformats.org/officeDocument/2006/relationships/officeDocument"" Target=""" & parts(0) & """/></Relationships>"
+				For Each part In {"_rels/.rels", relationships}.Concat(parts).Select(Function(x, i) (x, i)).GroupBy(Function(x) x.i \ 2)
+					Using writer As New StreamWriter(archive.CreateEntry(part.First().x).Open())
+						writer.Write(part.Last().x)
+					End Using
+				Next
+			End Using
+			Return stream.ToArray()
+		End Using
+	End Function
+
+	''' <summary>The text a PDF draws on its pages.</summary>
+	Private Shared Function PdfText(content As Byte()) As String
+		Dim reader As New PdfReader(content)
+		Return String.Concat(Enumerable.Range(1, reader.NumberOfPages).Select(Function(x) Text.Encoding.ASCII.GetString(reader.GetPageContent(x))))
+	End Function
+
+	''' <summary>Asserts that the job succeeded and gives the content of the design representation it added.</summary>
+	Private Shared Function Output(store As Store, failed As Job, vaultPath As String) As Byte()
+		Assert.True(failed Is Nothing, failed?.StatusMsg)
+		Dim file = store.WebServices.DocumentService.FindLatestFilesByPaths({vaultPath}).Single()
+		Assert.Equal(FileClassification.DesignRepresentation, file.FileClass)
+		Return store.Download(file)
+	End Function
+
+#End Region
+
+#Region "AutoCAD"
 
 	<Fact>
 	Public Sub AutocadPdfIsAddedAsDesignRepresentation()
@@ -50,10 +104,7 @@ EOF
 
 		Dim failed = store.RunJob("Autocad.Create.pdf", "$/Designs/Plan.dwg")
 
-		Assert.True(failed Is Nothing, failed?.StatusMsg)
-		Dim pdf = store.WebServices.DocumentService.FindLatestFilesByPaths({"$/Designs/Plan.dwg.pdf"}).Single()
-		Assert.Equal(Autodesk.Connectivity.WebServices.FileClassification.DesignRepresentation, pdf.FileClass)
-		Assert.StartsWith("%PDF", Text.Encoding.ASCII.GetString(store.Download(pdf)))
+		Assert.Contains("layout Model", PdfText(Output(store, failed, "$/Designs/Plan.dwg.pdf")))
 	End Sub
 
 	<Theory>
@@ -67,29 +118,77 @@ EOF
 
 		Dim failed = store.RunJob(jobType, "$/Designs/Plan.dwg")
 
-		Assert.True(failed Is Nothing, failed?.StatusMsg)
-		Dim output = store.WebServices.DocumentService.FindLatestFilesByPaths({"$/Designs/Plan.dwg." & extension}).Single()
-		Assert.Equal(Autodesk.Connectivity.WebServices.FileClassification.DesignRepresentation, output.FileClass)
-		Assert.StartsWith(format, Text.Encoding.ASCII.GetString(store.Download(output)))
+		Assert.StartsWith(format, Text.Encoding.ASCII.GetString(Output(store, failed, "$/Designs/Plan.dwg." & extension)))
 	End Sub
 
 	<Fact>
 	Public Sub AutocadElectricalProjectPdfHoldsAPageForEachDrawingOfTheProject()
 		Dim store = NewStore()
-		Dim drawings = {store.AddFile("$/Designs/Plant/E1.dwg", Drawing), store.AddFile("$/Designs/Plant/E2.dwg", Drawing)}
-		Dim local = IO.Path.Combine(store.Folder, "upload", "Plant.wdp")
-		IO.File.WriteAllText(local, "*[1]Plant" & vbCrLf & "Sheets\E1.dwg" & vbCrLf & "Sheets\E2.dwg" & vbCrLf)
-		store.Connection.FileManager.AddFile(store.Connection.FolderManager.GetFoldersByIds({drawings(0).FolderId}).Values.Single(), "test",
-											 drawings.Select(Function(x) New Autodesk.Connectivity.WebServices.FileAssocParam With {.CldFileId = x.Id, .Typ = Autodesk.Connectivity.WebServices.AssociationType.Dependency}).ToArray(),
-											 Nothing, Autodesk.Connectivity.WebServices.FileClassification.None, False, New Autodesk.DataManagement.Client.Framework.Currency.FilePathAbsolute(local))
+		Dim drawings = {store.AddFile("$/Designs/E1.dwg", Drawing), store.AddFile("$/Designs/E2.dwg", Drawing)}
+		AddFile(store, "Plant.wdp", Text.Encoding.ASCII.GetBytes("*[1]Plant" & vbCrLf & "Sheets\E1.dwg" & vbCrLf & "Sheets\E2.dwg" & vbCrLf), drawings)
 		store.Configure(JobProcessorTests.Profile("Autocad electrical project pdf"))
 
-		Dim failed = store.RunJob("Autocad.Create.ElectricalProject.pdf", "$/Designs/Plant/Plant.wdp")
+		Dim failed = store.RunJob("Autocad.Create.ElectricalProject.pdf", "$/Designs/Plant.wdp")
 
-		Assert.True(failed Is Nothing, failed?.StatusMsg)
-		Dim pdf = store.WebServices.DocumentService.FindLatestFilesByPaths({"$/Designs/Plant/Plant.wdp.pdf"}).Single()
-		Assert.Equal(Autodesk.Connectivity.WebServices.FileClassification.DesignRepresentation, pdf.FileClass)
-		Assert.Equal(2, New iTextSharp.text.pdf.PdfReader(store.Download(pdf)).NumberOfPages)
+		Assert.Equal(2, New PdfReader(Output(store, failed, "$/Designs/Plant.wdp.pdf")).NumberOfPages)
 	End Sub
+
+#End Region
+
+#Region "Office"
+
+	<Fact>
+	Public Sub WordPdfShowsTheFieldsUpdatedAndCheckedIn()
+		Dim store = NewStore()
+		AddFile(store, "Report.docx", Package("word/document.xml", "<w:document xmlns:w=""http://schemas.openxmlformats.org/wordprocessingml/2006/main""><w:body><w:p><w:fldSimple w:instr="" FILENAME ""><w:r><w:t>Old.docx</w:t></w:r></w:fldSimple></w:p></w:body></w:document>"))
+		store.Configure(JobProcessorTests.Profile("Word pdf", Sub(x) CType(x, JobProcessorExportWordPdf).UpdateDocumentAttributes = True))
+
+		Dim failed = store.RunJob("Word.Create.pdf", "$/Designs/Report.docx")
+
+		Assert.Contains("Field FILENAME: Report.docx", PdfText(Output(store, failed, "$/Designs/Report.docx.pdf")))
+		Dim document = store.WebServices.DocumentService.FindLatestFilesByPaths({"$/Designs/Report.docx"}).Single()
+		Assert.Equal("Property fields updated", document.Comm)
+		Using archive As New ZipArchive(New MemoryStream(store.Download(document)))
+			Assert.Contains("Report.docx", New StreamReader(archive.GetEntry("word/document.xml").Open()).ReadToEnd())
+		End Using
+	End Sub
+
+	<Fact>
+	Public Sub ExcelPdfShowsTheSheets()
+		Dim store = NewStore()
+		AddFile(store, "Prices.xlsx", Package(
+			"xl/workbook.xml", "<workbook xmlns=""http://schemas.openxmlformats.org/spreadsheetml/2006/main"" xmlns:r=""http://schemas.openxmlformats.org/officeDocument/2006/relationships""><sheets><sheet name=""Pumps"" sheetId=""1"" r:id=""rId1""/></sheets></workbook>",
+			"xl/_rels/workbook.xml.rels", "<Relationships xmlns=""http://schemas.openxmlformats.org/package/2006/relationships""><Relationship Id=""rId1"" Type=""http://schemas.openxmlformats.org/officeDocument/2006/relationships/worksheet"" Target=""worksheets/sheet1.xml""/></Relationships>",
+			"xl/worksheets/sheet1.xml", "<worksheet xmlns=""http://schemas.openxmlformats.org/spreadsheetml/2006/main""><sheetData><row r=""1""><c r=""A1"" t=""inlineStr""><is><t>P-100</t></is></c></row></sheetData></worksheet>"))
+		store.Configure(JobProcessorTests.Profile("Excel pdf"))
+
+		Dim failed = store.RunJob("Excel.Create.pdf", "$/Designs/Prices.xlsx")
+
+		Assert.Contains("Sheet Pumps", PdfText(Output(store, failed, "$/Designs/Prices.xlsx.pdf")))
+	End Sub
+
+	<Fact>
+	Public Sub VisioPdfIsAddedAsDesignRepresentation()
+		Dim store = NewStore()
+		AddFile(store, "Flow.vsdx", Package("visio/document.xml", "<VisioDocument xmlns=""http://schemas.microsoft.com/office/visio/2012/main""/>"))
+		store.Configure(JobProcessorTests.Profile("Visio pdf"))
+
+		Dim failed = store.RunJob("Visio.Create.pdf", "$/Designs/Flow.vsdx")
+
+		Assert.Contains("Flow.vsdx", PdfText(Output(store, failed, "$/Designs/Flow.vsdx.pdf")))
+	End Sub
+
+	<Fact>
+	Public Sub PowerpointPdfIsAddedAsDesignRepresentation()
+		Dim store = NewStore()
+		AddFile(store, "Review.pptx", Package("ppt/presentation.xml", "<p:presentation xmlns:p=""http://schemas.openxmlformats.org/presentationml/2006/main""/>"))
+		store.Configure(JobProcessorTests.Profile("Powerpoint pdf"))
+
+		Dim failed = store.RunJob("Powerpoint.Create.pdf", "$/Designs/Review.pptx")
+
+		Assert.Contains("Review.pptx", PdfText(Output(store, failed, "$/Designs/Review.pptx.pdf")))
+	End Sub
+
+#End Region
 
 End Class
