@@ -191,4 +191,50 @@ EOF
 
 #End Region
 
+#Region "Files"
+
+	<Fact>
+	Public Sub ImageIsTheFilesThumbnailAtTheConfiguredSize()
+		Dim store = NewStore()
+		Dim part = store.AddFile("$/Designs/Bracket.ipt")
+		Using thumbnail As New System.Drawing.Bitmap(64, 48), stream As New MemoryStream()
+			thumbnail.Save(stream, System.Drawing.Imaging.ImageFormat.Png)
+			store.VaultService.SetPropertyValue(part, New Dictionary(Of PropDef, Object) From {{store.WebServices.PropertyService.GetPropertyDefinitionsByEntityClassId("FILE").Single(Function(x) x.SysName = "Thumbnail"), stream.ToArray()}})
+		End Using
+		store.Configure(JobProcessorTests.Profile("Image", Sub(x)
+															   CType(x, JobProcessorExportImage).AttachmentType = Zalnomex.Common.Vault.Enums.AttachmentType.png
+															   CType(x, JobProcessorExportImage).Width = 120
+														   End Sub))
+
+		Dim failed = store.RunJob("Image.Create", "$/Designs/Bracket.ipt")
+
+		Using image = System.Drawing.Image.FromStream(New MemoryStream(Output(store, failed, "$/Designs/Bracket.ipt.png")))
+			Assert.Equal(New System.Drawing.Size(120, 200), image.Size)
+		End Using
+	End Sub
+
+	<Fact>
+	Public Sub EntityToDiscCopiesTheFileToThePathAndNameOfTheSchemes()
+		Dim store = NewStore()
+		Dim part = store.AddFile("$/Designs/Bracket.ipt", "bracket")
+		Dim state = store.WebServices.PropertyService.GetPropertyDefinitionsByEntityClassId("FILE").Single(Function(x) x.SysName = "State")
+		store.Configure(JobProcessorTests.Profile("Entity to disc - file", Sub(x)
+																			   Dim configuration = CType(x, JobProcessorCopyFileToDisc)
+																			   configuration.PathScheme = New PathSchemeBase("Released copies")
+																			   configuration.PathScheme.SchemeItems.Add(New PathSchemeItemStatic With {.StaticText = Path.Combine(store.Folder, "Copies") & "/"})
+																			   configuration.PathScheme.SchemeItems.Add(New PathSchemeItemPropertyVault With {.PropertyDefinition = state})
+																			   configuration.NamingScheme = New NamingSchemeBase("Copy name")
+																			   configuration.NamingScheme.SchemeItems.Add(New NamingSchemeItemAttachmentName)
+																			   configuration.NamingScheme.SchemeItems.Add(New NamingSchemeItemStatic With {.StaticText = "_copy"})
+																			   configuration.NamingScheme.SchemeItems.Add(New NamingSchemeItemAttachmentExtension)
+																		   End Sub))
+
+		Dim failed = store.RunJob("EntityToDisc.File", "$/Designs/Bracket.ipt")
+
+		Assert.True(failed Is Nothing, failed?.StatusMsg)
+		Assert.Equal("bracket", IO.File.ReadAllText(Path.Combine(store.Folder, "Copies", part.FileLfCyc.LfCycStateName, "Bracket_copy.ipt")))
+	End Sub
+
+#End Region
+
 End Class
