@@ -50,12 +50,12 @@ EOF
 		Return store
 	End Function
 
-	''' <summary>Adds a file with the given content to $/Designs, with dependencies on the given files.</summary>
-	Private Shared Function AddFile(store As Store, name As String, content As Byte(), ParamArray children As Autodesk.Connectivity.WebServices.File()) As Autodesk.Connectivity.WebServices.File
+	''' <summary>Adds a file with the given content to $/Designs, with associations of the given type to the given files.</summary>
+	Private Shared Function AddFile(store As Store, name As String, content As Byte(), Optional type As AssociationType = AssociationType.Dependency, Optional children As Autodesk.Connectivity.WebServices.File() = Nothing) As Autodesk.Connectivity.WebServices.File
 		Dim local = Path.Combine(store.Folder, "upload", name)
 		IO.File.WriteAllBytes(local, content)
 		Dim folder = store.Connection.FolderManager.GetFoldersByIds({store.WebServices.DocumentService.GetFolderByPath("$/Designs").Id}).Values.Single()
-		Dim added = store.Connection.FileManager.AddFile(folder, "test", children.Select(Function(x) New FileAssocParam With {.CldFileId = x.Id, .Typ = AssociationType.Dependency}).ToArray(),
+		Dim added = store.Connection.FileManager.AddFile(folder, "test", children?.Select(Function(x) New FileAssocParam With {.CldFileId = x.Id, .Typ = type}).ToArray(),
 														 Nothing, FileClassification.None, False, New FilePathAbsolute(local))
 		Return store.WebServices.DocumentService.GetFileById(added.EntityIterationId)
 	End Function
@@ -125,7 +125,7 @@ EOF
 	Public Sub AutocadElectricalProjectPdfHoldsAPageForEachDrawingOfTheProject()
 		Dim store = NewStore()
 		Dim drawings = {store.AddFile("$/Designs/E1.dwg", Drawing), store.AddFile("$/Designs/E2.dwg", Drawing)}
-		AddFile(store, "Plant.wdp", Text.Encoding.ASCII.GetBytes("*[1]Plant" & vbCrLf & "Sheets\E1.dwg" & vbCrLf & "Sheets\E2.dwg" & vbCrLf), drawings)
+		AddFile(store, "Plant.wdp", Text.Encoding.ASCII.GetBytes("*[1]Plant" & vbCrLf & "Sheets\E1.dwg" & vbCrLf & "Sheets\E2.dwg" & vbCrLf), children:=drawings)
 		store.Configure(JobProcessorTests.Profile("Autocad electrical project pdf"))
 
 		Dim failed = store.RunJob("Autocad.Create.ElectricalProject.pdf", "$/Designs/Plant.wdp")
@@ -233,6 +233,71 @@ EOF
 
 		Assert.True(failed Is Nothing, failed?.StatusMsg)
 		Assert.Equal("bracket", IO.File.ReadAllText(Path.Combine(store.Folder, "Copies", part.FileLfCyc.LfCycStateName, "Bracket_copy.ipt")))
+	End Sub
+
+	<Fact>
+	Public Sub WatermarkPdfStampsTheNameOfTheParentOnThePdfInTheVault()
+		Dim store = NewStore()
+		Dim drawing = store.AddFile("$/Designs/Bracket.idw")
+		Using stream As New MemoryStream()
+			Dim document As New iTextSharp.text.Document()
+			PdfWriter.GetInstance(document, stream)
+			document.Open()
+			document.Add(New iTextSharp.text.Paragraph("Bracket"))
+			document.Close()
+			AddFile(store, "Bracket.idw.pdf", stream.ToArray())
+		End Using
+		store.Configure(JobProcessorTests.Profile("Watermark - pdf", Sub(x)
+																		 Dim watermark As New WatermarkerBase("Review")
+																		 watermark.NamingScheme = New NamingSchemeBase("Review")
+																		 watermark.NamingScheme.SchemeItems.Add(New NamingSchemeItemParentName)
+																		 watermark.NamingScheme.SchemeItems.Add(New NamingSchemeItemStatic With {.StaticText = " for review"})
+																		 CType(x, JobProcessorWatermarkPdf).Watermark = watermark
+																	 End Sub))
+
+		Dim failed = store.RunJob("Watermark.pdf", "$/Designs/Bracket.idw.pdf", "ParentFileId=" & drawing.Id)
+
+		Assert.True(failed Is Nothing, failed?.StatusMsg)
+		Dim pdf = store.WebServices.DocumentService.FindLatestFilesByPaths({"$/Designs/Bracket.idw.pdf"}).Single()
+		Assert.False(pdf.CheckedOut)
+		Assert.Contains("(Bracket for review)", PdfText(store.Download(pdf)))
+	End Sub
+
+	<Fact>
+	Public Sub WatermarkPdfWithoutParentFails()
+		Dim store = NewStore()
+		store.AddFile("$/Designs/Loose.pdf")
+		store.Configure(JobProcessorTests.Profile("Watermark - pdf"))
+
+		Dim failed = store.RunJob("Watermark.pdf", "$/Designs/Loose.pdf")
+
+		Assert.Equal("Found no parent for Loose.pdf", failed?.StatusMsg)
+	End Sub
+
+	<Fact>
+	Public Sub EntityDeleteAttachmentDeletesTheMatchingAttachmentsInTheVaultAndOnDisc()
+		Dim store = NewStore()
+		Dim attachments = {store.AddFile("$/Designs/Bracket.ipt.pdf"), store.AddFile("$/Designs/Bracket.ipt.dxf")}
+		AddFile(store, "Bracket.ipt", {}, AssociationType.Attachment, attachments)
+		Dim published = Directory.CreateDirectory(Path.Combine(store.Folder, "Published")).FullName
+		IO.File.WriteAllText(Path.Combine(published, "Bracket.ipt.pdf"), "copy")
+		IO.File.WriteAllText(Path.Combine(published, "Bracket.ipt.dxf"), "copy")
+		Dim extension = store.WebServices.PropertyService.GetPropertyDefinitionsByEntityClassId("FILE").Single(Function(x) x.SysName = "Extension")
+		store.Configure(JobProcessorTests.Profile("Entity delete - attachment", Sub(x)
+																					Dim configuration = CType(x, JobProcessorDeleteAttachment)
+																					configuration.DeleteInVault = True
+																					configuration.DeleteOnDisc = True
+																					configuration.TargetPath = published
+																					configuration.DeleteOnDiscFileExtensions.Add(New Zalnomex.Common.Models.FileExtension("pdf"))
+																					configuration.AttachmentConditionLists.Add(New ConditionList("PDF") With {.Conditions = New ObjectModel.ObservableCollection(Of Condition) From {
+																						New Condition With {.PropertyDefinition = extension, .ValidationCondition = Zalnomex.Common.Vault.Enums.Condition.Is, .Value = "pdf"}}})
+																				End Sub))
+
+		Dim failed = store.RunJob("EntityDelete.Attachment", "$/Designs/Bracket.ipt")
+
+		Assert.True(failed Is Nothing, failed?.StatusMsg)
+		Assert.Equal({-1L, attachments(1).MasterId}, store.WebServices.DocumentService.FindLatestFilesByPaths({"$/Designs/Bracket.ipt.pdf", "$/Designs/Bracket.ipt.dxf"}).Select(Function(x) x.MasterId))
+		Assert.Equal({"Bracket.ipt.dxf"}, Directory.GetFiles(published).Select(Function(x) Path.GetFileName(x)))
 	End Sub
 
 #End Region
