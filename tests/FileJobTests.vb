@@ -68,9 +68,10 @@ EOF
 		Using stream As New MemoryStream()
 			Using archive As New ZipArchive(stream, ZipArchiveMode.Create, True)
 				Dim relationships = "<Relationships xmlns=""http://schemas.openxmlformats.org/package/2006/relationships""><Relationship Id=""rId1"" Type=""http://schemas.openxmlformats.org/officeDocument/2006/relationships/officeDocument"" Target=""" & parts(0) & """/></Relationships>"
-				For Each part In {"_rels/.rels", relationships}.Concat(parts).Select(Function(x, i) (x, i)).GroupBy(Function(x) x.i \ 2)
-					Using writer As New StreamWriter(archive.CreateEntry(part.First().x).Open())
-						writer.Write(part.Last().x)
+				Dim all = {"_rels/.rels", relationships}.Concat(parts).ToArray()
+				For i = 0 To all.Length - 1 Step 2
+					Using writer As New StreamWriter(archive.CreateEntry(all(i)).Open())
+						writer.Write(all(i + 1))
 					End Using
 				Next
 			End Using
