@@ -20,12 +20,19 @@ Public Class Store
 
 	Public ReadOnly Property Connection As Connection
 
+	''' <summary>The connection of the store made last.</summary>
+	Private Shared _last As Connection
+
 	Public Sub New()
+		' The program keeps facts of the vault it is connected to (such as its working folder) until
+		' the connection is released: the previous store's connection is logged out first.
+		If _last IsNot Nothing Then Autodesk.DataManagement.Client.Framework.Vault.Library.ConnectionManager.LogOut(_last)
 		Directory.CreateDirectory(Folder)
 		Environment.SetEnvironmentVariable("PDM_STORE", Folder)
 		Environment.SetEnvironmentVariable("PDM_WORKING_FOLDER", Path.Combine(Folder, "WorkingFolder"))
 		Environment.CurrentDirectory = Folder
 		Connection = Host.Program.LogOn()
+		_last = Connection
 		VaultService = New Zalnomex.Common.Vault.Services.VaultExplorer.VaultService(Connection)
 	End Sub
 

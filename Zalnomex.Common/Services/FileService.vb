@@ -95,12 +95,15 @@ Namespace Services
         End Sub
 
         ''' <summary>
-        ''' Moves the file, replacing a file of the target name and creating the target folder.
+        ''' Moves the file, replacing a file of the target name and creating the target folder. A file
+        ''' moved onto its own name stays.
         ''' </summary>
         Public Shared Sub MoveFile(sourceFileName As String, targetFileName As String, setAllUsersFullAccess As Boolean)
             CreateDir(Path.GetDirectoryName(targetFileName))
-            DeleteFile(targetFileName)
-            File.Move(sourceFileName, targetFileName)
+            If Not String.Equals(Path.GetFullPath(sourceFileName), Path.GetFullPath(targetFileName), StringComparison.OrdinalIgnoreCase) Then
+                DeleteFile(targetFileName)
+                File.Move(sourceFileName, targetFileName)
+            End If
             If setAllUsersFullAccess Then GrantAllUsersFullAccess(targetFileName)
         End Sub
 

@@ -408,7 +408,7 @@ Public MustInherit Class JobProcessorCommandsBase
                                         "Inventor.Application"), Inventor.Application)
                         Catch
                             _inventorApplication =
-                                CType(Activator.CreateInstance(Type.GetTypeFromProgID("Inventor.Application")), Inventor.Application)
+                                CType(CreateObject("Inventor.Application"), Inventor.Application)
                             ' A first Visible failure gets a short wait and one retry. A second
                             ' failure falls to the outer handler.
                             Try
