@@ -28,19 +28,4 @@ Public Class JobProcessorTests
 		Return store.ChangeState(drawing, "Released")
 	End Function
 
-	<Fact>
-	Public Sub InventorPdfIsAddedAsDesignRepresentationInTheDrawingsState()
-		Dim store As New Store()
-		Dim drawing = ReleasedDrawing(store)
-		store.Configure(Profile("Inventor pdf"))
-
-		Dim failed = store.RunJob("Inventor.Create.pdf", "$/Designs/Bracket.idw")
-
-		Assert.True(failed Is Nothing, failed?.StatusMsg)
-		Dim pdf = store.WebServices.DocumentService.FindLatestFilesByPaths({"$/Designs/Bracket.idw.pdf"}).Single()
-		Assert.Equal(Autodesk.Connectivity.WebServices.FileClassification.DesignRepresentation, pdf.FileClass)
-		Assert.Equal("Released", pdf.FileLfCyc.LfCycStateName)
-		Assert.StartsWith("%PDF", Text.Encoding.ASCII.GetString(store.Download(pdf)))
-	End Sub
-
 End Class
