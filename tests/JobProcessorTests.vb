@@ -10,7 +10,7 @@ Imports Zalnomex.Extension.iTools.Models
 Public Class JobProcessorTests
 
 	''' <summary>A profile whose container for the job type holds the configuration the configuration editor adds for it.</summary>
-	Private Shared Function Profile(containerName As String, Optional configure As Action(Of Object) = Nothing) As iToolsConfiguration
+	Friend Shared Function Profile(containerName As String, Optional configure As Action(Of Object) = Nothing) As iToolsConfiguration
 		Dim result As New iToolsConfiguration("Test")
 		Dim container = ConfigurationService.ToJobProcessorsContainers(New List(Of Object)).First(Function(x) x.Name = containerName)
 		Dim configuration = ConfigurationService.ToNewCommonConfiguration(containerName)

@@ -70,7 +70,7 @@ Namespace Services
             ' call returns a new entity, and only the first one is kept because a single entity is
             ' passed in.
             JobData.Entity = VaultService.UpdatePropertyDefinitions(JobData.Entity.ToSingleArray, dicPropDefWithValues.Keys.ToArray, AddOrRemove.Add).First
-            JobData.Entity = VaultService.SetPropertyValue(JobData.Entity, dicPropDefWithValues).First
+            JobData.Entity = JobData.VaultService.SetPropertyValue(JobData.Entity, dicPropDefWithValues).First
         End Sub
 
         Sub QueueJobAfterJob()
