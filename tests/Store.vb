@@ -25,6 +25,10 @@ Public Class Store
 		Environment.SetEnvironmentVariable("PDM_STORE", Folder)
 		Environment.SetEnvironmentVariable("PDM_WORKING_FOLDER", Path.Combine(Folder, "WorkingFolder"))
 		Environment.CurrentDirectory = Folder
+		' The program keeps the server's facts (property definitions, lifecycles, ...) until its connection is
+		' released: the previous test's store is logged off first, as a user does before logging on to another vault.
+		Dim previous = Autodesk.DataManagement.Client.Framework.Vault.Library.ConnectionManager.Current
+		If previous IsNot Nothing Then Autodesk.DataManagement.Client.Framework.Vault.Library.ConnectionManager.LogOut(previous)
 		Connection = Host.Program.LogOn()
 		VaultService = New Zalnomex.Common.Vault.Services.VaultExplorer.VaultService(Connection)
 	End Sub

@@ -35,4 +35,82 @@ Public Class VaultJobTests
 		Assert.Contains(store.WebServices.JobService.GetJobsByDate(Integer.MaxValue, DateTime.MinValue), Function(x) x.Typ = "Inventor.Create.pdf" AndAlso x.ParamArray.Any(Function(p) p.Name = "EntityId" AndAlso p.Val = latest.Id.ToString()))
 	End Sub
 
+
+	<Fact>
+	Public Sub PreProcessItemSetsPropertiesAndQueuesJobsForTheItemAndItsFiles()
+		Dim store = NewStore()
+		Dim file = store.AddFile("$/Designs/Bracket.ipt")
+		Host.Program.Main({store.Folder, "item", "$/Designs/Bracket.ipt"})
+		Dim checkedBy = store.WebServices.PropertyService.AddPropertyDefinition("Checked By", DataType.Text, {"ITEM"})
+		store.Configure(JobProcessorTests.Profile("PreProcessor - Item", Sub(x)
+																			 Dim configuration = CType(x, JobProcessorPreProcessorItem)
+																			 configuration.SetProperties.Add(New SetProperty With {.PropertyDefinition = checkedBy, .PropertyValue = "Job processor"})
+																			 configuration.Jobs.Add(New JobBase("Item.Update"))
+																			 configuration.FileJobs.Add(New JobBase("Inventor.Create.pdf"))
+																		 End Sub))
+
+		Dim failed = store.RunJob("PreProcessItem", "item:000001")
+
+		Assert.True(failed Is Nothing, failed?.StatusMsg)
+		Dim item = store.WebServices.ItemService.GetLatestItemByItemNumber("000001")
+		Assert.Equal("Job processor", store.WebServices.PropertyService.GetProperties("ITEM", {item.Id}, {checkedBy.Id}).Single().Val)
+		Dim queued = store.WebServices.JobService.GetJobsByDate(Integer.MaxValue, DateTime.MinValue)
+		Assert.Contains(queued, Function(x) x.Typ = "Item.Update" AndAlso x.ParamArray.Any(Function(p) p.Name = "EntityId" AndAlso p.Val = item.Id.ToString()))
+		Assert.Contains(queued, Function(x) x.Typ = "Inventor.Create.pdf" AndAlso x.ParamArray.Any(Function(p) p.Name = "EntityId" AndAlso p.Val = file.Id.ToString()) AndAlso
+							x.ParamArray.Any(Function(p) p.Name = "ParentItemId" AndAlso p.Val = item.Id.ToString()))
+	End Sub
+
+
+	<Fact>
+	Public Sub PreProcessChangeOrderSetsPropertiesAndQueuesJobsForItsItemsAndFiles()
+		Dim store = NewStore()
+		Dim file = store.AddFile("$/Designs/Bracket.ipt")
+		Dim drawing = store.AddFile("$/Designs/Bracket.idw")
+		Host.Program.Main({store.Folder, "item", "$/Designs/Bracket.ipt"})
+		Host.Program.Main({store.Folder, "new", "co", "CO-1"})
+		Dim item = store.WebServices.ItemService.GetLatestItemByItemNumber("000001")
+		Dim changeOrder = store.WebServices.ChangeOrderService.EditChangeOrder(Host.Program.Resolve(store.WebServices, "co:CO-1").Value)
+		store.WebServices.ChangeOrderService.UpdateChangeOrder(changeOrder.Id, changeOrder.Num, changeOrder.Title, changeOrder.Descr, changeOrder.Deadline, {item.MasterId}, Nothing, Nothing, Nothing,
+															   {drawing.MasterId}, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, 0, Nothing, Nothing)
+		Dim reason = store.WebServices.PropertyService.AddPropertyDefinition("Reason", DataType.Text, {"CO"})
+		store.Configure(JobProcessorTests.Profile("PreProcessor - Change Order", Sub(x)
+																					 Dim configuration = CType(x, JobProcessorPreProcessorChangeOrder)
+																					 configuration.SetProperties.Add(New SetProperty With {.PropertyDefinition = reason, .PropertyValue = "Released by job"})
+																					 configuration.ItemJobs.Add(New JobBase("Item.Update"))
+																					 configuration.FileJobs.Add(New JobBase("Inventor.Create.pdf"))
+																				 End Sub))
+
+		Dim failed = store.RunJob("PreProcessChangeOrder", "co:CO-1")
+
+		Assert.True(failed Is Nothing, failed?.StatusMsg)
+		Assert.Equal("Released by job", store.WebServices.PropertyService.GetProperties("CO", {changeOrder.Id}, {reason.Id}).Single().Val)
+		Dim queued = store.WebServices.JobService.GetJobsByDate(Integer.MaxValue, DateTime.MinValue)
+		Dim forChangeOrder = Function(job As Job, entityId As Long) job.ParamArray.Any(Function(p) p.Name = "EntityId" AndAlso p.Val = entityId.ToString()) AndAlso
+																   job.ParamArray.Any(Function(p) p.Name = "ParentChangeOrderId" AndAlso p.Val = changeOrder.Id.ToString())
+		Assert.Contains(queued, Function(x) x.Typ = "Item.Update" AndAlso forChangeOrder(x, item.Id))
+		Assert.Contains(queued, Function(x) x.Typ = "Inventor.Create.pdf" AndAlso forChangeOrder(x, drawing.Id))
+	End Sub
+
+	<Fact>
+	Public Sub PreProcessCustomObjectSetsPropertiesAndQueuesJobsForItsLinkedEntities()
+		Dim store = NewStore()
+		Dim file = store.AddFile("$/Designs/Bracket.ipt")
+		Host.Program.Main({store.Folder, "new", "custent", "Project", "P-100"})
+		Dim project = Host.Program.Resolve(store.WebServices, "custent:P-100").Value
+		store.WebServices.DocumentService.AddLink(project, "FILE", file.Id, "")
+		Dim customer = store.WebServices.PropertyService.AddPropertyDefinition("Customer", DataType.Text, {"CUSTENT"})
+		store.Configure(JobProcessorTests.Profile("PreProcessor - Custom Object", Sub(x)
+																					  Dim configuration = CType(x, JobProcessorPreProcessorCustomObject)
+																					  configuration.SetProperties.Add(New SetProperty With {.PropertyDefinition = customer, .PropertyValue = "Zalnomex"})
+																					  configuration.LinkedEntitiesJobs.Add(New JobBase("Inventor.Create.pdf"))
+																				  End Sub))
+
+		Dim failed = store.RunJob("PreProcessCustomObject", "custent:P-100")
+
+		Assert.True(failed Is Nothing, failed?.StatusMsg)
+		Assert.Equal("Zalnomex", store.WebServices.PropertyService.GetProperties("CUSTENT", {project}, {customer.Id}).Single().Val)
+		Assert.Contains(store.WebServices.JobService.GetJobsByDate(Integer.MaxValue, DateTime.MinValue), Function(x) x.Typ = "Inventor.Create.pdf" AndAlso
+							x.ParamArray.Any(Function(p) p.Name = "EntityId" AndAlso p.Val = file.Id.ToString()) AndAlso
+							x.ParamArray.Any(Function(p) p.Name = "ParentCustomObjectId" AndAlso p.Val = project.ToString()))
+	End Sub
 End Class

@@ -130,6 +130,9 @@ Namespace Services.VaultExplorer
             'This is to avoid locking of properties on checkedout files from being updated
             'Remove file iterations from ents and add them back to IdList via version history
             Dim IdList = New List(Of VE.IEntity)
+            ' Every entity given comes back: the updated ones, and the others (unchanged, or of a class
+            ' the base does not return) as given.
+            Dim allEntities = ents.Keys.ToList
             ' Non-file records are written through the base service. Files are split off below and
             ' updated through the explorer instead.
             IdList.AddRange(MyBase.SetPropertyValues(
@@ -192,7 +195,7 @@ Namespace Services.VaultExplorer
             End If
 
             'IdList is used to refresh UI
-            Dim allFiles = ents.Keys.Where(Function(e) Not IdList.Any(Function(e2) e2.EntityMasterId = e.EntityMasterId)).ToList
+            Dim allFiles = allEntities.Where(Function(e) Not IdList.Any(Function(e2) e2.EntityMasterId = e.EntityMasterId)).ToList
             If allFiles.Any() Then
                 IdList.AddRange(allFiles)
             End If
