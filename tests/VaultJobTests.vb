@@ -113,4 +113,45 @@ Public Class VaultJobTests
 							x.ParamArray.Any(Function(p) p.Name = "EntityId" AndAlso p.Val = file.Id.ToString()) AndAlso
 							x.ParamArray.Any(Function(p) p.Name = "ParentCustomObjectId" AndAlso p.Val = project.ToString()))
 	End Sub
+
+	<Fact>
+	Public Sub ItemUpdateLinksTheItemToTheLatestVersionOfItsFile()
+		Dim store = NewStore()
+		Dim file = store.AddFile("$/Designs/Bracket.ipt")
+		Host.Program.Main({store.Folder, "item", "$/Designs/Bracket.ipt"})
+		Dim released = store.ChangeState(file, "Released")
+		Dim queuedFor = store.WebServices.ItemService.GetLatestItemByItemNumber("000001")
+		store.Configure(JobProcessorTests.Profile("Item update", Sub(x) CType(x, JobProcessorItemUpdate).Jobs.Add(New JobBase("Inventor.Create.pdf"))))
+
+		Dim failed = store.RunJob("Item.Update", "item:000001")
+
+		Assert.True(failed Is Nothing, failed?.StatusMsg)
+		Dim item = store.WebServices.ItemService.GetLatestItemByItemNumber("000001")
+		Assert.Equal(released.Id, store.WebServices.ItemService.GetItemFileAssociationsByItemIds({item.Id}, ItemFileLnkTypOpt.Primary).Single().CldFileId)
+		Assert.Contains(store.WebServices.JobService.GetJobsByDate(Integer.MaxValue, DateTime.MinValue), Function(x) x.Typ = "Inventor.Create.pdf" AndAlso x.ParamArray.Any(Function(p) p.Name = "EntityId" AndAlso p.Val = queuedFor.Id.ToString()))
+	End Sub
+
+	<Fact>
+	Public Sub ItemUpdateDefinitionChangesTheCategoryStateAndRevisionOfTheFilesItem()
+		Dim store = NewStore()
+		store.AddFile("$/Designs/Bracket.ipt")
+		Host.Program.Main({store.Folder, "item", "$/Designs/Bracket.ipt"})
+		store.WebServices.CategoryService.AddCategory("ITEM", "Part")
+		store.Configure(JobProcessorTests.Profile("Item update definition", Sub(x)
+																				Dim configuration = CType(x, JobProcessorItemUpdateDefinition)
+																				configuration.Category = "Part"
+																				configuration.LifeCycleDefinition = "Simple Release Process"
+																				configuration.LifeCycleState = "Released"
+																				configuration.RevisionDefinition = "Standard Alphabetic Format"
+																				configuration.Revision = "B"
+																			End Sub))
+
+		Dim failed = store.RunJob("Item.Update.Definition", "$/Designs/Bracket.ipt")
+
+		Assert.True(failed Is Nothing, failed?.StatusMsg)
+		Dim item = store.WebServices.ItemService.GetLatestItemByItemNumber("000001")
+		Assert.Equal("Part", item.CatName)
+		Assert.Equal("Released", item.LfCyc.LfCycStateName)
+		Assert.Equal("B", item.RevNum)
+	End Sub
 End Class

@@ -52,6 +52,19 @@ Namespace Autodesk.Connectivity.WebServices
 			Return Store.Read(Function(d) d.CategoryById(categoryId).Cat)
 		End Function
 
+		''' <summary>A new category of an entity class, set up by an administrator: its entities start in the lifecycle and revision scheme of the class's first category.</summary>
+		Public Function AddCategory(entityClassId As String, name As String) As Cat
+			Return Store.Write(Function(d)
+								   If d.Categories.Any(Function(c) c.Cat.EntClassIdArray.Contains(entityClassId) AndAlso String.Equals(c.Cat.Name, name, StringComparison.OrdinalIgnoreCase)) Then
+									   Throw New WebServiceException($"A category '{name}' exists")
+								   End If
+								   Dim first = d.DefaultCategory(entityClassId)
+								   Dim category = New CategoryRecord With {.Cat = New Cat With {.Id = d.NewId(), .Name = name, .SysName = name, .EntClassIdArray = {entityClassId}}, .LfCycDefId = first.LfCycDefId, .RevDefId = first.RevDefId}
+								   d.Categories.Add(category)
+								   Return category.Cat
+							   End Function)
+		End Function
+
 		''' <summary>
 		''' The behaviours of a category, one configuration per name asked for: "UserDefinedProperty" (the user
 		''' properties it carries), "LifeCycle" and "RevisionScheme" (what it starts in).
