@@ -1,6 +1,11 @@
 Imports Autodesk.Connectivity.WebServices
 Imports Xunit
+Imports AttachDetach = Zalnomex.Common.Vault.Enums.AttachDetach
+Imports ConditionType = Zalnomex.Common.Vault.Enums.Condition
 Imports Zalnomex.Common.Vault.Models
+Imports Zalnomex.Common.Vault.Services
+Imports Zalnomex.Common.Vault.Utils
+Imports Zalnomex.Extension.iTools.Models
 
 ''' <summary>
 ''' The job processor's vault jobs (pre-processing, item updates, attachments, job groups, scheduled
@@ -153,5 +158,61 @@ Public Class VaultJobTests
 		Assert.Equal("Part", item.CatName)
 		Assert.Equal("Released", item.LfCyc.LfCycStateName)
 		Assert.Equal("B", item.RevNum)
+	End Sub
+
+	''' <summary>Replaces the condition lists (the editor starts with design representations only) by one met by files whose name ends with the text.</summary>
+	Private Shared Sub OnlyNameEndsWith(store As Store, text As String, conditionLists As ICollection(Of ConditionList))
+		Dim name = store.WebServices.PropertyService.GetPropertyDefinitionsByEntityClassId("FILE").First(Function(x) x.SysName = "Name")
+		Dim conditionList As New ConditionList("Name")
+		conditionList.Conditions.Add(New Condition With {.PropertyDefinition = name, .ValidationCondition = ConditionType.EndsWith, .Value = text})
+		conditionLists.Clear()
+		conditionLists.Add(conditionList)
+	End Sub
+
+	''' <summary>
+	''' A profile with a container that the standard containers lack (as a configuration imported from a file
+	''' has it), holding the configuration the editor makes for the type.
+	''' </summary>
+	Private Shared Function ProfileOwnContainer(containerName As String, jobName As String, configure As Action(Of Object)) As iToolsConfiguration
+		Dim result As New iToolsConfiguration("Test")
+		Dim container As New JobProcessorContainer(containerName, jobName)
+		Dim configuration = ConfigurationService.ToNewCommonConfiguration(containerName)
+		configure(configuration)
+		container.JobProcessors.Add(configuration)
+		result.JobProcessor.JobProcessorContainers.Add(container)
+		Return result
+	End Function
+
+	<Fact>
+	Public Sub DetachAttachmentsFromItemDetachesTheAttachmentsThatMeetTheConditions()
+		Dim store = NewStore()
+		store.AddFile("$/Designs/Bracket.ipt")
+		Dim pdf = store.AddFile("$/Designs/Bracket.pdf")
+		Dim notes = store.AddFile("$/Designs/Bracket.txt")
+		Host.Program.Main({store.Folder, "item", "$/Designs/Bracket.ipt"})
+		store.VaultService.UpdateItemAttachments(store.WebServices.ItemService.GetLatestItemByItemNumber("000001").ToItemRevision(), {pdf.ToFileIteration(), notes.ToFileIteration()}, AttachDetach.Attach)
+		store.Configure(JobProcessorTests.Profile("Detach attachments from item", Sub(x) OnlyNameEndsWith(store, ".pdf", CType(x, JobProcessorDetachAttachmentFromItem).AttachmentConditionLists)))
+
+		Dim failed = store.RunJob("DetachAttachmentsFromItem", "item:000001")
+
+		Assert.True(failed Is Nothing, failed?.StatusMsg)
+		Dim item = store.WebServices.ItemService.GetLatestItemByItemNumber("000001")
+		Assert.Equal({notes.Id}, store.WebServices.ItemService.GetAttachmentsByItemIds({item.Id}).Single().AttmtArray.Select(Function(x) x.FileId))
+	End Sub
+
+	<Fact>
+	Public Sub DetachAttachmentsFromFileDetachesTheAttachmentsThatMeetTheConditions()
+		Dim store = NewStore()
+		Dim drawing = store.AddFile("$/Designs/Bracket.idw")
+		Dim pdf = store.AddFile("$/Designs/Bracket.pdf")
+		Dim notes = store.AddFile("$/Designs/Bracket.txt")
+		store.VaultService.UpdateFileAttachments(drawing.ToFileIteration(), {pdf.ToFileIteration(), notes.ToFileIteration()}, AttachDetach.Attach)
+		store.Configure(ProfileOwnContainer("Detach attachments from file", "DetachAttachmentsFromFile", Sub(x) OnlyNameEndsWith(store, ".pdf", CType(x, JobProcessorDetachAttachmentFromFile).AttachmentConditionLists)))
+
+		Dim failed = store.RunJob("DetachAttachmentsFromFile", "$/Designs/Bracket.idw")
+
+		Assert.True(failed Is Nothing, failed?.StatusMsg)
+		Dim latest = store.WebServices.DocumentService.FindLatestFilesByPaths({"$/Designs/Bracket.idw"}).Single().ToFileIteration()
+		Assert.Equal({notes.MasterId}, store.VaultService.GetFileAttachments({latest}, True).Select(Function(x) x.EntityMasterId))
 	End Sub
 End Class
