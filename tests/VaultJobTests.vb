@@ -215,4 +215,49 @@ Public Class VaultJobTests
 		Dim latest = store.WebServices.DocumentService.FindLatestFilesByPaths({"$/Designs/Bracket.idw"}).Single().ToFileIteration()
 		Assert.Equal({notes.MasterId}, store.VaultService.GetFileAttachments({latest}, True).Select(Function(x) x.EntityMasterId))
 	End Sub
+
+	<Fact>
+	Public Sub SynchronizeAttachmentWithItemIsNotTakenByTheLoaderButAlignsTheAttachmentWhenItsEntryIsGivenIt()
+		Dim store = NewStore()
+		store.AddFile("$/Designs/Bracket.ipt")
+		Dim pdf = store.AddFile("$/Designs/Bracket.pdf")
+		Host.Program.Main({store.Folder, "item", "$/Designs/Bracket.ipt"})
+		Dim item = store.WebServices.ItemService.GetLatestItemByItemNumber("000001")
+		store.WebServices.ItemService.UpdateRevisionDefinitionAndNumbers({item.Id}, {item.RevDefId}, {"B"}, "Next revision")
+		Host.Program.Main({store.Folder, "state", "item:000001", "Released"})
+		item = store.WebServices.ItemService.GetLatestItemByItemNumber("000001")
+		store.Configure(ProfileOwnContainer("Synchronize attachment with item", "SynchronizeAttachmentWithItem", Sub(x)
+																														 CType(x, JobProcessorSynchronizeAttachmentWithItem).SynchronizeRevision = True
+																														 CType(x, JobProcessorSynchronizeAttachmentWithItem).SynchronizeState = True
+																													 End Sub))
+		Dim handler As New Zalnomex.Loader.Vault.LoaderJobProcessor()
+
+		Assert.False(handler.CanProcess("SynchronizeAttachmentWithItem"))
+		Dim entry = handler.Entries.Single()
+		entry.ExecuteJob(New Host.Program.JobProcessorServices(store.Connection), New JobProcessorJob(1, "Vault", "SynchronizeAttachmentWithItem", "", New Dictionary(Of String, String) From {
+			{"EntityClassId", "FILE"}, {"EntityId", pdf.Id.ToString()}, {"ParentItemId", item.Id.ToString()}}, 10))
+
+		Assert.Null(entry.JobException)
+		Dim latest = store.WebServices.DocumentService.FindLatestFilesByPaths({"$/Designs/Bracket.pdf"}).Single()
+		Assert.Equal("B", latest.FileRev.Label)
+		Assert.Equal("Released", latest.FileLfCyc.LfCycStateName)
+	End Sub
+
+	<Fact>
+	Public Sub QueueJobGroupQueuesTheJobsOfTheGroupNamedByTheJob()
+		Dim store = NewStore()
+		Dim file = store.AddFile("$/Designs/Bracket.idw")
+		Dim profile = JobProcessorTests.Profile("Queue jobgroup")
+		Dim group As New JobGroup With {.Key = "Release"}
+		group.Jobs.Add(New JobBase("Inventor.Create.pdf"))
+		group.Jobs.Add(New JobBase("Inventor.Create.dwf"))
+		profile.General.JobGroups.Add(group)
+		store.Configure(profile)
+
+		Dim failed = store.RunJob("QueueJobGroup", "$/Designs/Bracket.idw", "JobGroupKey=Release")
+
+		Assert.True(failed Is Nothing, failed?.StatusMsg)
+		Dim queued = store.WebServices.JobService.GetJobsByDate(Integer.MaxValue, DateTime.MinValue).Where(Function(x) x.ParamArray.Any(Function(p) p.Name = "EntityId" AndAlso p.Val = file.Id.ToString()))
+		Assert.Equal({"Inventor.Create.pdf", "Inventor.Create.dwf"}, queued.Select(Function(x) x.Typ))
+	End Sub
 End Class
