@@ -2,6 +2,7 @@ Imports Autodesk.Connectivity.WebServices
 Imports Xunit
 Imports AttachDetach = Zalnomex.Common.Vault.Enums.AttachDetach
 Imports ConditionType = Zalnomex.Common.Vault.Enums.Condition
+Imports JobPurgeAction = Zalnomex.Common.Vault.Enums.JobPurgeAction
 Imports Zalnomex.Common.Vault.Models
 Imports Zalnomex.Common.Vault.Services
 Imports Zalnomex.Common.Vault.Utils
@@ -259,5 +260,67 @@ Public Class VaultJobTests
 		Assert.True(failed Is Nothing, failed?.StatusMsg)
 		Dim queued = store.WebServices.JobService.GetJobsByDate(Integer.MaxValue, DateTime.MinValue).Where(Function(x) x.ParamArray.Any(Function(p) p.Name = "EntityId" AndAlso p.Val = file.Id.ToString()))
 		Assert.Equal({"Inventor.Create.pdf", "Inventor.Create.dwf"}, queued.Select(Function(x) x.Typ))
+	End Sub
+
+	''' <summary>
+	''' Saves the scheduled jobs as the configuration editor does (the server schedules them, the vault option
+	''' keeps them); the job processor then reads them anew, as at its start.
+	''' </summary>
+	Private Shared Sub Schedule(job As JobScheduledBase)
+		ConfigurationService.JobsScheduled = New ObjectModel.ObservableCollection(Of Object) From {job}
+		ConfigurationService.SaveScheduledJobs()
+		ConfigurationService.JobsScheduled = Nothing
+	End Sub
+
+	''' <summary>The administrator's log-on to the vault of another server (a store of its own beside this one's).</summary>
+	Private Shared Function Server(name As String) As Autodesk.Connectivity.WebServicesTools.WebServiceManager
+		Return New Autodesk.Connectivity.WebServicesTools.WebServiceManager(New Autodesk.Connectivity.WebServicesTools.UserPasswordCredentials(
+			New Autodesk.Connectivity.WebServicesTools.ServerIdentities With {.DataServer = name, .FileServer = name}, "Vault", "Administrator", ""))
+	End Function
+
+	<Fact>
+	Public Sub ScheduledJobRouteMovesTheJobsOfTheRouterFromOneServerToTheOther()
+		Dim store = NewStore()
+		Dim siteA = Server("SiteA")
+		Dim siteB = Server("SiteB")
+		siteA.JobService.AddJob("Inventor.Create.pdf", "Bracket.idw", {New JobParam With {.Name = "EntityId", .Val = "42"}}, 10)
+		siteA.JobService.AddJob("Inventor.Create.dwf", "Bracket.idw", {New JobParam With {.Name = "EntityId", .Val = "42"}}, 10)
+		Dim route As New JobScheduledJobRoute()
+		Dim router As New JobRouter With {.UserName = "Administrator", .FromDataServer = "SiteA", .FromFileServer = "SiteA", .ToDataServer = "SiteB", .ToFileServer = "SiteB", .OnlySpecifiedJobs = True}
+		router.JobNames.Add(New JobNameBase("Inventor.Create.pdf"))
+		CType(route.JobRouting, JobRouting).JobRouters.Add(router)
+		Schedule(route)
+
+		Host.Program.RunJobs(store.Connection)
+
+		Assert.Empty(store.WebServices.JobService.GetJobsByDate(Integer.MaxValue, DateTime.MinValue))
+		Assert.Equal({"Inventor.Create.dwf"}, siteA.JobService.GetJobsByDate(Integer.MaxValue, DateTime.MinValue).Select(Function(x) x.Typ))
+		Dim routed = siteB.JobService.GetJobsByDate(Integer.MaxValue, DateTime.MinValue).Single()
+		Assert.Equal("Inventor.Create.pdf", routed.Typ)
+		Assert.Equal("42", routed.ParamArray.Single(Function(x) x.Name = "EntityId").Val)
+	End Sub
+
+	<Fact>
+	Public Sub ScheduledJobPurgeResubmitsTheFailedJobsOfThePurgerOnce()
+		Dim store = NewStore()
+		store.AddFile("$/Designs/Bracket.idw")
+		Dim pdf = store.RunJob("Inventor.Create.pdf", "$/Designs/Bracket.idw")
+		Dim dwf = store.RunJob("Inventor.Create.dwf", "$/Designs/Bracket.idw")
+		Dim purge As New JobScheduledJobPurge()
+		Dim purger As New JobPurger With {.ErrorMessage = "No active iTools configuration", .Action = JobPurgeAction.Resubmit, .OnlySpecifiedJobs = True}
+		purger.JobNames.Add(New JobNameBase("Inventor.Create.pdf"))
+		CType(purge.JobPurging, JobPurging).JobPurgers.Add(purger)
+		Schedule(purge)
+
+		Host.Program.RunJobs(store.Connection)
+
+		' The resubmitted job ran in the same pass and failed again: there is still no configuration.
+		Dim queued = store.WebServices.JobService.GetJobsByDate(Integer.MaxValue, DateTime.MinValue)
+		Assert.Equal(2, queued.Length)
+		Assert.Equal(dwf.Id, queued.Single(Function(x) x.Typ = "Inventor.Create.dwf").Id)
+		Dim resubmitted = queued.Single(Function(x) x.Typ = "Inventor.Create.pdf")
+		Assert.NotEqual(pdf.Id, resubmitted.Id)
+		Assert.Equal(JobStatus.Failure, resubmitted.StatusCode)
+		Assert.Equal("1", resubmitted.ParamArray.Single(Function(x) x.Name = "JobResubmitCount").Val)
 	End Sub
 End Class
