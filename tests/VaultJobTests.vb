@@ -138,6 +138,17 @@ Public Class VaultJobTests
 	End Sub
 
 	<Fact>
+	Public Sub ItemUpdateOfAFileQueuedWithoutItsItemFailsWithTheCodesMessage()
+		Dim store = NewStore()
+		store.AddFile("$/Designs/Bracket.ipt")
+		store.Configure(JobProcessorTests.Profile("Item update"))
+
+		Dim failed = store.RunJob("Item.Update", "$/Designs/Bracket.ipt")
+
+		Assert.Equal("Failed to get item id, job do not derive from item", failed?.StatusMsg)
+	End Sub
+
+	<Fact>
 	Public Sub ItemUpdateDefinitionChangesTheCategoryStateAndRevisionOfTheFilesItem()
 		Dim store = NewStore()
 		store.AddFile("$/Designs/Bracket.ipt")
