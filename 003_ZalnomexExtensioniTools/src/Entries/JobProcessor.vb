@@ -59,7 +59,8 @@ Namespace Entries
 									"Inventor.Create.stl",
 								  "Inventor.Create.obj",
 									  "Autocad.Create.ElectricalProject.pdf",
-									  "Powerpoint.Create.pdf"}.ToList
+									  "Powerpoint.Create.pdf",
+									  "SynchronizeAttachmentWithItem"}.ToList
 				' Drops a name only if a configured job with that name is inactive. Unconfigured
 				' names stay supported. Example: one inactive "Inventor.Create.pdf" entry leaves
 				' 44 of 45.
