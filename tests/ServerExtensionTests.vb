@@ -13,8 +13,12 @@ Imports Rule = Zalnomex.Common.Vault.Enums.Condition
 Public Class ServerExtensionTests
 	Implements IDisposable
 
-	''' <summary>Each test is one run of the server: it loads its extensions as the host example's state verb does.</summary>
+	''' <summary>
+	''' Each test is one run of the server: it starts without the handlers of an earlier run in this process
+	''' (the host example's state verb in other tests starts one too) and loads its extensions as that verb does.
+	''' </summary>
 	Public Sub New()
+		Dispose()
 		Call New Zalnomex.Loader.Vault.LoaderWebService().OnLoad()
 	End Sub
 
