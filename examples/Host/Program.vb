@@ -85,7 +85,8 @@ ENTITY: a vault path ($/Folder/File.ipt or $/Folder), item:NUMBER, co:NUMBER or 
 			End Select
 			Return 0
 		Catch ex As Exception
-			Console.WriteLine($"failed: {ex}")
+			Console.WriteLine($"failed: {ex.Message}")
+			If Environment.GetEnvironmentVariable("HOST_DEBUG") IsNot Nothing Then Console.WriteLine(ex.ToString())
 			Return 2
 		End Try
 	End Function
