@@ -1,12 +1,14 @@
 ' The host example: does the part of the hosts (the explorer, the job processor and the server) over a
 ' stand-in store folder, through the loaders the real hosts call. See README, "Start".
 Imports System.IO
+Imports Autodesk.Connectivity.Explorer.Extensibility
 Imports Autodesk.Connectivity.JobProcessor.Extensibility
 Imports Autodesk.Connectivity.WebServices
 Imports Autodesk.DataManagement.Client.Framework.Currency
 Imports Autodesk.DataManagement.Client.Framework.Vault.Currency.Connections
 Imports Zalnomex.Common.Vault.Models
 Imports Zalnomex.Loader.Vault
+Imports ExtensionSettings = Zalnomex.Extension.iTools.Services.ConfigurationService
 Imports VDF = Autodesk.DataManagement.Client.Framework
 
 Public Module Program
@@ -165,8 +167,70 @@ ENTITY: a vault path ($/Folder/File.ipt or $/Folder), item:NUMBER, co:NUMBER or 
 
 	''' <summary>The explorer: starts the extension, logs on and runs a command on a selection.</summary>
 	Function RunExplorerCommand(connection As Connection, commandId As String, selection As IEnumerable(Of String)) As Integer
-		Throw New NotImplementedException()
+		UseFullLocalPaths()
+		Dim application As New ExplorerApplication(connection)
+		Dim explorer As IExplorerExtension = New LoaderExplorer()
+		explorer.OnStartup(application)
+		explorer.OnLogOn(application)
+		For Each site In explorer.CommandSites()
+			Console.WriteLine($"site {site.Id} at {site.Location}: {String.Join(", ", site.Commands.Select(Function(x) x.Id))}")
+		Next
+		For Each detailTab In explorer.DetailTabs()
+			Console.WriteLine($"tab {detailTab.Id} for {detailTab.SelectionType}")
+		Next
+		For Each hidden In explorer.HiddenCommands()
+			Console.WriteLine($"hidden {hidden}")
+		Next
+		Dim command = explorer.CommandSites().SelectMany(Function(x) x.Commands).FirstOrDefault(Function(x) x.Id = commandId)
+		If command Is Nothing Then
+			Console.WriteLine($"no command {commandId}")
+			Return 1
+		End If
+		Dim context As New CommandContext(selection.Select(Function(x) ToSelection(connection.WebServiceManager, x)))
+		command.OnExecute(context)
+		Console.WriteLine($"{commandId} executed")
+		If context.GoToLocation IsNot Nothing Then Console.WriteLine($"go to {context.GoToLocation.TypeId} {context.GoToLocation.Path}")
+		explorer.OnShutdown(application)
+		Return 0
 	End Function
+
+	''' <summary>
+	''' The extension's local files (configuration mirror, work-folder states) by their full paths: Mono
+	''' finds a relative Windows path when it reads or writes, but File.Exists doesn't (see README Notes).
+	''' </summary>
+	Public Sub UseFullLocalPaths()
+		ExtensionSettings.iToolsLocalConfigurationPath = Path.GetFullPath(Path.Combine(ExtensionSettings.LocalConfigurationsPath, ExtensionSettings.iToolsConfigurationVaultStorageKey))
+		ExtensionSettings.iToolsWorkfolderSynchronizationStatesPath = Path.GetFullPath(Path.Combine(ExtensionSettings.LocalConfigurationsPath, ExtensionSettings.iToolsWorkfolderSynchronizationStatesStorageKey))
+	End Sub
+
+	''' <summary>An entity named on the command line as the explorer selects it: a file by its master id, an item by its version.</summary>
+	Public Function ToSelection(ws As Autodesk.Connectivity.WebServicesTools.WebServiceManager, name As String) As Selection
+		Dim entity = Resolve(ws, name)
+		Select Case entity.Key
+			Case "FILE" : Return New Selection(ws.DocumentService.GetFileById(entity.Value).MasterId, name.Substring(name.LastIndexOf("/"c) + 1), SelectionTypeId.File)
+			Case "FLDR" : Return New Selection(entity.Value, name, SelectionTypeId.Folder)
+			Case "ITEM" : Return New Selection(entity.Value, name.Substring(5), SelectionTypeId.Item)
+			Case "CO" : Return New Selection(entity.Value, name.Substring(3), SelectionTypeId.ChangeOrder)
+			Case Else
+				Dim definitionId = ws.CustomEntityService.GetCustomEntitiesByIds({entity.Value}).First().CustEntDefId
+				Return New Selection(entity.Value, name.Substring(8), New SelectionTypeId(ws.CustomEntityService.GetAllCustomEntityDefinitions().First(Function(x) x.Id = definitionId).Name))
+		End Select
+	End Function
+
+	''' <summary>The explorer as the extension sees it: the connection of the user logged on, its icon and its own commands.</summary>
+	Class ExplorerApplication
+		Implements IApplication
+
+		Public Sub New(connection As Connection)
+			Me.Connection = connection
+		End Sub
+
+		Public ReadOnly Property Connection As Connection Implements IApplication.Connection
+
+		Public ReadOnly Property Icon As Drawing.Icon = Drawing.SystemIcons.Application Implements IApplication.Icon
+
+		Public ReadOnly Property CommandIds As IEnumerable(Of String) = {"File.CheckIn", "File.CheckOut", "File.UndoCheckOut", "File.Delete", "File.Rename", "Folder.New", "Folder.Delete", "Item.Assign", "Item.Delete"} Implements IApplication.CommandIds
+	End Class
 
 	''' <summary>What the job processor hands a job handler: its connection and its CAD server.</summary>
 	Class JobProcessorServices

@@ -93,7 +93,12 @@ Namespace Services
 			{"NamingSchemeItemPropertyVault", GetType(NamingSchemeItemPropertyVault)},
 			{"NamingSchemeItemPropertyVaultParentItem", GetType(NamingSchemeItemPropertyVaultParentItem)},
 			{"NamingSchemeItemStatic", GetType(NamingSchemeItemStatic)},
-			{"NamingSchemeItemVariable", GetType(NamingSchemeItemVariable)}
+			{"NamingSchemeItemVariable", GetType(NamingSchemeItemVariable)},
+			{"VaultExplorerHiddenCommandBase", GetType(VaultExplorerHiddenCommandBase)},
+			{"ComputerBase", GetType(ComputerBase)},
+			{"ComputerGroupBase", GetType(ComputerGroupBase)},
+			{"UserBase", GetType(UserBase)},
+			{"UserGroupBase", GetType(UserGroupBase)}
 		}
 
 		''' <summary>

@@ -6,6 +6,8 @@ Imports System.Globalization
 Namespace System.Windows
 	Public Class FrameworkElement
 		Inherits UIElement
+
+		Public Property DataContext As Object
 	End Class
 
 	Public Class FrameworkContentElement
