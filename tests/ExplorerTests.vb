@@ -1,4 +1,5 @@
 Imports System.Collections.ObjectModel
+Imports System.IO
 Imports System.Reflection
 Imports Autodesk.Connectivity.Explorer.Extensibility
 Imports Xunit
@@ -12,7 +13,7 @@ Imports Configurations = Zalnomex.Extension.iTools.Services.ConfigurationService
 ''' <summary>
 ''' The explorer's jobs, through the command set as the loader creates it. The licence stand-in
 ''' refuses, so the log-on attaches no handler: a test attaches the command set's own handler to
-''' its command, as the log-on would, and executes the command.
+''' its command, as the log-on would, and executes the command on a selection.
 ''' </summary>
 Public Class ExplorerTests
 
@@ -22,11 +23,14 @@ Public Class ExplorerTests
 	''' </summary>
 	Private Class Explorer
 
+		Private ReadOnly _store As Store
+
 		Public ReadOnly Property Extension As IExplorerExtension
 
 		Public ReadOnly Property Commands As VaultExplorerCommands
 
 		Public Sub New(store As Store, profile As iToolsConfiguration)
+			_store = store
 			store.Configure(profile)
 			Host.Program.UseFullLocalPaths()
 			Zalnomex.Common.Services.ConfigurationService.SerializeToJsonString(New ObservableCollection(Of iToolsConfiguration) From {profile}, Configurations.iToolsLocalConfigurationPath)
@@ -40,65 +44,74 @@ Public Class ExplorerTests
 			Commands = entry.GetType().GetProperty("_commands", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(entry)
 		End Sub
 
+		Public Function Command(id As String) As CommandItem
+			Return Extension.CommandSites().SelectMany(Function(x) x.Commands).First(Function(x) x.Id = id)
+		End Function
+
+		''' <summary>Attaches the command set's handler (by name) to the command as the log-on would, and runs it on the entities.</summary>
+		Public Function Execute(command As CommandItem, handler As String, ParamArray entities As String()) As CommandContext
+			AddHandler command.Execute, DirectCast([Delegate].CreateDelegate(GetType(EventHandler(Of CommandItemEventArgs)), Commands, handler), EventHandler(Of CommandItemEventArgs))
+			Dim context As New CommandContext(entities.Select(Function(x) Host.Program.ToSelection(_store.WebServices, x)))
+			command.OnExecute(context)
+			Return context
+		End Function
+
 	End Class
 
-	''' <summary>A container of the class ids, checked.</summary>
+	''' <summary>A container for the class ids, checked.</summary>
 	Private Shared Function Menu(Of T As MenuContainer)(container As T, ParamArray classIds As String()) As T
+		container.DisplayName = container.Name
 		For Each classId In classIds
 			container.EntityClasses.Add(New EntityClass(classId) With {.ClassIdChecked = True, .InternalId = classId})
 		Next
 		Return container
 	End Function
 
-	<Fact>
-	Public Sub Experiment()
-		Dim store As New Store()
+	''' <summary>A profile whose job menu for the class ids queues a job of the type.</summary>
+	Private Shared Function JobMenu(jobType As String, ParamArray classIds As String()) As iToolsConfiguration
 		Dim profile As New iToolsConfiguration("Test")
-		With profile.General
-			.EnableNumberReserve = True
-			.EnableQuickNewFileDialog = True
-			.EnableAttachmentManager = True
-			.EnableWorkFolderManager = True
-			.EnableFoldersReplication = True
-			.EnableAttachFromDisc = True
-			.EnableUsesWhereUsed = True
-			.EnableAttachmentTab = True
-		End With
-		Dim queuers = Menu(New JobQueuerMenuContainer("Jobs") With {.DisplayName = "Jobs"}, "FILE", "ITEM", "CO", "FLDR", "Doc")
-		Dim queuer = New JobQueuerBase("Pdf")
-		queuer.Jobs.Add(New JobBase("Inventor.Create.pdf"))
+		Dim queuers = Menu(New JobQueuerMenuContainer("Jobs"), classIds)
+		Dim queuer As New JobQueuerBase("Pdf")
+		queuer.Jobs.Add(New JobBase(jobType))
 		queuers.JobQueuers.Add(queuer)
 		profile.JobQueuer.JobQueuerMenuContainers.Add(queuers)
-		Dim collectors = Menu(New AttachmentCollectorMenuContainer("Collect") With {.DisplayName = "Collect"}, "FILE", "FLDR")
-		collectors.AttachmentCollectors.Add(ConfigurationService.ToNewCommonConfiguration("AttachmentCollectorPdf"))
-		profile.Attachment.AttachmentCollectorMenuContainers.Add(collectors)
-		Dim projects = Menu(New QuickProjectMenuContainer("Projects") With {.DisplayName = "Projects"}, "FLDR")
-		projects.QuickProjects.Add(New QuickProjectFolder("Project"))
-		profile.QuickProject.QuickProjectMenuContainers.Add(projects)
-		Dim news = Menu(New QuickNewMenuContainer("New") With {.DisplayName = "New"}, "FLDR")
-		news.QuickNews.Add(New QuickNewFolder("Folder"))
-		profile.QuickNew.QuickNewMenuContainers.Add(news)
-		Dim processes = Menu(New QuickProcessMenuContainer("Run") With {.DisplayName = "Run"}, "FILE")
-		processes.QuickProcesses.Add(New QuickProcess("Echo"))
-		profile.QuickProcess.QuickProcessMenuContainers.Add(processes)
-		Dim card As New DataCard("Card") With {.DisplayName = "Card"}
-		card.EntityClasses.Add(New EntityClass("FILE") With {.ClassIdChecked = True})
-		card.Tabs.Add(New DataCardTabControlTab("General"))
-		profile.DataCard.DataCards.Add(card)
-		profile.CommandsConfiguration.VaultExplorerHiddenCommands.Add(New VaultExplorerHiddenCommandBase("File.Delete"))
-		Dim filters = Menu(New UsesFilterMenuContainer("Uses") With {.DisplayName = "Uses"}, "FILE")
-		filters.UsesFilters.Add(New UsesFilterFile("Drawings"))
-		profile.UsesFilter.UsesFilterMenuContainers.Add(filters)
+		Return profile
+	End Function
+
+	Private Shared Function Jobs(store As Store) As Autodesk.Connectivity.WebServices.Job()
+		Return store.WebServices.JobService.GetJobsByDate(Integer.MaxValue, DateTime.MinValue)
+	End Function
+
+#Region "Jobs"
+
+	<Fact>
+	Public Sub QueueJobsQueuesTheMenusJobForTheSelectedFiles()
+		Dim store As New Store()
+		Dim file = store.AddFile("$/Designs/Bracket.idw")
+		Dim profile = JobMenu("Inventor.Create.pdf", "FILE")
 		Dim explorer As New Explorer(store, profile)
-		For Each site In explorer.Extension.CommandSites()
-			Console.WriteLine($"site {site.Id} at {site.Location}: {String.Join(", ", site.Commands.Select(Function(x) x.Id))}")
-		Next
-		For Each detailTab In explorer.Extension.DetailTabs()
-			Console.WriteLine($"tab {detailTab.Id} for {detailTab.SelectionType}")
-		Next
-		For Each hidden In explorer.Extension.HiddenCommands()
-			Console.WriteLine($"hidden {hidden}")
-		Next
+
+		explorer.Execute(explorer.Command("FILE." & profile.JobQueuer.JobQueuerMenuContainers(0).JobQueuers(0).Id), "QueueJobs", "$/Designs/Bracket.idw")
+
+		Dim job = Jobs(store).Single()
+		Assert.Equal("Inventor.Create.pdf", job.Typ)
+		Assert.Equal(file.Id.ToString(), job.ParamArray.First(Function(x) x.Name = "EntityId").Val)
+		Assert.Equal("Administrator", job.ParamArray.First(Function(x) x.Name = "QueuedByUserName").Val)
 	End Sub
+
+	<Fact>
+	Public Sub ReplicateFoldersCreatesTheWorkFolderOfTheFolderAndItsSubfolders()
+		Dim store As New Store()
+		store.AddFile("$/Designs/Frames/Left/Beam.ipt")
+		Dim profile As New iToolsConfiguration("Test")
+		profile.General.EnableFoldersReplication = True
+		Dim explorer As New Explorer(store, profile)
+
+		explorer.Execute(explorer.Command("iTools.ReplicatefolderCommandId"), "ReplicateFolders", "$/Designs/Frames")
+
+		Assert.True(Directory.Exists(Path.Combine(store.Folder, "WorkingFolder", "Designs", "Frames", "Left")))
+	End Sub
+
+#End Region
 
 End Class
