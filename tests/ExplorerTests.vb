@@ -112,6 +112,47 @@ Public Class ExplorerTests
 		Assert.True(Directory.Exists(Path.Combine(store.Folder, "WorkingFolder", "Designs", "Frames", "Left")))
 	End Sub
 
+	<Fact>
+	Public Sub SynchronizeWorkfolderDownloadsTheFolderAndRecordsItsState()
+		Dim store As New Store()
+		store.AddFile("$/Library/Std/Nut.ipt")
+		Dim shutdownScript = store.AddFile("$/Scripts/stop.cmd")
+		Dim profile As New iToolsConfiguration("Test")
+		profile.WorkFolder.Synchronizations.Add(New SynchronizationFolder("Library") With {.Folder = store.WebServices.DocumentService.GetFolderByPath("$/Library"), .ShutdownScript = shutdownScript, .SynchronizationId = "7"})
+		Dim explorer As New Explorer(store, profile)
+
+		explorer.Commands.SynchronizeWorkfolder()
+
+		Assert.True(IO.File.Exists(Path.Combine(store.Folder, "WorkingFolder", "Library", "Std", "Nut.ipt")))
+		Assert.True(IO.File.Exists(Path.Combine(store.Folder, "WorkingFolder", "Scripts", "stop.cmd")))
+		Dim state = Zalnomex.Common.Services.ConfigurationService.DeserializeJsonStringFromDisc(Of List(Of SynchronizationStatus))(Configurations.iToolsWorkfolderSynchronizationStatesPath).Single()
+		Assert.Equal("7", state.LastSynchronizedId)
+		Assert.EndsWith("stop.cmd", state.ShutDownScripts.Single())
+	End Sub
+
+	<Fact>
+	Public Sub ShutdownRunsTheRecordedShutdownScriptsOnce()
+		Dim store As New Store()
+		Dim script = Path.Combine(store.Folder, "stop.sh")
+		IO.File.WriteAllText(script, $"#!/bin/sh{vbLf}echo stopped > ""{store.Folder}/stopped.txt""{vbLf}")
+		Process.Start("chmod", $"+x ""{script}""").WaitForExit()
+		Dim profile As New iToolsConfiguration("Test")
+		Dim synchronization As New SynchronizationFolder("Library")
+		profile.WorkFolder.Synchronizations.Add(synchronization)
+		Dim explorer As New Explorer(store, profile)
+		Zalnomex.Common.Services.ConfigurationService.SerializeToJsonString({New SynchronizationStatus(synchronization) With {.ShutDownScripts = New List(Of String) From {script}}}, Configurations.iToolsWorkfolderSynchronizationStatesPath)
+
+		explorer.Extension.OnShutdown(New Host.Program.ExplorerApplication(store.Connection))
+
+		Dim stopped = Path.Combine(store.Folder, "stopped.txt")
+		For wait = 1 To 50
+			If IO.File.Exists(stopped) Then Exit For
+			Threading.Thread.Sleep(100)
+		Next
+		Assert.True(IO.File.Exists(stopped))
+		Assert.Empty(Zalnomex.Common.Services.ConfigurationService.DeserializeJsonStringFromDisc(Of List(Of SynchronizationStatus))(Configurations.iToolsWorkfolderSynchronizationStatesPath).Single().ShutDownScripts)
+	End Sub
+
 #End Region
 
 End Class

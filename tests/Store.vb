@@ -27,6 +27,9 @@ Public Class Store
 		Environment.CurrentDirectory = Folder
 		Connection = Host.Program.LogOn()
 		VaultService = New Zalnomex.Common.Vault.Services.VaultExplorer.VaultService(Connection)
+		' The working folder of this store's machine; the program keeps the one it found first.
+		Connection.WorkingFoldersManager.SetWorkingFolder("$", New FolderPathAbsolute(Path.Combine(Folder, "WorkingFolder")))
+		VaultService.WorkFolder = String.Empty
 	End Sub
 
 	Public ReadOnly Property VaultService As Zalnomex.Common.Vault.Services.VaultExplorer.VaultService
