@@ -78,6 +78,46 @@ Public Class ExplorerTests
 		Return profile
 	End Function
 
+	''' <summary>
+	''' A view of the program as its constructor leaves it, without its markup (which can't be loaded
+	''' here): the named elements the code uses are set as the markup would set them.
+	''' </summary>
+	Private Shared Function View(Of T)(ParamArray elements As String()) As T
+		Dim result = DirectCast(Runtime.Serialization.FormatterServices.GetUninitializedObject(GetType(T)), T)
+		For Each element In elements.Select(Function(x) GetType(T).GetProperty(x, BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.Instance))
+			element.SetValue(result, Activator.CreateInstance(element.PropertyType))
+		Next
+		Return result
+	End Function
+
+	''' <summary>What the program reported as an error (the dialogs of the stand-ins write it to the error output) while the action ran.</summary>
+	Private Shared Function Errors(action As Action) As String
+		Dim original = Console.Error
+		Dim written As New StringWriter()
+		Console.SetError(written)
+		Try
+			action()
+		Catch ex As PlatformNotSupportedException
+			written.WriteLine(ex.Message)
+		Finally
+			Console.SetError(original)
+		End Try
+		Return written.ToString()
+	End Function
+
+	''' <summary>
+	''' Waits until background work is done, handling what it hands back to this thread meanwhile as
+	''' the explorer's message loop does (the command set's Windows Forms control made this the UI thread).
+	''' </summary>
+	Private Shared Sub WaitFor(done As Func(Of Boolean))
+		For wait = 1 To 100
+			If done() Then Return
+			System.Windows.Forms.Application.DoEvents()
+			Threading.Thread.Sleep(50)
+		Next
+		Assert.True(done())
+	End Sub
+
 	Private Shared Function Jobs(store As Store) As Autodesk.Connectivity.WebServices.Job()
 		Return store.WebServices.JobService.GetJobsByDate(Integer.MaxValue, DateTime.MinValue)
 	End Function
@@ -145,12 +185,63 @@ Public Class ExplorerTests
 		explorer.Extension.OnShutdown(New Host.Program.ExplorerApplication(store.Connection))
 
 		Dim stopped = Path.Combine(store.Folder, "stopped.txt")
-		For wait = 1 To 50
-			If IO.File.Exists(stopped) Then Exit For
-			Threading.Thread.Sleep(100)
-		Next
-		Assert.True(IO.File.Exists(stopped))
+		WaitFor(Function() IO.File.Exists(stopped))
 		Assert.Empty(Zalnomex.Common.Services.ConfigurationService.DeserializeJsonStringFromDisc(Of List(Of SynchronizationStatus))(Configurations.iToolsWorkfolderSynchronizationStatesPath).Single().ShutDownScripts)
+	End Sub
+
+	<Fact>
+	Public Sub WorkfolderManagerDeletesTheSelectedLocalFilesAndPurgesUnchangedCopies()
+		Dim store As New Store()
+		Dim vaulted = store.AddFile("$/Designs/Bracket.ipt")
+		Dim profile As New iToolsConfiguration("Test")
+		profile.General.EnableWorkFolderManager = True
+		Dim explorer As New Explorer(store, profile)
+		Dim designs = Path.Combine(store.Folder, "WorkingFolder", "Designs")
+		store.VaultService.AcquireFileProgress(New Autodesk.DataManagement.Client.Framework.Vault.Currency.Entities.FileIteration(store.Connection, vaulted))
+		IO.File.WriteAllText(Path.Combine(designs, "Notes.txt"), "local")
+
+		' The command opens the manager window, which can't be created here; its view model does the work.
+		Assert.Contains("WPF views can't be shown here", Errors(Sub() explorer.Execute(explorer.Command("iTools.ManageWorkfolderCommandId"), "ManageWorkfolder", "$/Designs")))
+		Dim control = View(Of Zalnomex.Common.Vault.Views.Controls.WorkfolderManagerControl)("FilesListView")
+		Dim manager As New Zalnomex.Common.Vault.ViewModels.WorkfolderManagerControlViewModel(control) With {
+			.RootFolder = store.Connection.FolderManager.GetFoldersByIds({store.WebServices.DocumentService.GetFolderByPath("$/Designs").Id}).Values.Single()}
+		manager.SelectedWorkfolderEntity = New Zalnomex.Common.Vault.Models.WorkfolderEntity(Path.Combine(designs, "Notes.txt"))
+		manager.Files.Add(manager.SelectedWorkfolderEntity)
+		CObj(control).FilesListView.SelectedItems.Add(manager.SelectedWorkfolderEntity)
+		manager.DeleteSelectedFilesCommand.Execute(Nothing)
+		WaitFor(Function() If(manager.Status, "").StartsWith("Files in list"))
+		manager.PurgeWorkfolderCommand.Execute(Nothing)
+		WaitFor(Function() manager.Status = "Purge done...")
+
+		Assert.Empty(manager.Files)
+		Assert.False(Directory.Exists(designs))
+	End Sub
+
+#End Region
+
+#Region "Windows"
+
+	''' <summary>The commands and tabs whose only result is a window: each reaches the creation of its view.</summary>
+	<Fact>
+	Public Sub WindowCommandsAndTabsReachTheirViews()
+		Dim store As New Store()
+		store.AddFile("$/Designs/Bracket.ipt")
+		Dim profile As New iToolsConfiguration("Test")
+		profile.General.EnableNumberReserve = True
+		profile.General.EnableAttachmentManager = True
+		profile.General.EnableUsesWhereUsed = True
+		profile.General.EnableAttachmentTab = True
+		Dim explorer As New Explorer(store, profile)
+
+		For Each entry In {("iTools.ManageiToolsConfigurationCommandId", "ManageConfiguration"), ("iTools.AboutCommandId", "About"),
+							 ("iTools.ReserveNumbersCommandId", "ReserveNumbers"), ("iTools.AttachmentsFileCommandId", "ManageAttachmentsFile")}
+			Assert.Contains("WPF views can't be shown here", Errors(Sub() explorer.Execute(explorer.Command(entry.Item1), entry.Item2, "$/Designs/Bracket.ipt")))
+		Next
+		For Each detailTab In {("iTools.FileUsesWhereUsedTabId", "UsesWhereUsedTabSelectionChanged"), ("iTools.FileAttachmentTabId", "AttachmentTabSelectionChanged")}
+			Dim paneTab = explorer.Extension.DetailTabs().Single(Function(x) x.Id = detailTab.Item1)
+			AddHandler paneTab.SelectionChanged, DirectCast([Delegate].CreateDelegate(GetType(EventHandler(Of SelectionChangedEventArgs)), explorer.Commands, detailTab.Item2), EventHandler(Of SelectionChangedEventArgs))
+			Assert.Contains("WPF views can't be shown here", Errors(Sub() paneTab.OnSelectionChanged(New SelectionContext(Host.Program.ToSelection(store.WebServices, "$/Designs/Bracket.ipt"), Activator.CreateInstance(paneTab.ControlType)))))
+		Next
 	End Sub
 
 #End Region

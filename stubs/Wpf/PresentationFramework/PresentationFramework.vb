@@ -20,6 +20,19 @@ Namespace System.Windows
 
 	Public Class Window
 		Inherits Controls.ContentControl
+
+		Public Property ShowActivated As Boolean = True
+
+		Public Sub Show()
+		End Sub
+
+		''' <summary>No one can answer here: the window closes at once, without a result (False).</summary>
+		Public Function ShowDialog() As Boolean?
+			Return False
+		End Function
+
+		Public Sub Close()
+		End Sub
 	End Class
 
 	Public Class Application
@@ -208,6 +221,9 @@ Namespace System.Windows.Controls
 
 	Public Class ListBox
 		Inherits Primitives.Selector
+
+		''' <summary>The items the user selected.</summary>
+		Public ReadOnly Property SelectedItems As Collections.IList = New Collections.ArrayList()
 	End Class
 
 	Public Class ListView

@@ -5,6 +5,10 @@ Namespace System.Windows.Forms.Integration
 		Inherits System.Windows.Forms.ContainerControl
 
 		Public Property Child As UIElement
+
+		''' <summary>Lets a modeless window take keyboard input in a Windows Forms program; there is no window here.</summary>
+		Public Shared Sub EnableModelessKeyboardInterop(window As Window)
+		End Sub
 	End Class
 
 	Public Class WindowsFormsHost
