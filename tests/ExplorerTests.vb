@@ -83,11 +83,30 @@ Public Class ExplorerTests
 	''' here): the named elements the code uses are set as the markup would set them.
 	''' </summary>
 	Private Shared Function View(Of T)(ParamArray elements As String()) As T
-		Dim result = DirectCast(Runtime.Serialization.FormatterServices.GetUninitializedObject(GetType(T)), T)
-		For Each element In elements.Select(Function(x) GetType(T).GetProperty(x, BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.Instance))
-			element.SetValue(result, Activator.CreateInstance(element.PropertyType))
+		Dim result = DirectCast(Uncreated(GetType(T)), T)
+		For Each path In elements
+			Dim owner As Object = result
+			For Each name In path.Split("."c)
+				Dim member = owner.GetType().GetProperty(name, BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.Instance)
+				If member.GetValue(owner) Is Nothing Then
+					member.SetValue(owner, If(member.PropertyType.GetMethod("InitializeComponent") IsNot Nothing, Uncreated(member.PropertyType), Activator.CreateInstance(member.PropertyType)))
+				End If
+				owner = member.GetValue(owner)
+			Next
 		Next
 		Return result
+	End Function
+
+	Private Shared Function Uncreated(viewType As Type) As Object
+		Return Runtime.Serialization.FormatterServices.GetUninitializedObject(viewType)
+	End Function
+
+	''' <summary>A named element of a view, by its path (e.g. "NumberingSchemeControl.NumberingSchemeCombobox").</summary>
+	Private Shared Function Element(view As Object, path As String) As Object
+		For Each name In path.Split("."c)
+			view = view.GetType().GetProperty(name, BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(view)
+		Next
+		Return view
 	End Function
 
 	''' <summary>What the program reported as an error (the dialogs of the stand-ins write it to the error output) while the action ran.</summary>
@@ -217,6 +236,25 @@ Public Class ExplorerTests
 		Assert.False(Directory.Exists(designs))
 	End Sub
 
+	<Fact>
+	Public Sub ReserveNumbersTakesTheNumbersFromTheServer()
+		Dim store As New Store()
+		Dim profile As New iToolsConfiguration("Test")
+		profile.General.EnableNumberReserve = True
+		Dim explorer As New Explorer(store, profile)
+
+		' The command opens the reservation window, which can't be created here; its control's view model generates the numbers.
+		Assert.Contains("WPF views can't be shown here", Errors(Sub() explorer.Execute(explorer.Command("iTools.ReserveNumbersCommandId"), "ReserveNumbers")))
+		Dim reserve = View(Of Zalnomex.Common.Vault.Views.Controls.ReserveNumbersControl)("NumberingSchemeControl.NumberingSchemeCombobox.NumberingSchemeCombobox", "NumberingSchemeControl.NumberingSchemeCombobox.NumberingSchemeInputControlsWrapPanel")
+		Dim schemes = DirectCast(Element(reserve, "NumberingSchemeControl.NumberingSchemeCombobox"), Zalnomex.Common.Vault.Views.Controls.NumberingSchemeCombobox)
+		schemes.ViewModel = New Zalnomex.Common.Vault.ViewModels.NumberingSchemeComboboxViewModel(schemes)
+		reserve.ViewModel = New Zalnomex.Common.Vault.ViewModels.ReserveNumbersControlViewModel(reserve) With {.RangeToReserve = 3}
+		reserve.ViewModel.GenerateNumbersCommand.Execute(Nothing)
+
+		Assert.Equal({"000001", "000002", "000003"}, reserve.ViewModel.ReservedNumbers.Split({Environment.NewLine}, StringSplitOptions.RemoveEmptyEntries))
+		Assert.Equal("000004", store.WebServices.DocumentService.GenerateFileNumber(schemes.ViewModel.SelectedScheme.Scheme.SchmID, Nothing))
+	End Sub
+
 #End Region
 
 #Region "Windows"
@@ -227,14 +265,12 @@ Public Class ExplorerTests
 		Dim store As New Store()
 		store.AddFile("$/Designs/Bracket.ipt")
 		Dim profile As New iToolsConfiguration("Test")
-		profile.General.EnableNumberReserve = True
 		profile.General.EnableAttachmentManager = True
 		profile.General.EnableUsesWhereUsed = True
 		profile.General.EnableAttachmentTab = True
 		Dim explorer As New Explorer(store, profile)
 
-		For Each entry In {("iTools.ManageiToolsConfigurationCommandId", "ManageConfiguration"), ("iTools.AboutCommandId", "About"),
-							 ("iTools.ReserveNumbersCommandId", "ReserveNumbers"), ("iTools.AttachmentsFileCommandId", "ManageAttachmentsFile")}
+		For Each entry In {("iTools.ManageiToolsConfigurationCommandId", "ManageConfiguration"), ("iTools.AboutCommandId", "About"), ("iTools.AttachmentsFileCommandId", "ManageAttachmentsFile")}
 			Assert.Contains("WPF views can't be shown here", Errors(Sub() explorer.Execute(explorer.Command(entry.Item1), entry.Item2, "$/Designs/Bracket.ipt")))
 		Next
 		For Each detailTab In {("iTools.FileUsesWhereUsedTabId", "UsesWhereUsedTabSelectionChanged"), ("iTools.FileAttachmentTabId", "AttachmentTabSelectionChanged")}

@@ -256,6 +256,8 @@ Namespace System.Windows.Controls
 
 	Public Class TextBox
 		Inherits Primitives.TextBoxBase
+
+		Public Property Text As String
 	End Class
 
 	Public Class Decorator
@@ -337,6 +339,11 @@ Namespace System.Windows.Controls.Primitives
 
 	Public MustInherit Class Selector
 		Inherits ItemsControl
+
+		Public Property SelectedItem As Object
+
+		''' <summary>Raised when the user selects another item; no one selects here.</summary>
+		Public Event SelectionChanged As SelectionChangedEventHandler
 	End Class
 
 	Public MustInherit Class MultiSelector
