@@ -78,33 +78,50 @@ Public Class ExplorerTests
 		Return profile
 	End Function
 
+	Private Const Members = BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.Instance
+
 	''' <summary>
-	''' A view of the program as its constructor leaves it, without its markup (which can't be loaded
-	''' here): the named elements the code uses are set as the markup would set them.
+	''' A view of the program as its constructor builds it, without its markup (which can't be loaded
+	''' here): the named elements the code uses (paths such as "NumberingSchemeControl.NumberingSchemeCombobox")
+	''' are made as the markup would make them, then each view gets its view model, the inner views first.
 	''' </summary>
 	Private Shared Function View(Of T)(ParamArray elements As String()) As T
 		Dim result = DirectCast(Uncreated(GetType(T)), T)
 		For Each path In elements
 			Dim owner As Object = result
 			For Each name In path.Split("."c)
-				Dim member = owner.GetType().GetProperty(name, BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.Instance)
-				If member.GetValue(owner) Is Nothing Then
-					member.SetValue(owner, If(member.PropertyType.GetMethod("InitializeComponent") IsNot Nothing, Uncreated(member.PropertyType), Activator.CreateInstance(member.PropertyType)))
-				End If
+				Dim member = owner.GetType().GetProperty(name, Members)
+				If member.GetValue(owner) Is Nothing Then member.SetValue(owner, If(IsView(member.PropertyType), Uncreated(member.PropertyType), Activator.CreateInstance(member.PropertyType)))
 				owner = member.GetValue(owner)
 			Next
 		Next
+		WithViewModels(result)
 		Return result
+	End Function
+
+	Private Shared Function IsView(type As Type) As Boolean
+		Return type.GetMethod("InitializeComponent") IsNot Nothing
 	End Function
 
 	Private Shared Function Uncreated(viewType As Type) As Object
 		Return Runtime.Serialization.FormatterServices.GetUninitializedObject(viewType)
 	End Function
 
-	''' <summary>A named element of a view, by its path (e.g. "NumberingSchemeControl.NumberingSchemeCombobox").</summary>
+	Private Shared Sub WithViewModels(view As Object)
+		For Each inner In view.GetType().GetProperties(Members).Where(Function(x) IsView(x.PropertyType)).Select(Function(x) x.GetValue(view)).Where(Function(x) x IsNot Nothing)
+			WithViewModels(inner)
+		Next
+		Dim viewModel = view.GetType().GetMember("ViewModel", Members).SingleOrDefault()
+		Dim viewModelType = If(TryCast(viewModel, PropertyInfo)?.PropertyType, TryCast(viewModel, FieldInfo)?.FieldType)
+		If viewModelType Is Nothing OrElse (TypeOf viewModel Is PropertyInfo AndAlso Not DirectCast(viewModel, PropertyInfo).CanWrite) Then Return
+		Dim made = If(viewModelType.GetConstructor({view.GetType()}) IsNot Nothing, Activator.CreateInstance(viewModelType, view), Activator.CreateInstance(viewModelType))
+		If TypeOf viewModel Is PropertyInfo Then DirectCast(viewModel, PropertyInfo).SetValue(view, made) Else DirectCast(viewModel, FieldInfo).SetValue(view, made)
+	End Sub
+
+	''' <summary>A named element of a view, by its path.</summary>
 	Private Shared Function Element(view As Object, path As String) As Object
 		For Each name In path.Split("."c)
-			view = view.GetType().GetProperty(name, BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(view)
+			view = view.GetType().GetProperty(name, Members).GetValue(view)
 		Next
 		Return view
 	End Function
@@ -222,8 +239,8 @@ Public Class ExplorerTests
 		' The command opens the manager window, which can't be created here; its view model does the work.
 		Assert.Contains("WPF views can't be shown here", Errors(Sub() explorer.Execute(explorer.Command("iTools.ManageWorkfolderCommandId"), "ManageWorkfolder", "$/Designs")))
 		Dim control = View(Of Zalnomex.Common.Vault.Views.Controls.WorkfolderManagerControl)("FilesListView")
-		Dim manager As New Zalnomex.Common.Vault.ViewModels.WorkfolderManagerControlViewModel(control) With {
-			.RootFolder = store.Connection.FolderManager.GetFoldersByIds({store.WebServices.DocumentService.GetFolderByPath("$/Designs").Id}).Values.Single()}
+		Dim manager = control.ViewModel
+		manager.RootFolder = store.Connection.FolderManager.GetFoldersByIds({store.WebServices.DocumentService.GetFolderByPath("$/Designs").Id}).Values.Single()
 		manager.SelectedWorkfolderEntity = New Zalnomex.Common.Vault.Models.WorkfolderEntity(Path.Combine(designs, "Notes.txt"))
 		manager.Files.Add(manager.SelectedWorkfolderEntity)
 		CObj(control).FilesListView.SelectedItems.Add(manager.SelectedWorkfolderEntity)
@@ -246,13 +263,65 @@ Public Class ExplorerTests
 		' The command opens the reservation window, which can't be created here; its control's view model generates the numbers.
 		Assert.Contains("WPF views can't be shown here", Errors(Sub() explorer.Execute(explorer.Command("iTools.ReserveNumbersCommandId"), "ReserveNumbers")))
 		Dim reserve = View(Of Zalnomex.Common.Vault.Views.Controls.ReserveNumbersControl)("NumberingSchemeControl.NumberingSchemeCombobox.NumberingSchemeCombobox", "NumberingSchemeControl.NumberingSchemeCombobox.NumberingSchemeInputControlsWrapPanel")
-		Dim schemes = DirectCast(Element(reserve, "NumberingSchemeControl.NumberingSchemeCombobox"), Zalnomex.Common.Vault.Views.Controls.NumberingSchemeCombobox)
-		schemes.ViewModel = New Zalnomex.Common.Vault.ViewModels.NumberingSchemeComboboxViewModel(schemes)
-		reserve.ViewModel = New Zalnomex.Common.Vault.ViewModels.ReserveNumbersControlViewModel(reserve) With {.RangeToReserve = 3}
+		reserve.ViewModel.RangeToReserve = 3
 		reserve.ViewModel.GenerateNumbersCommand.Execute(Nothing)
 
 		Assert.Equal({"000001", "000002", "000003"}, reserve.ViewModel.ReservedNumbers.Split({Environment.NewLine}, StringSplitOptions.RemoveEmptyEntries))
-		Assert.Equal("000004", store.WebServices.DocumentService.GenerateFileNumber(schemes.ViewModel.SelectedScheme.Scheme.SchmID, Nothing))
+		Assert.Equal("000004", store.WebServices.DocumentService.GenerateFileNumber(CObj(Element(reserve, "NumberingSchemeControl")).ViewModel.SelectedScheme.Scheme.SchmID, Nothing))
+	End Sub
+
+	<Fact>
+	Public Sub NewFolderCreatesANumberedFolderOfTheCategoryUnderTheSelectedFolder()
+		Dim store As New Store()
+		store.AddFile("$/Projects/readme.txt")
+		Dim profile As New iToolsConfiguration("Test")
+		profile.General.EnableQuickNewFileDialog = True
+		Dim explorer As New Explorer(store, profile)
+
+		' The command opens the new-folder window, which can't be created here; the window's view model creates the folder.
+		Assert.Contains("WPF views can't be shown here", Errors(Sub() explorer.Execute(explorer.Command("iTools.QuickNewFolderCommandId"), "QuickNewFolderDialog", "$/Projects")))
+		Dim window = View(Of Zalnomex.Extension.iTools.Views.Windows.QuickNewFolderWindow)(
+			"QuickNewFolderNumberingSchemeCombobox.NumberingSchemeCombobox.NumberingSchemeCombobox", "QuickNewFolderNumberingSchemeCombobox.NumberingSchemeCombobox.NumberingSchemeInputControlsWrapPanel",
+			"QuickNewFolderCategoryCombobox.CategoryCombobox.CategoryCombobox")
+		CObj(Element(window, "QuickNewFolderNumberingSchemeCombobox.NumberingSchemeCombobox")).ViewModel.SelectedSchemeName = "Sequential"
+		CObj(Element(window, "QuickNewFolderCategoryCombobox.CategoryCombobox")).ViewModel.SelectedCategoryName = "Base"
+		Dim context As New CommandContext({Host.Program.ToSelection(store.WebServices, "$/Projects")})
+		explorer.Commands.CreateNewFolder(window, store.Connection.FolderManager.GetFoldersByIds({store.WebServices.DocumentService.GetFolderByPath("$/Projects").Id}).Values.Single(), New CommandItemEventArgs(context))
+
+		Dim folder = store.WebServices.DocumentService.GetFolderByPath("$/Projects/000001")
+		Assert.Equal("Base", folder.Cat.CatName)
+		Assert.Equal("$/Projects/000001", context.GoToLocation.Path)
+	End Sub
+
+	<Fact>
+	Public Sub NewFileCopiesTheTemplateUnderANumberWithTheCategoryIntoTheChosenFolder()
+		Dim store As New Store()
+		Dim template = store.AddFile("$/Templates/Part.ipt", "template")
+		store.AddFile("$/Designs/readme.txt")
+		Dim profile As New iToolsConfiguration("Test")
+		profile.General.EnableQuickNewFileDialog = True
+		profile.General.QuickNewTemplatesFolder = store.WebServices.DocumentService.GetFolderByPath("$/Templates")
+		Dim explorer As New Explorer(store, profile)
+		Dim designs = store.Connection.FolderManager.GetFoldersByIds({store.WebServices.DocumentService.GetFolderByPath("$/Designs").Id}).Values.Single()
+
+		' The command opens the new-file window, which can't be created here; the window's view model creates the file.
+		Assert.Contains("WPF views can't be shown here", Errors(Sub() explorer.Execute(explorer.Command("iTools.QuickNewFileCommandId"), "QuickNewFileDialog", "$/Designs")))
+		Dim window = View(Of Zalnomex.Extension.iTools.Views.Windows.QuickNewFileWindow)("SelectFolderControl",
+			"QuickNewFileNumberingSchemeCombobox.NumberingSchemeCombobox.NumberingSchemeCombobox", "QuickNewFileNumberingSchemeCombobox.NumberingSchemeCombobox.NumberingSchemeInputControlsWrapPanel",
+			"QuickNewFileCategoryCombobox.CategoryCombobox.CategoryCombobox", "QuickNewFileTemplateCombobox.FileCombobox.EntityCombobox")
+		' The lists of templates and start folders can't be filled here (their entries carry WPF images and views):
+		' the user's picks are set as the lists set them.
+		CObj(Element(window, "QuickNewFileTemplateCombobox.FileCombobox")).ViewModel.SelectedEntity = New Entity(New Autodesk.DataManagement.Client.Framework.Vault.Currency.Entities.FileIteration(store.Connection, template))
+		CObj(Element(window, "QuickNewFileNumberingSchemeCombobox.NumberingSchemeCombobox")).ViewModel.SelectedSchemeName = "Sequential"
+		CObj(Element(window, "QuickNewFileCategoryCombobox.CategoryCombobox")).ViewModel.SelectedCategoryName = "Base"
+		CObj(Element(window, "SelectFolderControl")).ViewModel.SelectedFolder = designs
+		Dim context As New CommandContext({Host.Program.ToSelection(store.WebServices, "$/Designs")})
+		explorer.Commands.CreateNewDocument(window, designs, New CommandItemEventArgs(context))
+
+		Dim file = store.WebServices.DocumentService.FindLatestFilesByPaths({"$/Designs/000001.ipt"}).Single()
+		Assert.Equal("Base", file.Cat.CatName)
+		Assert.Equal("template", Text.Encoding.UTF8.GetString(store.Download(file)))
+		Assert.Equal("$/Designs/000001.ipt", context.GoToLocation.Path)
 	End Sub
 
 #End Region

@@ -101,10 +101,15 @@ Namespace Autodesk.DataManagement.Client.Framework.Vault.Currency.Connections
 			_connection = connection
 		End Sub
 
-		''' <summary>The category of the id, read from the category service; its colour follows from its name.</summary>
+		''' <summary>
+		''' The category of the id, read from the category service; its colour follows from its name. It is a
+		''' default category when new entities of one of its classes get it (the first category of the class).
+		''' </summary>
 		Public Function FindCategory(categoryId As Long) As EntityCategory
-			Dim category = _connection.WebServiceManager.CategoryService.GetCategoryById(categoryId)
-			Return New EntityCategory(category.Id, ImageInfo.ColorOf(category.Name), category.Name, category.SysName, "", category.EntClassIdArray, False, True)
+			Dim service = _connection.WebServiceManager.CategoryService
+			Dim category = service.GetCategoryById(categoryId)
+			Dim isDefault = category.EntClassIdArray.Any(Function(c) service.GetCategoriesByEntityClassId(c, True).First().Id = category.Id)
+			Return New EntityCategory(category.Id, ImageInfo.ColorOf(category.Name), category.Name, category.SysName, "", category.EntClassIdArray, isDefault, True)
 		End Function
 
 		''' <summary>The glyph of a category: a square in its colour.</summary>
