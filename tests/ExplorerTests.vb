@@ -324,6 +324,53 @@ Public Class ExplorerTests
 		Assert.Equal("$/Designs/000001.ipt", context.GoToLocation.Path)
 	End Sub
 
+	''' <summary>
+	''' A template without subfolders: the template's subfolders are read as the explorer shows them, with
+	''' WPF images that Mono can't freeze (its Freezable.Freeze is not implemented).
+	''' </summary>
+	<Fact>
+	Public Sub QuickProjectCreatesTheProjectFolderFromTheTemplate()
+		Dim store As New Store()
+		store.AddFile("$/Templates/Project/readme.txt")
+		store.AddFile("$/Projects/readme.txt")
+		Dim profile As New iToolsConfiguration("Test")
+		Dim projects = Menu(New QuickProjectMenuContainer("Projects"), "FLDR")
+		Dim project As New QuickProjectFolder("Project") With {.TemplateFolder = store.WebServices.DocumentService.GetFolderByPath("$/Templates/Project")}
+		project.RootFolder.Name = "P-100"
+		projects.QuickProjects.Add(project)
+		profile.QuickProject.QuickProjectMenuContainers.Add(projects)
+		Dim explorer As New Explorer(store, profile)
+
+		Dim context = explorer.Execute(explorer.Command(project.Id), "QuickProject", "$/Projects")
+
+		Assert.Equal("Base", store.WebServices.DocumentService.GetFolderByPath("$/Projects/P-100").Cat.CatName)
+		Assert.True(Directory.Exists(Path.Combine(store.Folder, "WorkingFolder", "Projects", "P-100")))
+		Assert.Equal("$/Projects/P-100", context.GoToLocation.Path)
+	End Sub
+
+	<Fact>
+	Public Sub QuickProcessStartsTheProgramOfItsSchemesWithTheSelectionsProperties()
+		Dim store As New Store()
+		store.AddFile("$/Designs/Bracket.ipt")
+		Dim program = Path.Combine(store.Folder, "show.sh")
+		IO.File.WriteAllText(program, $"#!/bin/sh{vbLf}echo ""$1"" > ""{store.Folder}/shown.txt""{vbLf}")
+		Process.Start("chmod", $"+x ""{program}""").WaitForExit()
+		Dim profile As New iToolsConfiguration("Test")
+		Dim processes = Menu(New QuickProcessMenuContainer("Run"), "FILE")
+		Dim show As New QuickProcess("Show") With {.PathScheme = New PathSchemeBase("Program"), .ArgumentScheme = New PathSchemeBase("Arguments")}
+		show.PathScheme.SchemeItems.Add(New PathSchemeItemStatic With {.StaticText = program})
+		show.ArgumentScheme.SchemeItems.Add(New PathSchemeItemPropertyVault With {.PropertyDefinition = store.VaultService.PropertyDefinitions("FILE").First(Function(x) x.SysName = "ClientFileName")})
+		processes.QuickProcesses.Add(show)
+		profile.QuickProcess.QuickProcessMenuContainers.Add(processes)
+		Dim explorer As New Explorer(store, profile)
+
+		explorer.Execute(explorer.Command("FILE." & show.Id), "QuickProcess", "$/Designs/Bracket.ipt")
+
+		Dim shown = Path.Combine(store.Folder, "shown.txt")
+		WaitFor(Function() IO.File.Exists(shown) AndAlso IO.File.ReadAllText(shown).Length > 0)
+		Assert.Equal("Bracket.ipt", IO.File.ReadAllText(shown).Trim())
+	End Sub
+
 #End Region
 
 #Region "Windows"

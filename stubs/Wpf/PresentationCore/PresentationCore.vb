@@ -71,9 +71,12 @@ Namespace System.Windows.Input
 	End Class
 
 	Public NotInheritable Class Cursors
+		Public Shared ReadOnly Property Wait As New Cursor()
 	End Class
 
 	Public NotInheritable Class Mouse
+		''' <summary>The cursor shown over every window of the program; there is none here.</summary>
+		Public Shared Property OverrideCursor As Cursor
 	End Class
 
 	Public Class KeyEventArgs
