@@ -371,6 +371,28 @@ Public Class ExplorerTests
 		Assert.Equal("Bracket.ipt", IO.File.ReadAllText(shown).Trim())
 	End Sub
 
+	<Fact>
+	Public Sub CollectAttachmentsCopiesTheSelectionsAttachmentsToTheTargetAndTheClipboard()
+		Dim store As New Store()
+		Dim drawing = store.AddFile("$/Designs/Bracket.idw")
+		Dim pdf = store.AddFile("$/Designs/Bracket.pdf", "%PDF drawing")
+		store.VaultService.UpdateFileAttachments(New Autodesk.DataManagement.Client.Framework.Vault.Currency.Entities.FileIteration(store.Connection, drawing), {New Autodesk.DataManagement.Client.Framework.Vault.Currency.Entities.FileIteration(store.Connection, pdf)}, Zalnomex.Common.Vault.Enums.AttachDetach.Attach)
+		Dim target = Path.Combine(store.Folder, "Collected")
+		Directory.CreateDirectory(target)
+		Dim profile As New iToolsConfiguration("Test")
+		Dim collectors = Menu(New AttachmentCollectorMenuContainer("Collect"), "FILE")
+		Dim collector As New AttachmentCollectorBase("Attachments") With {.CopyToTarget = True, .CopyToTargetPath = target}
+		collectors.AttachmentCollectors.Add(collector)
+		profile.Attachment.AttachmentCollectorMenuContainers.Add(collectors)
+		Dim explorer As New Explorer(store, profile)
+
+		explorer.Execute(explorer.Command("FILE." & collector.Id), "CollectAttachments", "$/Designs/Bracket.idw")
+
+		Dim collected = Path.Combine(target, "Bracket.pdf")
+		Assert.Equal("%PDF drawing", IO.File.ReadAllText(collected))
+		Assert.Equal({collected}, System.Windows.Forms.Clipboard.GetFileDropList().Cast(Of String)())
+	End Sub
+
 #End Region
 
 #Region "Windows"
