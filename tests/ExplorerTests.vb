@@ -393,11 +393,146 @@ Public Class ExplorerTests
 		Assert.Equal({collected}, System.Windows.Forms.Clipboard.GetFileDropList().Cast(Of String)())
 	End Sub
 
+	''' <summary>
+	''' Attach from disc can't run past its file dialog here (a Windows Forms dialog waits for a user, and
+	''' the naming dialog's view model builds the folder picker's views): its start refuses a locked entity.
+	''' </summary>
+	<Fact>
+	Public Sub AttachFromDiscRefusesALockedEntity()
+		Dim store As New Store()
+		store.ChangeState(store.AddFile("$/Designs/Bracket.idw"), "Released")
+		Dim profile As New iToolsConfiguration("Test")
+		profile.General.EnableAttachFromDisc = True
+		Dim explorer As New Explorer(store, profile)
+
+		Assert.Contains("Entity locked Bracket.idw, command aborted", Errors(Sub() explorer.Execute(explorer.Command("iTools.AttachFromDiscCommandId"), "AttachFromDisc", "$/Designs/Bracket.idw")))
+	End Sub
+
+	<Fact>
+	Public Sub LogOnWithoutLicenceWritesNoMirrorAndAttachesNoHandler()
+		Dim store As New Store()
+		store.AddFile("$/Designs/Bracket.ipt")
+		Dim profile As New iToolsConfiguration("Test")
+		profile.General.EnableAttachmentManager = True
+		Dim explorer As New Explorer(store, profile)
+		IO.File.Delete(Configurations.iToolsLocalConfigurationPath)
+
+		explorer.Extension.OnLogOn(New Host.Program.ExplorerApplication(store.Connection))
+
+		Assert.False(IO.File.Exists(Configurations.iToolsLocalConfigurationPath))
+		' With a handler the command would open its window (and fail here, where no view can be made).
+		Dim command = explorer.Command("iTools.AttachmentsFileCommandId")
+		command.OnExecute(New CommandContext({Host.Program.ToSelection(store.WebServices, "$/Designs/Bracket.ipt")}))
+	End Sub
+
+#End Region
+
+#Region "Rules"
+
+	<Fact>
+	Public Sub MenusAndTabsFollowTheLocalProfile()
+		Dim store As New Store()
+		Dim profile As New iToolsConfiguration("Test")
+		profile.General.EnableNumberReserve = True
+		profile.General.EnableFoldersReplication = True
+		Dim queuers = Menu(New JobQueuerMenuContainer("Jobs"), "FILE", "CO", "Doc")
+		Dim queuer As New JobQueuerBase("Pdf") With {.MultiSelect = False}
+		queuers.JobQueuers.Add(queuer)
+		queuers.JobQueuers.Add(New JobQueuerBase("Inactive") With {.IsActive = False})
+		profile.JobQueuer.JobQueuerMenuContainers.Add(queuers)
+		profile.JobQueuer.JobQueuerMenuContainers.Add(Menu(New JobQueuerMenuContainer("Off") With {.IsActive = False}, "FILE"))
+		Dim card As New DataCard("Card") With {.DisplayName = "Card"}
+		card.EntityClasses.Add(New EntityClass("ITEM") With {.ClassIdChecked = True})
+		card.Tabs.Add(New DataCardTabControlTab("General"))
+		profile.DataCard.DataCards.Add(card)
+		Dim explorer As New Explorer(store, profile)
+
+		Dim sites = explorer.Extension.CommandSites().ToDictionary(Function(x) x.Id)
+		Assert.Equal({"iTools.ManageiToolsConfigurationCommandId", "iTools.AboutCommandId", "iTools.ReserveNumbersCommandId"}, sites("ToolsMenu").Commands.Select(Function(x) x.Id))
+		Assert.Equal({"iTools.ReplicatefolderCommandId"}, sites("FolderContextMenu").Commands.Select(Function(x) x.Id))
+		Assert.Equal(CommandSiteLocation.FileContextMenu, sites("FILE." & queuers.Id).Location)
+		Assert.Equal(CommandSiteLocation.ChangeOrderContextMenu, sites("CO." & queuers.Id).Location)
+		Assert.Equal(CommandSiteLocationType.ExtensionType, sites("Doc." & queuers.Id).Location.LocationType)
+		Dim custom = sites("Doc." & queuers.Id).Commands.Single()
+		Assert.Equal("Doc." & queuer.Id, custom.Id)
+		Assert.Equal(New SelectionTypeId("Doc"), custom.NavigationTypes.Single())
+		Assert.False(custom.MultiSelectEnabled)
+		Assert.Equal(5, sites.Count)
+		Assert.Equal("ITEM.Card", explorer.Extension.DetailTabs().Single().Id)
+	End Sub
+
+	<Fact>
+	Public Sub UsesFilterTabsStopTheStartAtTheirViews()
+		Dim store As New Store()
+		Dim profile As New iToolsConfiguration("Test")
+		profile.General.EnableNumberReserve = True
+		Dim filters = Menu(New UsesFilterMenuContainer("Uses"), "FILE")
+		filters.UsesFilters.Add(New UsesFilterFile("Drawings"))
+		profile.UsesFilter.UsesFilterMenuContainers.Add(filters)
+
+		Dim explorer As Explorer = Nothing
+		Assert.Contains("WPF views can't be shown here", Errors(Sub() explorer = New Explorer(store, profile)))
+
+		' The filter tabs are the first step after the two fixed commands: none of the later ones runs.
+		Assert.Equal({"iTools.ManageiToolsConfigurationCommandId", "iTools.AboutCommandId"}, explorer.Extension.CommandSites().Single().Commands.Select(Function(x) x.Id))
+	End Sub
+
+	<Fact>
+	Public Sub HiddenCommandsStayForActiveMembersOfTheirEnabledGroups()
+		Dim store As New Store()
+		Dim profile As New iToolsConfiguration("Test")
+		Dim me_ As New UserBase(Environment.UserName)
+		Dim group As New UserGroupBase("Designers")
+		group.UserMemberIds.Add(me_.Id)
+		profile.General.Users.Add(me_)
+		profile.General.UserGroups.Add(group)
+		Dim shown As New VaultExplorerHiddenCommandBase("File.Delete")
+		shown.EnabledUserGroupIds.Add(group.Id)
+		profile.CommandsConfiguration.VaultExplorerHiddenCommands.Add(shown)
+		profile.CommandsConfiguration.VaultExplorerHiddenCommands.Add(New VaultExplorerHiddenCommandBase("Folder.Delete"))
+		Dim explorer As New Explorer(store, profile)
+
+		Assert.Equal({"Folder.Delete"}, explorer.Extension.HiddenCommands())
+	End Sub
+
+	<Fact>
+	Public Sub QueueJobsForAnItemQueuesThemForItsFilesToWithTheItemAsParent()
+		Dim store As New Store()
+		Dim file = store.AddFile("$/Designs/Bracket.ipt")
+		Host.Program.Main({store.Folder, "item", "$/Designs/Bracket.ipt"})
+		Dim item = store.WebServices.ItemService.GetItemsByFileId(file.Id).Single()
+		Dim profile = JobMenu("Item.Update", "ITEM")
+		Dim explorer As New Explorer(store, profile)
+
+		explorer.Execute(explorer.Command("ITEM." & profile.JobQueuer.JobQueuerMenuContainers(0).JobQueuers(0).Id), "QueueJobs", "item:" & item.ItemNum)
+
+		Dim queued = Jobs(store)
+		Assert.Equal({"ITEM", "FILE"}, queued.Select(Function(x) x.ParamArray.First(Function(p) p.Name = "EntityClassId").Val))
+		Assert.Equal(item.Id.ToString(), queued(1).ParamArray.First(Function(p) p.Name = "ParentItemId").Val)
+	End Sub
+
+	<Fact>
+	Public Sub QueueJobsOnlyForTheSelectedEntitiesThatMeetTheJobsConditions()
+		Dim store As New Store()
+		store.AddFile("$/Designs/Bracket.idw")
+		store.AddFile("$/Designs/Bracket.ipt")
+		Dim profile = JobMenu("Inventor.Create.pdf", "FILE")
+		profile.JobQueuer.JobQueuerMenuContainers(0).JobQueuers(0).Jobs(0).ConditionLists.Add(ConfigurationService.ExtensionConditionList("idw"))
+		Dim explorer As New Explorer(store, profile)
+
+		explorer.Execute(explorer.Command("FILE." & profile.JobQueuer.JobQueuerMenuContainers(0).JobQueuers(0).Id), "QueueJobs", "$/Designs/Bracket.idw", "$/Designs/Bracket.ipt")
+
+		Assert.Equal(store.WebServices.DocumentService.FindLatestFilesByPaths({"$/Designs/Bracket.idw"}).Single().Id.ToString(), Jobs(store).Single().ParamArray.First(Function(p) p.Name = "EntityId").Val)
+	End Sub
+
 #End Region
 
 #Region "Windows"
 
-	''' <summary>The commands and tabs whose only result is a window: each reaches the creation of its view.</summary>
+	''' <summary>
+	''' The commands and tabs whose result is a window: each reaches the creation of its view. (The data
+	''' card's save writes the values of the card's fields, views its view model makes as the card loads.)
+	''' </summary>
 	<Fact>
 	Public Sub WindowCommandsAndTabsReachTheirViews()
 		Dim store As New Store()
@@ -406,12 +541,16 @@ Public Class ExplorerTests
 		profile.General.EnableAttachmentManager = True
 		profile.General.EnableUsesWhereUsed = True
 		profile.General.EnableAttachmentTab = True
+		Dim card As New DataCard("Card") With {.DisplayName = "Card"}
+		card.EntityClasses.Add(New EntityClass("FILE") With {.ClassIdChecked = True})
+		card.Tabs.Add(New DataCardTabControlTab("General"))
+		profile.DataCard.DataCards.Add(card)
 		Dim explorer As New Explorer(store, profile)
 
 		For Each entry In {("iTools.ManageiToolsConfigurationCommandId", "ManageConfiguration"), ("iTools.AboutCommandId", "About"), ("iTools.AttachmentsFileCommandId", "ManageAttachmentsFile")}
 			Assert.Contains("WPF views can't be shown here", Errors(Sub() explorer.Execute(explorer.Command(entry.Item1), entry.Item2, "$/Designs/Bracket.ipt")))
 		Next
-		For Each detailTab In {("iTools.FileUsesWhereUsedTabId", "UsesWhereUsedTabSelectionChanged"), ("iTools.FileAttachmentTabId", "AttachmentTabSelectionChanged")}
+		For Each detailTab In {("iTools.FileUsesWhereUsedTabId", "UsesWhereUsedTabSelectionChanged"), ("iTools.FileAttachmentTabId", "AttachmentTabSelectionChanged"), ("FILE.Card", "DataCardTabSelectionChanged")}
 			Dim paneTab = explorer.Extension.DetailTabs().Single(Function(x) x.Id = detailTab.Item1)
 			AddHandler paneTab.SelectionChanged, DirectCast([Delegate].CreateDelegate(GetType(EventHandler(Of SelectionChangedEventArgs)), explorer.Commands, detailTab.Item2), EventHandler(Of SelectionChangedEventArgs))
 			Assert.Contains("WPF views can't be shown here", Errors(Sub() paneTab.OnSelectionChanged(New SelectionContext(Host.Program.ToSelection(store.WebServices, "$/Designs/Bracket.ipt"), Activator.CreateInstance(paneTab.ControlType)))))
