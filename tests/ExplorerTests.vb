@@ -126,7 +126,10 @@ Public Class ExplorerTests
 		Return view
 	End Function
 
-	''' <summary>What the program reported as an error (the dialogs of the stand-ins write it to the error output) while the action ran.</summary>
+	''' <summary>
+	''' What the program reported as an error while the action ran (the stand-ins' dialogs write it to the
+	''' error output); a view the action could not create counts as reported.
+	''' </summary>
 	Private Shared Function Errors(action As Action) As String
 		Dim original = Console.Error
 		Dim written As New StringWriter()
@@ -420,9 +423,9 @@ Public Class ExplorerTests
 		explorer.Extension.OnLogOn(New Host.Program.ExplorerApplication(store.Connection))
 
 		Assert.False(IO.File.Exists(Configurations.iToolsLocalConfigurationPath))
-		' With a handler the command would open its window (and fail here, where no view can be made).
+		' With its handler attached the command would open its window, which can't be made here.
 		Dim command = explorer.Command("iTools.AttachmentsFileCommandId")
-		command.OnExecute(New CommandContext({Host.Program.ToSelection(store.WebServices, "$/Designs/Bracket.ipt")}))
+		Assert.Empty(Errors(Sub() command.OnExecute(New CommandContext({Host.Program.ToSelection(store.WebServices, "$/Designs/Bracket.ipt")}))))
 	End Sub
 
 #End Region
