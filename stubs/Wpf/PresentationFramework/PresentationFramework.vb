@@ -6,6 +6,8 @@ Imports System.Globalization
 Namespace System.Windows
 	Public Class FrameworkElement
 		Inherits UIElement
+
+		Public Property DataContext As Object
 	End Class
 
 	Public Class FrameworkContentElement
@@ -18,6 +20,19 @@ Namespace System.Windows
 
 	Public Class Window
 		Inherits Controls.ContentControl
+
+		Public Property ShowActivated As Boolean = True
+
+		Public Sub Show()
+		End Sub
+
+		''' <summary>No one can answer here: the window closes at once, without a result (False).</summary>
+		Public Function ShowDialog() As Boolean?
+			Return False
+		End Function
+
+		Public Sub Close()
+		End Sub
 	End Class
 
 	Public Class Application
@@ -208,6 +223,9 @@ Namespace System.Windows.Controls
 
 	Public Class ListBox
 		Inherits Primitives.Selector
+
+		''' <summary>The items the user selected.</summary>
+		Public ReadOnly Property SelectedItems As Collections.IList = New Collections.ArrayList()
 	End Class
 
 	Public Class ListView
@@ -240,6 +258,8 @@ Namespace System.Windows.Controls
 
 	Public Class TextBox
 		Inherits Primitives.TextBoxBase
+
+		Public Property Text As String
 	End Class
 
 	Public Class Decorator
@@ -321,6 +341,11 @@ Namespace System.Windows.Controls.Primitives
 
 	Public MustInherit Class Selector
 		Inherits ItemsControl
+
+		Public Property SelectedItem As Object
+
+		''' <summary>Raised when the user selects another item; no one selects here.</summary>
+		Public Event SelectionChanged As SelectionChangedEventHandler
 	End Class
 
 	Public MustInherit Class MultiSelector
