@@ -33,6 +33,8 @@ Public Class ConfigurationTests
 	''' Save or Open.
 	''' </summary>
 	Private Shared Sub AnswerFileDialog(fileName As String)
+		' The dialog leaves no Windows Forms context on the test's thread for the tests after it.
+		WindowsFormsSynchronizationContext.AutoInstall = False
 		Dim timer As New Timer With {.Interval = 100}
 		AddHandler timer.Tick, Sub()
 								   Dim dialog = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(x) x.Controls.OfType(Of ComboBox)().Any(Function(y) y.DropDownStyle = ComboBoxStyle.DropDown))

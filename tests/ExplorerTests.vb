@@ -32,7 +32,6 @@ Public Class ExplorerTests
 		Public Sub New(store As Store, profile As iToolsConfiguration)
 			_store = store
 			store.Configure(profile)
-			Host.Program.UseFullLocalPaths()
 			Zalnomex.Common.Services.ConfigurationService.SerializeToJsonString(New ObservableCollection(Of iToolsConfiguration) From {profile}, Configurations.iToolsLocalConfigurationPath)
 			Configurations.iToolsConfigurationsLocalDisc = Nothing
 			Configurations.iToolsConfigurations = Nothing

@@ -189,7 +189,6 @@ ENTITY: a vault path ($/Folder/File.ipt or $/Folder), item:NUMBER, co:NUMBER or 
 
 	''' <summary>The explorer: starts the extension, logs on and runs a command on a selection.</summary>
 	Function RunExplorerCommand(connection As Connection, commandId As String, selection As IEnumerable(Of String)) As Integer
-		UseFullLocalPaths()
 		Dim application As New ExplorerApplication(connection)
 		Dim explorer As IExplorerExtension = New LoaderExplorer()
 		explorer.OnStartup(application)
@@ -215,15 +214,6 @@ ENTITY: a vault path ($/Folder/File.ipt or $/Folder), item:NUMBER, co:NUMBER or 
 		explorer.OnShutdown(application)
 		Return 0
 	End Function
-
-	''' <summary>
-	''' The extension's local files (configuration mirror, work-folder states) by their full paths: Mono
-	''' finds a relative Windows path when it reads or writes, but File.Exists doesn't (see README Notes).
-	''' </summary>
-	Public Sub UseFullLocalPaths()
-		ExtensionSettings.iToolsLocalConfigurationPath = Path.GetFullPath(Path.Combine(ExtensionSettings.LocalConfigurationsPath, ExtensionSettings.iToolsConfigurationVaultStorageKey))
-		ExtensionSettings.iToolsWorkfolderSynchronizationStatesPath = Path.GetFullPath(Path.Combine(ExtensionSettings.LocalConfigurationsPath, ExtensionSettings.iToolsWorkfolderSynchronizationStatesStorageKey))
-	End Sub
 
 	''' <summary>An entity named on the command line as the explorer selects it: a file by its master id, an item by its version.</summary>
 	Public Function ToSelection(ws As Autodesk.Connectivity.WebServicesTools.WebServiceManager, name As String) As Selection
