@@ -8,7 +8,6 @@ Imports Autodesk.DataManagement.Client.Framework.Currency
 Imports Autodesk.DataManagement.Client.Framework.Vault.Currency.Connections
 Imports Zalnomex.Common.Vault.Models
 Imports Zalnomex.Loader.Vault
-Imports ExtensionSettings = Zalnomex.Extension.iTools.Services.ConfigurationService
 Imports VDF = Autodesk.DataManagement.Client.Framework
 Imports iToolsConfigurationService = Zalnomex.Extension.iTools.Services.ConfigurationService
 
