@@ -35,6 +35,9 @@ Public Class ConfigurationTests
 	Private Shared Sub AnswerFileDialog(fileName As String)
 		' The dialog leaves no Windows Forms context on the test's thread for the tests after it.
 		WindowsFormsSynchronizationContext.AutoInstall = False
+		' Mono's file dialog hangs when the folder it last used, kept in this file, is gone.
+		Dim settings = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Personal), ".mono", "mwf_config")
+		If IO.File.Exists(settings) Then IO.File.Delete(settings)
 		Dim timer As New Timer With {.Interval = 100}
 		AddHandler timer.Tick, Sub()
 								   Dim dialog = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(x) x.Controls.OfType(Of ComboBox)().Any(Function(y) y.DropDownStyle = ComboBoxStyle.DropDown))
