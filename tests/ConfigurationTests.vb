@@ -2,9 +2,6 @@ Imports System.Collections.ObjectModel
 Imports System.IO
 Imports System.Reflection
 Imports System.Windows.Forms
-Imports Autodesk.Connectivity.Explorer.Extensibility
-Imports Autodesk.DataManagement.Client.Framework.Vault.Currency.Connections
-Imports Cadcraft.CLS
 Imports Xunit
 Imports Zalnomex.Common.Vault.Models
 Imports Zalnomex.Extension.iTools.Models
@@ -47,6 +44,12 @@ Public Class ConfigurationTests
 								   dialog.Controls.OfType(Of Button)().First(Function(x) x.Text = "Save" OrElse x.Text = "Open").PerformClick()
 							   End Sub
 		timer.Start()
+	End Sub
+
+	''' <summary>Answers the next message box the code shows as a user does (the WPF stand-in keeps the answers a test gives).</summary>
+	Private Shared Sub AnswerMessageBox(answer As System.Windows.MessageBoxResult)
+		Dim answers As Object = GetType(System.Windows.MessageBox).GetField("Answers").GetValue(Nothing)
+		answers.Enqueue(answer)
 	End Sub
 
 	''' <summary>The configurations stored in the vault option.</summary>
@@ -165,6 +168,7 @@ Public Class ConfigurationTests
 		Dim store As New Store()
 		store.Configure(New iToolsConfiguration("Stored"))
 
+		AnswerMessageBox(System.Windows.MessageBoxResult.Yes)
 		Call New iToolsConfigurationRawModeWindowViewModel().ClearConfigurationCommand.Execute(Nothing)
 
 		Assert.Equal(String.Empty, store.WebServices.KnowledgeVaultService.GetVaultOption(iToolsConfigurationService.iToolsConfigurationVaultStorageKey))
@@ -184,35 +188,6 @@ Public Class ConfigurationTests
 			' The job types are kept for the whole process, as in the job processor.
 			jobType.IsActive = True
 		End Try
-	End Sub
-
-	''' <summary>The explorer as its extensions see it, logged on to the store.</summary>
-	Private Class Explorer
-		Implements IApplication
-
-		Public Sub New(connection As Connection)
-			Me.Connection = connection
-		End Sub
-
-		Public ReadOnly Property Connection As Connection Implements IApplication.Connection
-		Public ReadOnly Property Icon As Drawing.Icon Implements IApplication.Icon
-		Public ReadOnly Property CommandIds As IEnumerable(Of String) = {} Implements IApplication.CommandIds
-	End Class
-
-	<Fact>
-	Public Sub WithoutLicenceTheExplorerDoesNothingAtLogOnAndTheLicenceStaysRefused()
-		Dim store As New Store()
-		store.Configure(New iToolsConfiguration("Stored"))
-		Dim explorer As New Explorer(store.Connection)
-		Dim extension As IExplorerExtension = New Zalnomex.Loader.Vault.LoaderExplorer()
-
-		extension.OnStartup(explorer)
-		extension.OnLogOn(explorer)
-		extension.OnShutdown(explorer)
-
-		' The log-on mirrors the vault's configuration only with a licence.
-		Assert.ThrowsAny(Of IOException)(New Action(Sub() IO.File.ReadAllText(iToolsConfigurationService.iToolsLocalConfigurationPath)))
-		Assert.Equal(Code.ValidResult.NoLicense, Protect.Validate(LicenseService.ProductName))
 	End Sub
 
 	<Fact>

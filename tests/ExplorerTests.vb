@@ -331,7 +331,7 @@ Public Class ExplorerTests
 	''' WPF images that Mono can't freeze (its Freezable.Freeze is not implemented).
 	''' </summary>
 	<Fact>
-	Public Sub QuickProjectCreatesTheProjectFolderFromTheTemplate()
+	Public Sub QuickProjectCreatesTheProjectFolderFromTheTemplateAndStopsWhenTheTemplateIsRemoved()
 		Dim store As New Store()
 		store.AddFile("$/Templates/Project/readme.txt")
 		store.AddFile("$/Projects/readme.txt")
@@ -348,6 +348,9 @@ Public Class ExplorerTests
 		Assert.Equal("Base", store.WebServices.DocumentService.GetFolderByPath("$/Projects/P-100").Cat.CatName)
 		Assert.True(Directory.Exists(Path.Combine(store.Folder, "WorkingFolder", "Projects", "P-100")))
 		Assert.Equal("$/Projects/P-100", context.GoToLocation.Path)
+
+		store.WebServices.DocumentService.DeleteFolderHierarchy(project.TemplateFolder.Id)
+		Assert.Contains("Template removed for project $/Templates/Project, commmand aborted", Errors(Sub() explorer.Command(project.Id).OnExecute(New CommandContext({Host.Program.ToSelection(store.WebServices, "$/Projects")}))))
 	End Sub
 
 	<Fact>

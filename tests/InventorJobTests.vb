@@ -41,10 +41,14 @@ Public Class InventorJobTests
 	End Function
 
 	<Fact>
-	Public Sub InventorPdfIsAddedAsDesignRepresentationInTheDrawingsState()
+	Public Sub InventorPdfOfTheSheetRangeIsAddedAsDesignRepresentationInTheDrawingsState()
 		Dim store As New Store()
-		Dim drawing = JobProcessorTests.ReleasedDrawing(store)
-		store.Configure(JobProcessorTests.Profile("Inventor pdf"))
+		store.ChangeState(Design(store, "Bracket.idw", New With {.Sheets = {"Sheet:1", "Sheet:2", "Sheet:3"}.Select(Function(x) New With {.Name = x, .Width = 42.0, .Height = 29.7})}), "Released")
+		store.Configure(JobProcessorTests.Profile("Inventor pdf", Sub(x)
+																	  x.SheetRange = Inventor.PrintRangeEnum.kPrintSheetRange
+																	  x.CustomBeginSheet = 2
+																	  x.CustomEndSheet = 3
+																  End Sub))
 
 		Dim failed = store.RunJob("Inventor.Create.pdf", "$/Designs/Bracket.idw")
 
@@ -52,7 +56,7 @@ Public Class InventorJobTests
 		Dim pdf = store.WebServices.DocumentService.FindLatestFilesByPaths({"$/Designs/Bracket.idw.pdf"}).Single()
 		Assert.Equal(Autodesk.Connectivity.WebServices.FileClassification.DesignRepresentation, pdf.FileClass)
 		Assert.Equal("Released", pdf.FileLfCyc.LfCycStateName)
-		Assert.StartsWith("%PDF", Text.Encoding.ASCII.GetString(store.Download(pdf)))
+		Assert.Equal(2, New iTextSharp.text.pdf.PdfReader(store.Download(pdf)).NumberOfPages)
 	End Sub
 
 	<Theory>

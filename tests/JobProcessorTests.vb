@@ -20,12 +20,4 @@ Public Class JobProcessorTests
 		Return result
 	End Function
 
-	''' <summary>A drawing, released, in a vault whose working folder and Inventor project file are enforced.</summary>
-	Friend Shared Function ReleasedDrawing(store As Store) As Autodesk.Connectivity.WebServices.File
-		Dim drawing = store.AddFile("$/Designs/Bracket.idw")
-		store.AddFile("$/Designs.ipj")
-		Host.Program.UseProjectFile(store.WebServices, "$/Designs.ipj")
-		Return store.ChangeState(drawing, "Released")
-	End Function
-
 End Class

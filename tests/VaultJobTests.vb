@@ -47,9 +47,14 @@ Public Class VaultJobTests
 		Dim store = NewStore()
 		Dim file = store.AddFile("$/Designs/Bracket.ipt")
 		Host.Program.Main({store.Folder, "item", "$/Designs/Bracket.ipt"})
+		' Released and reopened: the state before the current one is Released.
+		store.ChangeState(store.ChangeState(store.WebServices.ItemService.GetLatestItemByItemNumber("000001"), "Released"), "Work in Progress")
 		Dim checkedBy = store.WebServices.PropertyService.AddPropertyDefinition("Checked By", DataType.Text, {"ITEM"})
+		Dim state = store.WebServices.PropertyService.GetPropertyDefinitionsByEntityClassId("ITEM").First(Function(x) x.SysName = "State")
 		store.Configure(JobProcessorTests.Profile("PreProcessor - Item", Sub(x)
 																			 Dim configuration = CType(x, JobProcessorPreProcessorItem)
+																			 configuration.PreviousStateConditionLists.Add(New ConditionList("Reopened") With {.Conditions = New ObjectModel.ObservableCollection(Of Condition) From {
+																				 New Condition With {.PropertyDefinition = state, .ValidationCondition = ConditionType.Is, .Value = "Released"}}})
 																			 configuration.SetProperties.Add(New SetProperty With {.PropertyDefinition = checkedBy, .PropertyValue = "Job processor"})
 																			 configuration.Jobs.Add(New JobBase("Item.Update"))
 																			 configuration.FileJobs.Add(New JobBase("Inventor.Create.pdf"))
@@ -148,16 +153,30 @@ Public Class VaultJobTests
 		Assert.Equal("Failed to get item id, job do not derive from item", failed?.StatusMsg)
 	End Sub
 
+	''' <summary>A second lifecycle, as an administrator sets one up: the store's first one under another name and ids.</summary>
+	Private Shared Sub AddLifeCycleDefinition(store As Store, name As String)
+		Dim file = IO.Path.Combine(store.Folder, "localhost", "Vault", "store.json")
+		Dim data = Newtonsoft.Json.Linq.JObject.Parse(IO.File.ReadAllText(file))
+		Dim definition As Newtonsoft.Json.Linq.JObject = data("LifeCycleDefinitions")(0).DeepClone()
+		For Each id In definition.Descendants().OfType(Of Newtonsoft.Json.Linq.JProperty)().Where(Function(x) {"Id", "LfCycDefId", "FromId", "ToId"}.Contains(x.Name)).ToList()
+			id.Value = CLng(id.Value) + 1000000
+		Next
+		definition("DispName") = name
+		DirectCast(data("LifeCycleDefinitions"), Newtonsoft.Json.Linq.JArray).Add(definition)
+		IO.File.WriteAllText(file, data.ToString())
+	End Sub
+
 	<Fact>
-	Public Sub ItemUpdateDefinitionChangesTheCategoryStateAndRevisionOfTheFilesItem()
+	Public Sub ItemUpdateDefinitionChangesTheCategoryLifecycleStateAndRevisionOfTheFilesItem()
 		Dim store = NewStore()
 		store.AddFile("$/Designs/Bracket.ipt")
 		Host.Program.Main({store.Folder, "item", "$/Designs/Bracket.ipt"})
 		store.WebServices.CategoryService.AddCategory("ITEM", "Part")
+		AddLifeCycleDefinition(store, "Engineering Release")
 		store.Configure(JobProcessorTests.Profile("Item update definition", Sub(x)
 																				Dim configuration = CType(x, JobProcessorItemUpdateDefinition)
 																				configuration.Category = "Part"
-																				configuration.LifeCycleDefinition = "Simple Release Process"
+																				configuration.LifeCycleDefinition = "Engineering Release"
 																				configuration.LifeCycleState = "Released"
 																				configuration.RevisionDefinition = "Standard Alphabetic Format"
 																				configuration.Revision = "B"
@@ -168,6 +187,7 @@ Public Class VaultJobTests
 		Assert.True(failed Is Nothing, failed?.StatusMsg)
 		Dim item = store.WebServices.ItemService.GetLatestItemByItemNumber("000001")
 		Assert.Equal("Part", item.CatName)
+		Assert.Equal("Engineering Release", store.WebServices.LifeCycleService.GetAllLifeCycleDefinitions().Single(Function(x) x.Id = item.LfCyc.LfCycDefId).DispName)
 		Assert.Equal("Released", item.LfCyc.LfCycStateName)
 		Assert.Equal("B", item.RevNum)
 	End Sub

@@ -98,7 +98,11 @@ Namespace Inventor
 			Dim drawing = TryCast(document, DrawingDocument)
 			Select Case _format
 				Case "PDF"
-					WritePdf(targetData.FileName, title, {lines})
+					If drawing Is Nothing Then
+						WritePdf(targetData.FileName, title, {lines})
+					Else
+						WritePdf(targetData.FileName, title, SheetsInRange(drawing, options).Select(Function(x) lines.Concat({$"Sheet: {x.Name}"})))
+					End If
 				Case "DWG", "DXF"
 					If drawing IsNot Nothing AndAlso drawing.Sheets.Count > 1 Then
 						Dim baseName = Path.Combine(Path.GetDirectoryName(targetData.FileName), Path.GetFileNameWithoutExtension(targetData.FileName))
@@ -116,6 +120,22 @@ Namespace Inventor
 					WriteText(targetData.FileName, title, lines)
 			End Select
 		End Sub
+
+		''' <summary>
+		''' The sheets a drawing's PDF holds, a page each, as its options' "Sheet_Range" names them: the
+		''' active sheet, the sheet numbers (from 1) "Custom_Begin_Sheet" to "Custom_End_Sheet", or all.
+		''' </summary>
+		Private Shared Function SheetsInRange(drawing As DrawingDocument, options As NameValueMap) As IEnumerable(Of Sheet)
+			Select Case If(options IsNot Nothing AndAlso options.Contains("Sheet_Range"), CType(options.Value("Sheet_Range"), PrintRangeEnum), PrintRangeEnum.kPrintAllSheets)
+				Case PrintRangeEnum.kPrintCurrentSheet
+					Return {drawing.ActiveSheet}
+				Case PrintRangeEnum.kPrintSheetRange
+					Dim first = CInt(options.Value("Custom_Begin_Sheet"))
+					Return drawing.Sheets.List.Skip(first - 1).Take(CInt(options.Value("Custom_End_Sheet")) - first + 1)
+				Case Else
+					Return drawing.Sheets.List
+			End Select
+		End Function
 
 	End Class
 

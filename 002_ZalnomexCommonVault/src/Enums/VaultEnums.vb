@@ -108,10 +108,6 @@ Namespace Enums
     Public Enum ItemFileSynchronizationDirection
         ItemToFile = 0
         FileToItem = 1
-        Item_to_File = ItemToFile
-        File_to_Item = FileToItem
-        ToFile = ItemToFile
-        ToItem = FileToItem
     End Enum
 
     Public Enum JobPurgeAction
@@ -122,16 +118,12 @@ Namespace Enums
     Public Enum JtExportBredType
         XTBrep = 0
         JTBrep = 1
-        NonB_ref = XTBrep
     End Enum
 
     Public Enum JtExportOutput
         BrepAndFacets = 0
         BrepOnly = 1
         FacetsOnly = 2
-        jtc = BrepAndFacets
-        xt = BrepOnly
-        xt_jt = FacetsOnly
     End Enum
 
     Public Enum NamingSchemeItemVariableType
@@ -154,10 +146,6 @@ Namespace Enums
         ac90degrees = 1
         ac180degrees = 2
         ac270degrees = 3
-        rotation0 = ac0degrees
-        rotation90 = ac90degrees
-        rotation180 = ac180degrees
-        rotation270 = ac270degrees
     End Enum
 
     Public Enum PrintRange
@@ -211,7 +199,6 @@ Namespace Enums
     Public Enum VaultConnectionChange
         LogIn = 0
         LogOut = 1
-        Disconnected = LogOut
     End Enum
 
     Public Enum iLogicInternalRuleOption
@@ -219,9 +206,6 @@ Namespace Enums
         All = 1
         Named = 2
         None = 3
-        ActiveRules = Active
-        AllRules = All
-        SelectedRules = Named
     End Enum
 
     Public Enum iLogicLogLevel

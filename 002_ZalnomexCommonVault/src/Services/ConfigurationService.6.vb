@@ -21,7 +21,7 @@ Partial Public Class ConfigurationService
         ' every configured job is then re-added.
         If scheduledJobs Is Nothing Then scheduledJobs = {}
 
-        ' Entries are matched to server jobs only by JobTypeID, so an entry whose type already has
+        ' Entries are matched to server jobs only by DisplayName, so an entry whose type already has
         ' a scheduled job on the server is never re-added, even if its other settings differ.
         ' DirectCast throws InvalidCastException if any entry is not a JobScheduledBase.
         For Each scheduledJob In JobsScheduled

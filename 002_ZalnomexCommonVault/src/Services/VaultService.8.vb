@@ -35,10 +35,10 @@ Partial Public Class VaultService
                 Case "ITEM"
                     Dim items = Connection.WebServiceManager.ItemService.GetItemsByIds(iids).ToList()
 
-                    Dim itemsUpdateLfcDef = items.Where(Function(c) c.Lfcycmoddefid = lfcDef.Id)
+                    Dim itemsUpdateLfcDef = items.Where(Function(c) c.Lfcycmoddefid <> lfcDef.Id)
                     Dim iidsUpdateLfcDef = itemsUpdateLfcDef.Select(Function(item) item.MasterId).ToArray()
 
-                    Dim itemsUpdateLfcState = items.Where(Function(c) c.Lfcycmoddefid <> lfcDef.Id AndAlso c.LfCycStateId <> lfcState.Id)
+                    Dim itemsUpdateLfcState = items.Where(Function(c) c.Lfcycmoddefid = lfcDef.Id AndAlso c.LfCycStateId <> lfcState.Id)
                     Dim iidsUpdateLfcState = itemsUpdateLfcState.Select(Function(item) item.MasterId).ToArray()
 
                     If iidsUpdateLfcDef.Any() Then
@@ -121,8 +121,8 @@ Partial Public Class VaultService
                     updatedEnts.AddRange(updatedFolders2.Select(Function(e) New Autodesk.DataManagement.Client.Framework.Vault.Currency.Entities.Folder(Connection, e)).ToArray())
                 Case "CUSTENT"
                     Dim customObjects = Connection.WebServiceManager.CustomEntityService.GetCustomEntitiesByIds(iids)
-                    Dim customObjectsUpdateLfcDef = customObjects.Where(Function(co) co.LfCycDefId = lfcDef.Id).Select(Function(c) c.Id).ToArray()
-                    Dim customObjectsUpdateLfcState = customObjects.Where(Function(co) co.LfCycDefId <> lfcDef.Id AndAlso co.LfCycStateId <> lfcState.Id).Select(Function(c) c.Id).ToArray()
+                    Dim customObjectsUpdateLfcDef = customObjects.Where(Function(co) co.LfCycDefId <> lfcDef.Id).Select(Function(c) c.Id).ToArray()
+                    Dim customObjectsUpdateLfcState = customObjects.Where(Function(co) co.LfCycDefId = lfcDef.Id AndAlso co.LfCycStateId <> lfcState.Id).Select(Function(c) c.Id).ToArray()
 
                     If customObjectsUpdateLfcDef.Any() Then
                         Dim updatedItems = _

@@ -57,8 +57,8 @@ Namespace Commands
 						_newFileDialog.SelectFolderControl.ViewModel.AddStartFolders(_startFolderPaths)
 						Dim file = VaultService.Connection.WebServiceManager.DocumentService.GetLatestFileByMasterId(_quickNewFile.Template.MasterId)
 						_newFileDialog.QuickNewFileTemplateCombobox.FileCombobox.ViewModel.AddFiles(file.ToSingleArray())
-						' The template is picked by DefNumber from the single file loaded by
-						' master id. First throws if the latest version's DefNumber differs.
+						' The template is picked by master id from the single file loaded by
+						' that master id.
 						_newFileDialog.QuickNewFileTemplateCombobox.FileCombobox.ViewModel.SelectedEntity = _newFileDialog.QuickNewFileTemplateCombobox.FileCombobox.ViewModel.Entities.First(Function(x) x.Entity.EntityMasterId = _quickNewFile.Template.MasterId)
 						_newFileDialog.QuickNewFileNumberingSchemeCombobox.NumberingSchemeCombobox.ViewModel.SelectedSchemeName = _quickNewFile.NumberingSchemeName
 						_newFileDialog.QuickNewFileCategoryCombobox.CategoryCombobox.ViewModel.SelectedCategoryName = _quickNewFile.Category.Name

@@ -63,7 +63,7 @@ Namespace Entries
 									  "SynchronizeAttachmentWithItem"}.ToList
 				' Drops a name only if a configured job with that name is inactive. Unconfigured
 				' names stay supported. Example: one inactive "Inventor.Create.pdf" entry leaves
-				' 44 of 45.
+				' 45 of 46.
 				commandIds.RemoveAll(Function(x) ConfigurationService.Jobs.Any(Function(x2) Not x2.IsActive AndAlso x = x2.Name))
 				' Rebuilt on every read, so it reflects the current configuration.
 				Return commandIds.ToArray()

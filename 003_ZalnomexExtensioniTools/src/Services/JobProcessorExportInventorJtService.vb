@@ -66,7 +66,7 @@ Namespace Services
                             _options.Value("OutputFileType") = 2
                     End Select
 
-                    ' XTBrep is set only for NonB_ref and is otherwise left out of the map.
+                    ' XTBrep is set only for XTBrep and is otherwise left out of the map.
                     If JobConfiguration.XTBrep = JtExportBredType.XTBrep Then
                         _options.Value("XTBrep") = True
                     End If

@@ -34,6 +34,8 @@ Namespace Services
                     ' The resolution and sheet range are passed through exactly as configured.
                     _options.Value("Vector_Resolution") = JobConfiguration.VectorResolution
                     _options.Value("Sheet_Range") = JobConfiguration.SheetRange
+                    _options.Value("Custom_Begin_Sheet") = JobConfiguration.CustomBeginSheet
+                    _options.Value("Custom_End_Sheet") = JobConfiguration.CustomEndSheet
                 End If
 
                 Return _options

@@ -18,15 +18,8 @@ Namespace Autodesk.Connectivity.WebServices
 		Public Property User As User
 	End Class
 
-	Public Class AccessPermis
-		Public Property Id As Long
-		Public Property Val As Boolean
-	End Class
-
 	''' <summary>One access entry: what a user or group may do.</summary>
 	Public Class ACE
-		Public Property UserGrpId As Long
-		Public Property PermisArray As AccessPermis()
 	End Class
 
 	Public Class ACL
@@ -34,13 +27,7 @@ Namespace Autodesk.Connectivity.WebServices
 		Public Property ACEArray As ACE()
 	End Class
 
-	Public Class EntACL
-		Public Property EntId As Long
-		Public Property ACLId As Long
-	End Class
-
 	Public Class EntsAndACLs
-		Public Property EntACLArray As EntACL()
 		Public Property ACLArray As ACL()
 	End Class
 
@@ -51,8 +38,6 @@ Namespace Autodesk.Connectivity.WebServices
 
 	''' <summary>A reason a request was refused for one entity.</summary>
 	Public Class ProductRestric
-		Public Property Code As Integer
-		Public Property Msg As String
 	End Class
 
 	Public Class ServerCfg

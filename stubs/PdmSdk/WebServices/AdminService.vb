@@ -50,7 +50,6 @@ Namespace Autodesk.Connectivity.WebServices
 			Return Store.Read(Function(d)
 								  Dim records = d.Acls.Where(Function(a) entityIds.Contains(a.EntityId)).ToArray()
 								  Return New EntsAndACLs With {
-									  .EntACLArray = records.Select(Function(a) New EntACL With {.EntId = a.EntityId, .ACLId = a.Acl.Id}).ToArray(),
 									  .ACLArray = If(records.Any(), records.Select(Function(a) a.Acl).ToArray(), Nothing)}
 							  End Function)
 		End Function

@@ -17,7 +17,7 @@ Namespace Autodesk.Connectivity.WebServices
 									   Throw New WebServiceException($"The change order number '{number}' is empty or taken")
 								   End If
 								   Dim changeOrder = New ChangeOrder With {.Id = d.NewId(), .Num = number, .Title = title, .Descr = description, .Deadline = approveDeadline,
-									   .CreateDate = DateTime.Now, .CreateUserId = UserId, .CreateUserName = d.UserName(UserId), .LastModDate = DateTime.Now}
+									   .CreateUserName = d.UserName(UserId)}
 								   d.ChangeOrders.Add(New ChangeOrderRecord With {.ChangeOrder = changeOrder})
 								   Return changeOrder
 							   End Function)
@@ -68,7 +68,6 @@ Namespace Autodesk.Connectivity.WebServices
 								   Next
 								   found.AttachmentIds.RemoveAll(Function(id) If(deleteAttachmentIds, {}).Contains(id))
 								   d.WriteProperties("CO", changeOrder.Id, addProperties)
-								   changeOrder.LastModDate = DateTime.Now
 								   found.InEdit = False
 								   Return changeOrder
 							   End Function)
@@ -97,7 +96,7 @@ Namespace Autodesk.Connectivity.WebServices
 		Public Function GetChangeOrderGroupByChangeOrderId(changeOrderId As Long) As ChangeOrderGrp
 			Return Store.Read(Function(d)
 								  Dim found = Record(d, changeOrderId)
-								  Return New ChangeOrderGrp With {.ChngOrder = found.ChangeOrder, .AttmtIdArray = found.AttachmentIds.ToArray()}
+								  Return New ChangeOrderGrp With {.AttmtIdArray = found.AttachmentIds.ToArray()}
 							  End Function)
 		End Function
 

@@ -9,15 +9,11 @@ Namespace Autodesk.Connectivity.WebServices
 		Public Property Deadline As DateTime
 		Public Property StateId As Long
 		Public Property Locked As Boolean
-		Public Property CreateDate As DateTime
-		Public Property CreateUserId As Long
 		Public Property CreateUserName As String
-		Public Property LastModDate As DateTime
 	End Class
 
 	''' <summary>A change order with the ids of its attachments.</summary>
 	Public Class ChangeOrderGrp
-		Public Property ChngOrder As ChangeOrder
 		Public Property AttmtIdArray As Long()
 	End Class
 
@@ -46,7 +42,6 @@ Namespace Autodesk.Connectivity.WebServices
 		Public Property LfCycDefId As Long
 		Public Property LfCycStateId As Long
 		Public Property Locked As Boolean
-		Public Property CreateDate As DateTime
 		Public Property CreateUserId As Long
 	End Class
 

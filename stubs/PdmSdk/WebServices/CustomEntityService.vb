@@ -47,7 +47,7 @@ Namespace Autodesk.Connectivity.WebServices
 								   If Not d.CustomEntityDefinitions.Any(Function(c) c.Id = customEntityDefinitionId) Then Throw New WebServiceException($"No custom object definition with id {customEntityDefinitionId}")
 								   Dim category = d.DefaultCategory("CUSTENT")
 								   Dim entity = New CustEnt With {.Id = d.NewId(), .Name = name, .Num = name, .CustEntDefId = customEntityDefinitionId, .Cat = d.CatInfoOf(category),
-									   .CreateDate = DateTime.Now, .CreateUserId = UserId}
+									   .CreateUserId = UserId}
 								   SetLfCyc(d, entity, category.LfCycDefId, 0)
 								   d.CustomEntities.Add(entity)
 								   Return entity

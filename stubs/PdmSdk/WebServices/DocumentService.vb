@@ -32,9 +32,9 @@ Namespace Autodesk.Connectivity.WebServices
 							  End Function)
 		End Function
 
-		''' <summary>The folders of the paths, Nothing where a path names no folder.</summary>
+		''' <summary>The folders of the paths, a folder with Id -1 (and no name) where a path names no folder.</summary>
 		Public Function FindFoldersByPaths(paths As String()) As Folder()
-			Return Store.Read(Function(d) paths.Select(Function(p) d.FolderByPath(p)).ToArray())
+			Return Store.Read(Function(d) paths.Select(Function(p) If(d.FolderByPath(p), New Folder With {.Id = -1})).ToArray())
 		End Function
 
 		Public Function GetFoldersByParentId(parentFolderId As Long, recurse As Boolean) As Folder()
@@ -69,8 +69,6 @@ Namespace Autodesk.Connectivity.WebServices
 							d.Links.RemoveAll(Function(l) ids.Contains(l.ParentId) OrElse ids.Contains(l.ToEntId))
 							d.PropertyValues.RemoveAll(Function(v) ids.Contains(v.EntityId))
 							d.Folders.RemoveAll(Function(f) ids.Contains(f.Id))
-							Dim parent = d.FolderById(tree.First().ParId)
-							parent.NumClds = d.Folders.Where(Function(f) f.ParId = parent.Id).Count()
 						End Sub)
 		End Sub
 
@@ -168,8 +166,6 @@ Namespace Autodesk.Connectivity.WebServices
 										 End If
 										 latest.File.CheckedOut = True
 										 latest.File.CkOutUserId = UserId
-										 latest.File.CkOutMach = machine
-										 latest.File.CkOutSpec = localPath
 										 Return latest
 									 End Function)
 			downloadTicket = VaultStore.Ticket(result.ContentId)
@@ -181,8 +177,6 @@ Namespace Autodesk.Connectivity.WebServices
 										 Dim latest = d.RequireCheckedOutBy(fileMasterId, UserId)
 										 latest.File.CheckedOut = False
 										 latest.File.CkOutUserId = 0
-										 latest.File.CkOutMach = Nothing
-										 latest.File.CkOutSpec = Nothing
 										 Return latest
 									 End Function)
 			downloadTicket = VaultStore.Ticket(result.ContentId)
@@ -196,7 +190,7 @@ Namespace Autodesk.Connectivity.WebServices
 		Public Function CheckinUploadedFile(fileMasterId As Long, comment As String, keepCheckedOut As Boolean, lastWrite As DateTime, associations As FileAssocParam(), bom As Object, copyBom As Boolean, newFileName As String, fileClassification As FileClassification, hidden As Boolean, uploadTicket As ByteArray) As File
 			Dim contentId As Long? = If(uploadTicket?.Bytes Is Nothing, CType(Nothing, Long?), VaultStore.ContentIdOf(uploadTicket.Bytes))
 			Return Store.Write(Function(d)
-								   Dim checkedOut = d.RequireCheckedOutBy(fileMasterId, UserId)
+								   d.RequireCheckedOutBy(fileMasterId, UserId)
 								   Dim record = d.NewFileVersion(fileMasterId, comment, UserId)
 								   Dim file = record.File
 								   If Not String.IsNullOrWhiteSpace(newFileName) AndAlso newFileName <> file.Name Then
@@ -213,8 +207,6 @@ Namespace Autodesk.Connectivity.WebServices
 								   If keepCheckedOut Then
 									   file.CheckedOut = True
 									   file.CkOutUserId = UserId
-									   file.CkOutMach = checkedOut.File.CkOutMach
-									   file.CkOutSpec = checkedOut.File.CkOutSpec
 								   End If
 								   Return file
 							   End Function)

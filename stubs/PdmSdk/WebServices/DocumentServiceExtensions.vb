@@ -46,7 +46,7 @@ Namespace Autodesk.Connectivity.WebServices
 																	   file.Cat = d.CatInfoOf(category)
 																	   ' The file takes the category's lifecycle (in its first state) and revision scheme.
 																	   file.FileLfCyc = d.LfCycOf(category.LfCycDefId, 0)
-																	   file.FileRev = New FileRev With {.RevId = d.NewId(), .Label = d.FirstRevisionLabel(category.RevDefId), .RevDefId = category.RevDefId, .MaxFileId = file.Id}
+																	   file.FileRev = New FileRev With {.RevId = d.NewId(), .Label = d.FirstRevisionLabel(category.RevDefId), .RevDefId = category.RevDefId}
 																	   Return file
 																   End Function).ToArray())
 		End Function
@@ -55,7 +55,7 @@ Namespace Autodesk.Connectivity.WebServices
 		Public Function UpdateRevisionDefinitionAndNumbers(fileIds As Long(), revisionDefinitionIds As Long(), revisions As String(), comment As String) As File()
 			Return Store.Write(Function(d) fileIds.Select(Function(fileId, i)
 																	   Dim file = d.NewFileVersion(d.FileVersion(fileId).File.MasterId, comment, UserId).File
-																	   file.FileRev = New FileRev With {.RevId = d.NewId(), .RevDefId = revisionDefinitionIds(i), .Label = revisions(i), .MaxFileId = file.Id}
+																	   file.FileRev = New FileRev With {.RevId = d.NewId(), .RevDefId = revisionDefinitionIds(i), .Label = revisions(i)}
 																	   Return file
 																   End Function).ToArray())
 		End Function

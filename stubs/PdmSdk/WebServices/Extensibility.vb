@@ -107,7 +107,6 @@ Namespace Autodesk.Connectivity.WebServices
 	Public Class MoveFileCommandEventArgs
 		Inherits WebServiceCommandEventArgs
 		Public Property FileMasterId As Long
-		Public Property SourceFolderId As Long
 		Public Property DstFolderId As Long
 	End Class
 

@@ -55,7 +55,6 @@ Namespace Autodesk.Connectivity.WebServices
 		Public Property RevId As Long
 		Public Property Label As String
 		Public Property RevDefId As Long
-		Public Property MaxFileId As Long
 	End Class
 
 	''' <summary>A category assigned to an entity.</summary>
@@ -71,20 +70,13 @@ Namespace Autodesk.Connectivity.WebServices
 		Public Property Name As String
 		Public Property FolderId As Long
 		Public Property VerNum As Integer
-		Public Property VerName As String
-		Public Property MaxCkInVerNum As Integer
 		Public Property Comm As String
-		Public Property CreateDate As DateTime
-		Public Property CreateUserId As Long
 		Public Property CreateUserName As String
 		Public Property ModDate As DateTime
-		Public Property CkInDate As DateTime
 		Public Property FileSize As Long
 		Public Property Cksum As Integer
 		Public Property CheckedOut As Boolean
 		Public Property CkOutUserId As Long
-		Public Property CkOutSpec As String
-		Public Property CkOutMach As String
 		Public Property FileClass As FileClassification
 		Public Property Hidden As Boolean
 		Public Property Locked As Boolean
@@ -99,9 +91,6 @@ Namespace Autodesk.Connectivity.WebServices
 		Public Property FullName As String
 		Public Property ParId As Long
 		Public Property IsLib As Boolean
-		Public Property NumClds As Integer
-		Public Property CreateDate As DateTime
-		Public Property CreateUserId As Long
 		Public Property CreateUserName As String
 		Public Property Locked As Boolean
 		Public Property Cat As CatInfo

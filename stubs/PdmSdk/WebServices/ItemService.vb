@@ -92,9 +92,8 @@ Namespace Autodesk.Connectivity.WebServices
 																	   End If
 																	   For Each record In d.Items.Where(Function(x) x.Item.MasterId = masterId AndAlso Not x.Committed)
 																		   record.Item.ItemNum = number
-																		   record.Item.NumSchmId = numberingSchemeIds(i)
-																	   Next
-																	   Return New ItemNum With {.ItemMasterId = masterId, .ItemNum1 = number}
+																					   Next
+																	   Return New ItemNum With {.ItemNum1 = number}
 																   End Function).ToArray())
 		End Function
 
@@ -126,8 +125,7 @@ Namespace Autodesk.Connectivity.WebServices
 																record.Item.Detail = given.Detail
 																If given.UnitId > 0 Then d.SetItemUnit(record.Item, given.UnitId)
 																record.Item.EditUserId = 0
-																record.Item.LastModDate = DateTime.Now
-																record.Item.LastModUserName = d.UserName(UserId)
+																				record.Item.LastModUserName = d.UserName(UserId)
 																record.Committed = True
 																Return record.Item
 															End Function).ToArray())
@@ -279,7 +277,7 @@ Namespace Autodesk.Connectivity.WebServices
 									Case BOMEditAction.Add
 										Dim child = d.ItemIteration(change.CldItemID)
 										If child.Item.MasterId = record.Item.MasterId Then Throw New WebServiceException("An item cannot hold itself")
-										record.Bom.Add(New ItemAssoc With {.Id = d.NewId(), .Typ = ItemAssocType.Child, .ParItemID = record.Item.Id, .ParItemMasterID = record.Item.MasterId,
+										record.Bom.Add(New ItemAssoc With {.Id = d.NewId(), .Typ = ItemAssocType.Child, .ParItemID = record.Item.Id,
 											.UsgRevId = record.Item.RevId, .CldItemID = child.Item.Id, .CldItemMasterID = child.Item.MasterId, .BOMOrder = change.BOMOrder,
 											.PositionNum = change.PositionNum, .Quant = change.Quant, .UnitID = change.UnitID, .UnitSize = change.UnitSize,
 											.InstCount = change.InstCount, .IsStatic = change.IsStatic, .IsIncluded = True})
@@ -313,7 +311,7 @@ Namespace Autodesk.Connectivity.WebServices
 								   For Each fileId In fileIds
 									   Dim file = d.FileVersion(fileId).File
 									   If record.FileLinks.Any(Function(l) d.FileVersion(l.CldFileId).File.MasterId = file.MasterId) Then Continue For
-									   record.FileLinks.Add(New ItemFileAssoc With {.Id = d.NewId(), .ParItemId = record.Item.Id, .CldFileId = file.Id, .CldFileName = file.Name, .Typ = linkType})
+									   record.FileLinks.Add(New ItemFileAssoc With {.Id = d.NewId(), .ParItemId = record.Item.Id, .CldFileId = file.Id, .Typ = linkType})
 								   Next
 								   Return record.FileLinks.ToArray()
 							   End Function)
@@ -377,10 +375,8 @@ Namespace Autodesk.Connectivity.WebServices
 									Dim stale = latest.FileLinks.Where(Function(l) l.CldFileId <> fileId AndAlso d.FileVersion(l.CldFileId).File.MasterId = masterId).ToArray()
 									If Not stale.Any() Then Continue For
 									Dim edit = d.EditCopy(revId, UserId)
-									If Not promotion.EditedItemIds.Contains(edit.Item.Id) Then promotion.EditedItemIds.Add(edit.Item.Id)
 									For Each link In edit.FileLinks.Where(Function(l) d.FileVersion(l.CldFileId).File.MasterId = masterId)
 										link.CldFileId = fileId
-										link.CldFileName = d.FileVersion(fileId).File.Name
 									Next
 									If Not promotion.ChangedItemIds.Contains(edit.Item.Id) Then promotion.ChangedItemIds.Add(edit.Item.Id)
 								Next

@@ -57,23 +57,18 @@ Namespace Autodesk.Connectivity.WebServices
 		Public Property Units As String
 		Public Property CatId As Long
 		Public Property CatName As String
-		Public Property NumSchmId As Long
 		Public Property LfCycStateId As Long
 		Public Property Lfcycmoddefid As Long
 		Public Property LfCyc As EntLfCyc
 		Public Property Locked As Boolean
 		Public Property EditUserId As Long
-		Public Property CreateDate As DateTime
-		Public Property CreateUserId As Long
 		Public Property CreateUserName As String
-		Public Property LastModDate As DateTime
 		Public Property LastModUserName As String
 		Public Property Comm As String
 	End Class
 
 	''' <summary>A number given to an item by a numbering scheme.</summary>
 	Public Class ItemNum
-		Public Property ItemMasterId As Long
 		Public Property ItemNum1 As String
 	End Class
 
@@ -82,7 +77,6 @@ Namespace Autodesk.Connectivity.WebServices
 		Public Property Id As Long
 		Public Property Typ As ItemAssocType
 		Public Property ParItemID As Long
-		Public Property ParItemMasterID As Long
 		Public Property UsgRevId As Long
 		Public Property CldItemID As Long
 		Public Property CldItemMasterID As Long
@@ -121,7 +115,6 @@ Namespace Autodesk.Connectivity.WebServices
 		Public Property Id As Long
 		Public Property ParItemId As Long
 		Public Property CldFileId As Long
-		Public Property CldFileName As String
 		Public Property Typ As ItemFileLnkTypOpt
 	End Class
 

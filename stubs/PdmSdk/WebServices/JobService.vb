@@ -88,7 +88,7 @@ Namespace Autodesk.Connectivity.WebServices
 		Friend Function QueueJob(jobType As String, description As String, parameters As JobParam(), priority As Integer, userId As Long) As Job
 			If String.IsNullOrWhiteSpace(jobType) Then Throw New WebServiceException("A job needs a type")
 			Dim job = New Job With {.Id = NewId(), .Typ = jobType, .Descr = description, .[ParamArray] = If(parameters, {}), .Priority = priority,
-				.CreateDate = DateTime.Now, .CreateUserId = userId, .CreateUserName = UserName(userId), .StatusCode = JobStatus.Ready, .IsOnSite = True}
+				.CreateDate = DateTime.Now, .CreateUserName = UserName(userId), .StatusCode = JobStatus.Ready, .IsOnSite = True}
 			Jobs.Add(job)
 			Return job
 		End Function

@@ -20,7 +20,6 @@ Namespace Autodesk.Connectivity.WebServices
 		Public Property Priority As Integer
 		Public Property [ParamArray] As JobParam()
 		Public Property CreateDate As DateTime
-		Public Property CreateUserId As Long
 		Public Property CreateUserName As String
 		Public Property StatusCode As JobStatus
 		Public Property StatusMsg As String

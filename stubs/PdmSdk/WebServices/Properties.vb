@@ -49,7 +49,6 @@ Namespace Autodesk.Connectivity.WebServices
 		Public Property EntityId As Long
 		Public Property PropDefId As Long
 		Public Property Val As Object
-		Public Property ValTyp As DataType
 		Public Property Def As PropDef
 	End Class
 

@@ -13,9 +13,8 @@ Namespace Autodesk.Connectivity.WebServices
 			End If
 			Dim category = If(categoryId > 0, CategoryById(categoryId), DefaultCategory("FLDR"))
 			Dim folder = New Folder With {.Id = NewId(), .Name = name, .FullName = parent.FullName & "/" & name, .ParId = parentId, .IsLib = isLibrary OrElse parent.IsLib,
-				.CreateDate = DateTime.Now, .CreateUserId = userId, .CreateUserName = UserName(userId), .Cat = CatInfoOf(category), .LfCyc = LfCycOf(category.LfCycDefId, 0)}
+				.CreateUserName = UserName(userId), .Cat = CatInfoOf(category), .LfCyc = LfCycOf(category.LfCycDefId, 0)}
 			Folders.Add(folder)
-			parent.NumClds = Folders.Where(Function(f) f.ParId = parent.Id).Count()
 			Return folder
 		End Function
 
@@ -64,10 +63,10 @@ Namespace Autodesk.Connectivity.WebServices
 			Dim id = NewId()
 			Dim lfCyc = LfCycOf(category.LfCycDefId, 0)
 			Dim file = New File With {
-				.Id = id, .MasterId = NewId(), .Name = name, .FolderId = folderId, .VerNum = 1, .VerName = "1", .MaxCkInVerNum = 1, .Comm = comment,
-				.CreateDate = DateTime.Now, .CreateUserId = userId, .CreateUserName = UserName(userId), .ModDate = lastWrite, .CkInDate = DateTime.Now,
+				.Id = id, .MasterId = NewId(), .Name = name, .FolderId = folderId, .VerNum = 1, .Comm = comment,
+				.CreateUserName = UserName(userId), .ModDate = lastWrite,
 				.FileClass = classification, .Hidden = hidden, .Cat = CatInfoOf(category), .FileLfCyc = lfCyc, .Locked = lfCyc.Released,
-				.FileRev = New FileRev With {.RevId = NewId(), .Label = FirstRevisionLabel(category.RevDefId), .RevDefId = category.RevDefId, .MaxFileId = id}}
+				.FileRev = New FileRev With {.RevId = NewId(), .Label = FirstRevisionLabel(category.RevDefId), .RevDefId = category.RevDefId}}
 			Dim record = New FileRecord With {.File = file}
 			SetContent(record, contentId)
 			Files.Add(record)
@@ -88,16 +87,10 @@ Namespace Autodesk.Connectivity.WebServices
 			Dim file = record.File
 			file.Id = NewId()
 			file.VerNum = previous.File.VerNum + 1
-			file.VerName = file.VerNum.ToString()
 			file.Comm = comment
-			file.CreateDate = DateTime.Now
-			file.CkInDate = DateTime.Now
-			file.CreateUserId = userId
 			file.CreateUserName = UserName(userId)
 			file.CheckedOut = False
 			file.CkOutUserId = 0
-			file.CkOutSpec = Nothing
-			file.CkOutMach = Nothing
 			previous.File.CheckedOut = False
 			previous.File.CkOutUserId = 0
 			For Each assoc In record.Assocs
@@ -106,10 +99,6 @@ Namespace Autodesk.Connectivity.WebServices
 			Next
 			Files.Add(record)
 			CopyStoredValues(previous.File.Id, file.Id)
-			For Each version In FileVersions(masterId)
-				version.File.MaxCkInVerNum = file.VerNum
-				If version.File.FileRev IsNot Nothing AndAlso version.File.FileRev.RevId = file.FileRev?.RevId Then version.File.FileRev.MaxFileId = file.Id
-			Next
 			Return record
 		End Function
 

@@ -6,7 +6,6 @@ Namespace Autodesk.Connectivity.WebServices
 		Public Property Stamp As DateTime
 		Public Property UserId As Long
 		Public Property ItemRevIds As New List(Of Long)
-		Public Property EditedItemIds As New List(Of Long)
 		Public Property ChangedItemIds As New List(Of Long)
 	End Class
 
@@ -44,7 +43,7 @@ Namespace Autodesk.Connectivity.WebServices
 			Dim category = If(categoryId > 0, CategoryById(categoryId), DefaultCategory("ITEM"))
 			Dim item = New Item With {.Id = NewId(), .MasterId = NewId(), .RevId = NewId(), .ItemNum = "", .RevDefId = category.RevDefId, .RevNum = FirstRevisionLabel(category.RevDefId),
 				.CatId = category.Cat.Id, .CatName = category.Cat.Name, .EditUserId = userId,
-				.CreateDate = DateTime.Now, .CreateUserId = userId, .CreateUserName = UserName(userId), .LastModDate = DateTime.Now, .LastModUserName = UserName(userId)}
+				.CreateUserName = UserName(userId), .LastModUserName = UserName(userId)}
 			SetItemLfCyc(item, category.LfCycDefId, 0)
 			SetItemUnit(item, Units.First().Id)
 			Dim record = New ItemRecord With {.Item = item, .Committed = False}
@@ -67,7 +66,6 @@ Namespace Autodesk.Connectivity.WebServices
 			If newRevision Then record.Item.RevId = NewId()
 			record.Committed = committed
 			record.Item.EditUserId = If(committed, 0, userId)
-			record.Item.LastModDate = DateTime.Now
 			record.Item.LastModUserName = UserName(userId)
 			For Each line In record.Bom
 				line.Id = NewId()

@@ -21,7 +21,7 @@ Namespace Autodesk.Connectivity.WebServices
 			For Each entityId In entityIds
 				For Each definition In definitions
 					Dim value = PropertyValue(entityClassId, entityId, definition)
-					If value IsNot Nothing Then result.Add(New PropInst With {.EntityId = entityId, .PropDefId = definition.Id, .Val = value, .ValTyp = definition.Typ, .Def = definition})
+					If value IsNot Nothing Then result.Add(New PropInst With {.EntityId = entityId, .PropDefId = definition.Id, .Val = value, .Def = definition})
 				Next
 			Next
 			Return result.ToArray()

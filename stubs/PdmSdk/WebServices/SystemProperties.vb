@@ -32,6 +32,7 @@ Namespace Autodesk.Connectivity.WebServices
 			Def("FolderPath", "Folder Path", DataType.Text, "FILE,FLDR"),
 			Def("ItemLinked", "Item Linked", DataType.Bool, "FILE"),
 			Def("State", "State", DataType.Text, "FILE,FLDR,ITEM,CO,CUSTENT"),
+			Def("State(Ver)", "State (Historical)", DataType.Text, "FILE,ITEM"),
 			Def("LifeCycleDefinition", "Lifecycle Definition", DataType.Text, "FILE,FLDR,ITEM,CUSTENT"),
 			Def("Revision", "Revision", DataType.Text, "FILE,ITEM"),
 			Def("RevisionDefinition", "Revision Scheme", DataType.Text, "FILE,ITEM"),
@@ -85,7 +86,7 @@ Namespace Autodesk.Connectivity.WebServices
 						Case "Provider" : value = ProviderOf(d, file.Name)
 						Case "FolderPath" : value = d.FolderById(file.FolderId).FullName
 						Case "ItemLinked" : value = d.Items.Any(Function(i) i.Committed AndAlso i.FileLinks.Any(Function(l) d.Files.Any(Function(f) f.File.Id = l.CldFileId AndAlso f.File.MasterId = file.MasterId)))
-						Case "State" : value = file.FileLfCyc?.LfCycStateName
+						Case "State", "State(Ver)" : value = file.FileLfCyc?.LfCycStateName
 						Case "LifeCycleDefinition" : value = If(file.FileLfCyc Is Nothing OrElse file.FileLfCyc.LfCycDefId <= 0, Nothing, d.LifeCycleById(file.FileLfCyc.LfCycDefId).DispName)
 						Case "Revision" : value = file.FileRev?.Label
 						Case "RevisionDefinition" : value = If(file.FileRev Is Nothing, Nothing, d.RevisionDefinitionById(file.FileRev.RevDefId)?.DispName)
@@ -114,7 +115,7 @@ Namespace Autodesk.Connectivity.WebServices
 						Case "Title(Item,CO)" : value = item.Title
 						Case "Description(Item,CO)" : value = item.Detail
 						Case "Units" : value = d.Units.FirstOrDefault(Function(u) u.Id = item.UnitId)?.UnitName
-						Case "State" : value = item.LfCyc?.LfCycStateName
+						Case "State", "State(Ver)" : value = item.LfCyc?.LfCycStateName
 						Case "LifeCycleDefinition" : value = If(item.LfCyc Is Nothing OrElse item.LfCyc.LfCycDefId <= 0, Nothing, d.LifeCycleById(item.LfCyc.LfCycDefId).DispName)
 						Case "Revision" : value = item.RevNum
 						Case "RevisionDefinition" : value = d.RevisionDefinitionById(item.RevDefId)?.DispName

@@ -45,11 +45,14 @@ Namespace System.Windows
 	End Class
 
 	''' <summary>
-	''' A message box: with no one to answer it, the text is written to the error output and the box
-	''' closes with its default result, or, when none is given, with its default button (the first: OK
-	''' or Yes), as when Enter is pressed.
+	''' A message box: the text is written to the error output and the box closes with the answer a test
+	''' gave for it, else, with no one to answer it, with its given default result or None.
 	''' </summary>
 	Public NotInheritable Class MessageBox
+
+		''' <summary>The answers to the next boxes, in their order, as a test gives them.</summary>
+		Public Shared ReadOnly Answers As New Queue(Of MessageBoxResult)
+
 		Public Shared Function Show(messageBoxText As String) As MessageBoxResult
 			Return Answer(messageBoxText, "", MessageBoxButton.OK, MessageBoxImage.None, MessageBoxResult.None)
 		End Function
@@ -100,8 +103,8 @@ Namespace System.Windows
 
 		Private Shared Function Answer(messageBoxText As String, caption As String, button As MessageBoxButton, icon As MessageBoxImage, defaultResult As MessageBoxResult) As MessageBoxResult
 			Console.Error.WriteLine($"{caption}: {messageBoxText}")
-			If defaultResult <> MessageBoxResult.None Then Return defaultResult
-			Return If(button = MessageBoxButton.YesNo OrElse button = MessageBoxButton.YesNoCancel, MessageBoxResult.Yes, MessageBoxResult.OK)
+			If Answers.Count > 0 Then Return Answers.Dequeue()
+			Return defaultResult
 		End Function
 	End Class
 
