@@ -11,7 +11,7 @@ Imports VaultConfigurationService = Zalnomex.Common.Vault.Services.Configuration
 Imports iToolsConfigurationService = Zalnomex.Extension.iTools.Services.ConfigurationService
 
 ''' <summary>
-''' The configuration and licence jobs, and the Inventor entry's command. The configuration jobs run
+''' The configuration and licence jobs, and the Inventor add-in's command. The configuration jobs run
 ''' from the view models behind the configuration windows (WPF views can't be created here); where the
 ''' code asks the user for a file, the test answers the file dialog.
 ''' </summary>
@@ -206,18 +206,26 @@ Public Class ConfigurationTests
 	End Sub
 
 	<Fact>
-	Public Sub TheInventorEntryPutsEditPropertiesOnTheDocumentRibbons()
-		' As the Inventor add-in's host would: its Inventor service with the environment, then the entry.
-		Dim application As New Inventor.Application()
-		Dim inventorService As New Zalnomex.Common.Inventor.Services.InventorService(application)
-		Dim entry As New Zalnomex.Extension.iTools.Entries.Inventor()
-		entry.Load(application)
+	Public Sub TheInventorAddInPutsEditPropertiesOnTheDocumentRibbonsAndItReachesTheDataCard()
+		Dim store As New Store()
+		store.AddFile("$/Designs/Part.ipt")
+		Dim output As New StringWriter(), errors As New StringWriter()
+		Dim standardOutput = Console.Out, standardError = Console.Error
+		Console.SetOut(output)
+		Console.SetError(errors)
+		Try
+			' As Inventor does: the add-in activated through its site, then the command run on the open document.
+			Host.Program.RunInventor(store.Connection, "$/Designs/Part.ipt")
+		Finally
+			Console.SetOut(standardOutput)
+			Console.SetError(standardError)
+		End Try
 
-		Dim command = DirectCast(application.CommandManager.ControlDefinitions.Item("iTools.EditPropertiesCommandId"), Inventor.ButtonDefinition)
-		Assert.Equal("Edit Properties", command.DisplayName)
 		For Each ribbon In {"Part", "Assembly", "Drawing", "Presentation"}
-			Assert.Contains(command.InternalName, application.UserInterfaceManager.Ribbons.Item(ribbon).QuickAccessControls.Select(Function(x) x.InternalName))
+			Assert.Contains($"ribbon {ribbon}: Edit Properties", output.ToString())
 		Next
+		' The data card window is a WPF view, which can't be created here.
+		Assert.Contains("Error: WPF views can't be shown here", errors.ToString())
 	End Sub
 
 End Class

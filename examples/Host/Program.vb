@@ -25,6 +25,7 @@ Public Module Program
   queue JOB-TYPE ENTITY [NAME=VALUE]   queue a job for an entity
   jobs                                 act as the job processor: run every queued job
   explorer COMMAND-ID ENTITY...        start the explorer extension, log on, run a command
+  inventor VAULT-FILE                  start Inventor's add-in on the file's working copy, run Edit Properties
 ENTITY: a vault path ($/Folder/File.ipt or $/Folder), item:NUMBER, co:NUMBER or custent:NAME"
 
 	Function Main(args As String()) As Integer
@@ -80,6 +81,8 @@ ENTITY: a vault path ($/Folder/File.ipt or $/Folder), item:NUMBER, co:NUMBER or 
 					Return RunJobs(connection)
 				Case "explorer"
 					Return RunExplorerCommand(connection, args(2), args.Skip(3))
+				Case "inventor"
+					Return RunInventor(connection, args(2))
 				Case Else
 					Console.WriteLine(Usage)
 					Return 1
@@ -211,6 +214,29 @@ ENTITY: a vault path ($/Folder/File.ipt or $/Folder), item:NUMBER, co:NUMBER or 
 		Console.WriteLine($"{commandId} executed")
 		If context.GoToLocation IsNot Nothing Then Console.WriteLine($"go to {context.GoToLocation.TypeId} {context.GoToLocation.Path}")
 		explorer.OnShutdown(application)
+		Return 0
+	End Function
+
+	''' <summary>
+	''' Inventor: opens the working copy of a vault file (downloaded when the vault holds the file) in a new
+	''' application, activates the add-in through its site, lists the commands on the ribbons' quick-access
+	''' bars and runs Edit Properties on the open document.
+	''' </summary>
+	Function RunInventor(connection As Connection, vaultPath As String) As Integer
+		' The vault connection of the user logged on, as the PDM system's own add-in holds it in Inventor.
+		Dim vault As New Zalnomex.Common.Vault.Services.VaultExplorer.VaultService(connection)
+		Dim file = connection.WebServiceManager.DocumentService.FindLatestFilesByPaths({vaultPath}).First()
+		If file.Id > 0 Then vault.DownloadFile(New VDF.Vault.Currency.Entities.FileIteration(connection, file))
+		Dim application As New Inventor.Application()
+		application.Documents.Open(Path.Combine(vault.WorkFolder, vaultPath.Substring(2)))
+		Dim addIn As Inventor.ApplicationAddInServer = New LoaderInventor()
+		addIn.Activate(New Inventor.ApplicationAddInSite(application), True)
+		Dim definitions = application.CommandManager.ControlDefinitions
+		For Each ribbon In application.UserInterfaceManager.Ribbons
+			Console.WriteLine($"ribbon {ribbon.InternalName}: {String.Join(", ", ribbon.QuickAccessControls.Select(Function(x) DirectCast(definitions.Item(x.InternalName), Inventor.ButtonDefinition).DisplayName))}")
+		Next
+		DirectCast(definitions.Item("iTools.EditPropertiesCommandId"), Inventor.ButtonDefinition).Execute()
+		addIn.Deactivate()
 		Return 0
 	End Function
 

@@ -1,10 +1,28 @@
 ' Stand-in for the CAD program's API: the add-ins the project looks up by id. The translators write
 ' the export file the call names, made from the document and the options; the 3D PDF add-in publishes
-' a PDF; the iLogic add-in records each rule it is asked to run (there is no rule engine).
+' a PDF; the iLogic add-in records each rule it is asked to run (there is no rule engine). An add-in of
+' the project's own implements the add-in server interface and is activated through its site.
 
 Imports System.IO
 
 Namespace Inventor
+
+	''' <summary>The interface of an add-in the application loads: activated with its site, deactivated when unloaded.</summary>
+	Public Interface ApplicationAddInServer
+		Sub Activate(addInSiteObject As ApplicationAddInSite, firstTime As Boolean)
+		Sub Deactivate()
+	End Interface
+
+	''' <summary>What the application hands an add-in on activation.</summary>
+	Public Class ApplicationAddInSite
+
+		Public Sub New(application As Application)
+			Me.Application = application
+		End Sub
+
+		Public ReadOnly Property Application As Application
+
+	End Class
 
 	Public Class ApplicationAddIns
 		Inherits ItemCollection(Of ApplicationAddIn)
