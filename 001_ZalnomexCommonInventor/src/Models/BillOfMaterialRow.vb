@@ -245,7 +245,7 @@ Namespace Models
           ' sequence instead of Nothing. That empty result is cached.
           _properties = Enumerable.Empty(Of PropInst)
           If VaultService.Instance IsNot Nothing Then
-            If Not InventorData.IsVirtualComponent Then
+            If Not InventorData.IsVirtualComponent AndAlso File IsNot Nothing Then
               ' Requests every FILE property definition for the file's iteration.
               Dim propertyValues = VaultService.Instance.GetPropertyValues(File.ToFileIteration, VaultService.Instance.PropertyDefinitions("FILE").ToArray).ToArray
               If propertyValues IsNot Nothing Then
