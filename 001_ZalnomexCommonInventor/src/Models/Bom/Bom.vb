@@ -33,15 +33,17 @@ Namespace Models.Bom
 
             If parents.Any Then
 
+              Dim rowQuantity As Double = 0
+
               If String.IsNullOrWhiteSpace(r.TotalQuantity) OrElse IsNumeric(r.TotalQuantity) Then
-                quantity = CDbl(r.TotalQuantity)
+                rowQuantity = If(IsNumeric(r.TotalQuantity), CDbl(r.TotalQuantity), 0)
               Else
 
                 ' For a total with a unit, such as "2.5 mm", only the text before the last space
                 ' is kept.
                 Dim i As Integer = InStrRev(r.TotalQuantity, " ")
 
-                quantity = CDbl(r.TotalQuantity.Substring(0, i))
+                rowQuantity = CDbl(r.TotalQuantity.Substring(0, i))
 
               End If
 
@@ -50,9 +52,11 @@ Namespace Models.Bom
                 ' less. For example, 4 per sub-assembly used 3 times, inside one used 2 times,
                 ' gives 24.
                 If parentRow.ItemQuantity > 1 Then
-                  quantity = quantity * parentRow.ItemQuantity
+                  rowQuantity = rowQuantity * parentRow.ItemQuantity
                 End If
               Next
+
+              quantity = quantity + rowQuantity
 
             End If
 
