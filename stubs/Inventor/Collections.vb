@@ -126,6 +126,10 @@ Namespace Inventor
 			List.Add(entry)
 		End Sub
 
+		Public Sub Remove(index As Integer)
+			List.RemoveAt(index - 1)
+		End Sub
+
 		Public Sub RemoveByObject(entry As Object)
 			List.Remove(entry)
 		End Sub

@@ -155,9 +155,11 @@ Partial Public Class EnvironmentService
             Dim b As Boolean = True
             ' A selection that mixes part and assembly views matches neither branch. An empty
             ' selection passes the first test and gets the part commands.
-            If b = selection.All(Function(x) DirectCast(x, DrawingView).ReferencedDocumentDescriptor.ReferencedDocumentType = DocumentTypeEnum.kPartDocumentObject) Then
+            If b = selection.All(Function(x) DirectCast(x, DrawingView).ReferencedDocumentDescriptor IsNot Nothing AndAlso
+                                 DirectCast(x, DrawingView).ReferencedDocumentDescriptor.ReferencedDocumentType = DocumentTypeEnum.kPartDocumentObject) Then
                 AddCommand(selection, {UserInputSelectedObjectType.PartDocument}, menuBar)
-            ElseIf b = selection.All(Function(x) DirectCast(x, DrawingView).ReferencedDocumentDescriptor.ReferencedDocumentType = DocumentTypeEnum.kAssemblyDocumentObject) Then
+            ElseIf b = selection.All(Function(x) DirectCast(x, DrawingView).ReferencedDocumentDescriptor IsNot Nothing AndAlso
+                                 DirectCast(x, DrawingView).ReferencedDocumentDescriptor.ReferencedDocumentType = DocumentTypeEnum.kAssemblyDocumentObject) Then
                 AddCommand(selection, {UserInputSelectedObjectType.AssemblyDocument}, menuBar)
             End If
         End If
@@ -471,8 +473,8 @@ Partial Public Class EnvironmentService
 
 
         DeleteObjectCollectionFromQuickAccess(_quickAccessToolbars.Item(panelName), presentation, zeroDoc, part, assembly, drawing)
-        For Each i In _quickAccessToolbars.Item(panelName)
-            _quickAccessToolbars.Item(panelName).RemoveByObject(i)
+        For idx As Integer = _quickAccessToolbars.Item(panelName).Count To 1 Step -1
+            _quickAccessToolbars.Item(panelName).Remove(idx)
         Next
 
         'fill them back in again
