@@ -211,7 +211,7 @@ Public Class InventorService
     Public Sub PurgeStyles(doc As Global.Inventor.DrawingDocument)
         Dim stylesManager As Global.Inventor.DrawingStylesManager = doc.StylesManager
         Dim repeat = True
-        ' Another pass runs after any pass that found an unused local style, so styles that became
+        ' Another pass runs after any pass that deleted an unused local style, so styles that became
         ' unused only after an earlier deletion are also removed.
         While repeat
             repeat = False
@@ -219,9 +219,9 @@ Public Class InventorService
                 If style.StyleLocation = StyleLocationEnum.kLocalStyleLocation AndAlso style.InUse = False Then
                     Try
                         style.Delete()
+                        repeat = True
                     Catch ex As Exception
                     End Try
-                    repeat = True
                 End If
             Next
         End While
@@ -730,10 +730,13 @@ Public Class InventorService
             If fileFullName.ToUpper.EndsWith("IPT") Then
                 Dim oAscCompDoc = New ApprenticeServerComponentClass()
                 Dim oAscDocument = oAscCompDoc.Open(fileFullName)
-                Dim returnValue As Boolean = oAscDocument.PropertySets.Item("Design Tracking Properties").ItemByPropId(31).Value = "{9C464203-9BAE-11D3-8BAD-0060B0CE6BB4}"
-                oAscDocument.Close()
-                oAscCompDoc.Close()
-                Return returnValue
+                Try
+                    Dim returnValue As Boolean = oAscDocument.PropertySets.Item("Design Tracking Properties").ItemByPropId(31).Value = "{9C464203-9BAE-11D3-8BAD-0060B0CE6BB4}"
+                    Return returnValue
+                Finally
+                    oAscDocument.Close()
+                    oAscCompDoc.Close()
+                End Try
             Else
                 Return False
             End If
@@ -816,6 +819,7 @@ Public Class InventorService
                 If raiseErr Then Throw New System.Exception("Failed start inventor: " & ex.Message)
             End If
         End Try
+        If InventorApp Is Nothing Then Return Nothing
         InventorApp.SilentOperation = silentOperation
         If moveToUpperLeftCorner Then
             ' Sets the window to one third of the primary screen's width and half of its height.
@@ -1044,6 +1048,7 @@ L0:
                                     If fName.ToUpper.EndsWith(c.Name.ToUpper) Then
                                         If c.OnlyIfMissing = False OrElse System.IO.File.Exists(fName) = False Then
                                             referencedOLEFileDescriptor.Delete()
+                                            Exit For
                                         End If
                                     End If
                                 Next
@@ -1329,16 +1334,24 @@ L0:
     End Function
 
     Public Function IsContentCenter(fileFullName As String)
+        Dim partDoc As ApprenticeServerComponent = Nothing
+        Dim oDoc As ApprenticeServerDocument = Nothing
         Try
             Dim val As Boolean = False
-            Dim partDoc As New ApprenticeServerComponent
-            Dim oDoc As ApprenticeServerDocument = partDoc.Open(fileFullName)
+            partDoc = New ApprenticeServerComponent
+            oDoc = partDoc.Open(fileFullName)
             val = CType(oDoc.ComponentDefinition, Global.Inventor.PartComponentDefinition).IsContentMember
-            oDoc.Close()
             Return val
         Catch ex As Exception
             MsgBox("Error validating Content Center part: " & fileFullName)
             Return False
+        Finally
+            Try
+                If oDoc IsNot Nothing Then oDoc.Close()
+                If partDoc IsNot Nothing Then partDoc.Close()
+            Catch ce As Exception
+
+            End Try
         End Try
     End Function
 
@@ -1412,8 +1425,8 @@ L0:
             System.Windows.MessageBox.Show("You can only replace part or assembly occurence (iam or ipt)", "Select component", MessageBoxButton.OK, MessageBoxImage.Exclamation)
             Return False
         End If
-        ' Documents with a negative FileSaveCounter are rejected.
-        If occurence.Definition.Document.FileSaveCounter < 0 Then
+        ' Documents that were never saved (FileSaveCounter of zero or less) are rejected.
+        If occurence.Definition.Document.FileSaveCounter <= 0 Then
             System.Windows.MessageBox.Show("File needs saving", "Error", MessageBoxButton.OK, MessageBoxImage.Exclamation)
             Return False
         End If
@@ -1479,7 +1492,7 @@ L0:
 
         If doc.FullDocumentName.ToUpper.EndsWith(".dwg".ToUpper) Then
             'Run if file is a dwg, run trick
-            Dim newfileName As String = doc.FullDocumentName.Replace(".dwg", ".idw")
+            Dim newfileName As String = System.IO.Path.ChangeExtension(doc.FullDocumentName, ".idw")
             ' SaveAs with True saves a copy and leaves the open document on the old file. The
             ' document is therefore closed before its old file is deleted, and the copy is
             ' reopened in its place.
@@ -1504,7 +1517,7 @@ L0:
         ' This check also runs after the DWG branch, but that branch ends on a .dwg name, so the
         ' two branches never both run.
         If doc.FullDocumentName.ToUpper.EndsWith(".idw".ToUpper) Then
-            Dim newfileName As String = doc.FullDocumentName.Replace(".idw", ".dwg")
+            Dim newfileName As String = System.IO.Path.ChangeExtension(doc.FullDocumentName, ".dwg")
             doc.SaveAsInventorDWG(newfileName, True)
             ProcessService.DoEvents(1)
             Dim oldFileName = doc.FullDocumentName
@@ -1607,7 +1620,9 @@ L0:
                         ' The lookup assumes every row's local file name equals a work-folder path
                         ' returned above. A row whose file was not found in the vault makes the
                         ' indexer throw.
-                        _billOfMaterialRow.VaultData.File = filesByFullName(_billOfMaterialRow.InventorData.FileFullName)
+                        If Not _billOfMaterialRow.InventorData.IsVirtualComponent AndAlso Not String.IsNullOrEmpty(_billOfMaterialRow.InventorData.FileFullName) Then
+                            _billOfMaterialRow.VaultData.File = filesByFullName(_billOfMaterialRow.InventorData.FileFullName)
+                        End If
                     Next
                 End If
                 'Last get properties
@@ -1628,7 +1643,7 @@ L0:
                     End If
                 Next
                 For Each billOfMaterialRow As BillOfMaterialRow In rVal.AllRows
-                    billOfMaterialRow.VaultData.Properties = filePropertyInstances.Where(Function(x) x.EntityId = billOfMaterialRow.VaultData.File.Id).ToArray()
+                    billOfMaterialRow.VaultData.Properties = filePropertyInstances.Where(Function(x) billOfMaterialRow.VaultData.File IsNot Nothing AndAlso x.EntityId = billOfMaterialRow.VaultData.File.Id).ToArray()
                 Next
 
                 rVal.Parent.VaultFile = filesByFullName(doc.FullFileName)
@@ -1641,7 +1656,7 @@ L0:
                     Dim drawingReferences As FileAssocLite() = childFiles.Where(Function(x) x.ParFileId = drawingIteration.EntityIterationId).ToArray()
                     ' A row receives a drawing when that drawing references the row's vault file.
                     ' One drawing can therefore be attached to several rows.
-                    Dim billOfMaterialRows As BillOfMaterialRow() = rVal.AllRows.Where(Function(x) drawingReferences.Any(Function(x2) x2.CldFileId = x.VaultData.File.Id)).ToArray()
+                    Dim billOfMaterialRows As BillOfMaterialRow() = rVal.AllRows.Where(Function(x) x.VaultData.File IsNot Nothing AndAlso drawingReferences.Any(Function(x2) x2.CldFileId = x.VaultData.File.Id)).ToArray()
                     For Each billOfMaterialRow In billOfMaterialRows
                         billOfMaterialRow.VaultData.Drawings.Add(New BillOfMaterialDrawing(drawingIteration))
                     Next
