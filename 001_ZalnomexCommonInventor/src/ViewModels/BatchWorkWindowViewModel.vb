@@ -89,6 +89,7 @@ Namespace ViewModels
                 ' Clears a stop request left over from a previous run.
                 Me._fileListControl.ViewModel.StopBatch = False
                 For i As Integer = 0 To Me._fileListControl.ViewModel.Files.Count - 1
+                    Dim tmpDoc As _Document = Nothing
                     Try
                         Me.App.SilentOperation = Me._applicationSilent
                         Me._fileListControl.ViewModel.OnProcessFile(i, BeforeOrAfter.Before, "", ProcessState.StartEnd)
@@ -108,7 +109,7 @@ Namespace ViewModels
                         If Me._saveFile Then System.IO.File.SetAttributes(tmpFullFileName, System.IO.FileAttributes.Normal)
 
                         ' True opens the document visibly.
-                        Dim tmpDoc As _Document = Me.App.Documents.Open(tmpFullFileName, True)
+                        tmpDoc = Me.App.Documents.Open(tmpFullFileName, True)
                         RaiseEvent OnProcessFile(tmpDoc)
 
                         ProcessService.DoEvents(0.1)
@@ -132,6 +133,12 @@ Namespace ViewModels
                         ' The first failing file is marked with its message and the batch stops;
                         ' later files are not processed.
                         Me._fileListControl.ViewModel.OnProcessFile(i, BeforeOrAfter.After, ex.Message, ProcessState.Err)
+                        If tmpDoc IsNot Nothing Then
+                            Try
+                                tmpDoc.Close(True)
+                            Catch
+                            End Try
+                        End If
                         Exit For
                     End Try
                 Next
@@ -139,7 +146,7 @@ Namespace ViewModels
                 MessageBox.Show("Error update document: " + ex.Message, "Error update document", MessageBoxButton.OK, MessageBoxImage.Error)
             Finally
                 ' SilentOperation is reset only when this run turned it on.
-                If Me._applicationSilent Then Me.App.SilentOperation = False
+                If Me._applicationSilent AndAlso Me.App IsNot Nothing Then Me.App.SilentOperation = False
             End Try
         End Sub
 
