@@ -90,12 +90,13 @@ Namespace ViewModels
         ''' <summary>
         ''' Has no field of its own. Setting it selects the first entry with the given value.
         ''' </summary>
+        <PropertyChanged.DoNotCheckEquality>
         Public Property SelectedBomStructureEnum As BOMStructureEnum
             Get
                 Return SelectedBomstructure.BomStructure
             End Get
             Set
-                If SelectedBomStructureEnum = Value Then Return
+                If SelectedBomstructure IsNot Nothing AndAlso SelectedBomStructureEnum = Value Then Return
 
                 SelectedBomstructure = BomStructures.First(Function(x) x.BomStructure = Value)
                 OnPropertyChanged(NameOf(SelectedBomStructureEnum))
