@@ -126,6 +126,8 @@ Namespace ViewModels
             _stopGenerateMembers = False
             Dim NumberOfMembersToCreate As Integer = 0
 
+            If SelectedContentCenterItem Is Nothing Then Return
+
             If TypeOf SelectedContentCenterItem.Tag Is ContentTreeViewNode Then
                 Dim ContentTreeViewNode As ContentTreeViewNode = DirectCast(SelectedContentCenterItem.Tag, ContentTreeViewNode)
                 For Each ContentFamily As ContentFamily In ContentTreeViewNode.Families
@@ -147,7 +149,11 @@ Namespace ViewModels
             Dim oAsmCompDef As AssemblyComponentDefinition ' so we can add instances
             ' The active document must be an assembly, because members are added as occurrences of
             ' its definition.
-            oAsmCompDef = App.ActiveDocument.ComponentDefinition
+            If Not TypeOf App.ActiveDocument Is AssemblyDocument Then
+                Status = "The active document is not an assembly"
+                Return
+            End If
+            oAsmCompDef = DirectCast(App.ActiveDocument, AssemblyDocument).ComponentDefinition
             Dim Count As Integer = 0
             Dim sPartName As String
 
