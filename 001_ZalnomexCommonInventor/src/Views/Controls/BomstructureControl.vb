@@ -11,6 +11,7 @@ Namespace Views.Controls
         ''' </summary>
         Friend Document As Global.Inventor.PartDocument
         Friend ComponentOccurence As Global.Inventor.ComponentOccurrence
+        Private _assemblyDocument As Global.Inventor.AssemblyDocument
 
         Public Property ViewModel As BomstructureControlViewModel
         Public Sub New()
@@ -24,7 +25,8 @@ Namespace Views.Controls
         ''' definition type instead.
         ''' </summary>
         Public Sub Initialize(doc As Global.Inventor.Document, componentOccurrence As Global.Inventor.ComponentOccurrence, bomStructures As IEnumerable(Of BOMStructureEnum), previousSelectedBomstructure As BOMStructureEnum, isVirtualComponent As Boolean)
-            Document = doc
+            Document = TryCast(doc, Global.Inventor.PartDocument)
+            _assemblyDocument = TryCast(doc, Global.Inventor.AssemblyDocument)
             ComponentOccurence = componentOccurrence
             ViewModel.Initialize(Me, previousSelectedBomstructure, bomStructures, isVirtualComponent)
         End Sub
@@ -36,6 +38,8 @@ Namespace Views.Controls
                 DirectCast(ComponentOccurence.Definition, VirtualComponentDefinition).BOMStructure = ViewModel.SelectedBomStructureEnum
             ElseIf Document IsNot Nothing Then
                 Document.ComponentDefinition.BOMStructure = ViewModel.SelectedBomStructureEnum
+            ElseIf _assemblyDocument IsNot Nothing Then
+                _assemblyDocument.ComponentDefinition.BOMStructure = ViewModel.SelectedBomStructureEnum
             End If
         End Sub
 
