@@ -26,7 +26,7 @@ Public Class AddFileResult
             ' Built from the cached folder name, so it has the same rule: AddedFile must be set
             ' and later changes are not reflected.
             If _vaultFileFullName Is Nothing Then
-                _vaultFileFullName = System.IO.Path.Combine(VaultFolderFullName, AddedFile.EntityName)
+                _vaultFileFullName = VaultFolderFullName & "/" & AddedFile.EntityName
             End If
             Return _vaultFileFullName
         End Get
