@@ -91,9 +91,13 @@ Namespace Models
                     Return
                 End If
 
-                ' Cached thumbnail and type icon are not cleared here. Listeners are told to
-                ' re-read them, along with the children and the category icon.
+                ' Cached thumbnail, type icon and children are cleared here. Listeners are told to
+                ' re-read them, along with the category icon.
                 _Entity = value
+                __thumbnail = Nothing
+                __typeIcon = Nothing
+                If __subEntities IsNot Nothing Then RemoveHandler __subEntities.CollectionChanged, AddressOf SubCollectionChanged
+                __subEntities = Nothing
                 OnPropertyChanged(New PropertyChangedEventArgs(NameOf(SubEntities)))
                 OnPropertyChanged(New PropertyChangedEventArgs(NameOf(Thumbnail)))
                 OnPropertyChanged(New PropertyChangedEventArgs(NameOf(TypeIcon)))
@@ -195,9 +199,9 @@ Namespace Models
         End Property
 
         ''' <summary>
-        ''' Children load once, on the first read, and the result is cached. Changing Entity,
-        ''' Reverse or BreakTreeBuild afterwards raises change notices but does not rebuild, because
-        ''' the backing field is no longer Nothing.
+        ''' Children load once, on the first read, and the result is cached. Changing Entity clears
+        ''' the cache. Changing Reverse or BreakTreeBuild afterwards raises change notices but does
+        ''' not rebuild, because the backing field is no longer Nothing.
         ''' </summary>
         Public Property SubEntities As ObservableCollection(Of Entity)
             Get
@@ -211,6 +215,7 @@ Namespace Models
                     ' later reads return it unchanged.
                     If Not BreakTreeBuild Then
                         Mouse.OverrideCursor = Cursors.Wait
+                        Try
                         Select Case Me.Entity.EntityClass.ServerId
                             Case "ITEM"
                                 If Reverse Then
@@ -293,9 +298,11 @@ Namespace Models
                                 Next
 
                         End Select
+                        Finally
                         ' Exit Select branches also reach this line, so the wait cursor is cleared
                         ' after an empty result too.
                         Mouse.OverrideCursor = Nothing
+                        End Try
                     End If
 
                 End If
@@ -457,7 +464,11 @@ Namespace Models
             Me.New(entity)
             ' A supplied icon pre-fills the cache, so TypeIcon never calls Entity.TypeIcon() for
             ' this instance. The image is copied into a new Bitmap before conversion.
-            If typeIcon IsNot Nothing Then _typeIcon = New Drawing.Bitmap(typeIcon).ToBitmapImage()
+            If typeIcon IsNot Nothing Then
+                Using typeBitmap As New Drawing.Bitmap(typeIcon)
+                    _typeIcon = typeBitmap.ToBitmapImage()
+                End Using
+            End If
 
         End Sub
 
