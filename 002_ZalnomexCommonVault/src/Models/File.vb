@@ -47,19 +47,31 @@ Namespace Models
             MyBase.New(entity, typeIcon)
 
             ' A Nothing image leaves the field empty, so the getter falls back to the lookup.
-            If stateIcon IsNot Nothing Then _stateIcon = New Bitmap(stateIcon).ToBitmapImage()
+            If stateIcon IsNot Nothing Then
+                Using stateBitmap As New Bitmap(stateIcon)
+                    _stateIcon = stateBitmap.ToBitmapImage()
+                End Using
+            End If
         End Sub
 
         Sub New(entity As IEntity, typeIcon As Image, stateIcon As Image, informationIcon As Image)
             MyBase.New(entity, typeIcon, informationIcon)
 
-            If stateIcon IsNot Nothing Then _stateIcon = New Bitmap(stateIcon).ToBitmapImage()
+            If stateIcon IsNot Nothing Then
+                Using stateBitmap As New Bitmap(stateIcon)
+                    _stateIcon = stateBitmap.ToBitmapImage()
+                End Using
+            End If
         End Sub
 
         Sub New(entity As IEntity, typeIcon As Image, stateIcon As Image, informationIcon As Image, buildItem As Boolean)
             MyBase.New(entity, typeIcon, informationIcon)
 
-            If stateIcon IsNot Nothing Then _stateIcon = New Bitmap(stateIcon).ToBitmapImage()
+            If stateIcon IsNot Nothing Then
+                Using stateBitmap As New Bitmap(stateIcon)
+                    _stateIcon = stateBitmap.ToBitmapImage()
+                End Using
+            End If
         End Sub
 
     End Class
