@@ -60,8 +60,10 @@ Public Class FileRelations
 
                 ' The GDI+ image is copied into a Bitmap and turned into a WPF BitmapImage for
                 ' binding.
-                _entityIconById.Add(entityId, New Bitmap(match.Value) _
-                                    .ToBitmapImage)
+                Using bmp As New Bitmap(match.Value)
+                    _entityIconById.Add(entityId, bmp _
+                                        .ToBitmapImage)
+                End Using
             End If
 
             Return _entityIconById(entityId)
@@ -345,7 +347,7 @@ Public Class FileRelations
                     ' An empty id list skips the server call and leaves an empty array.
                     If ids.Any = True Then
                         _dependencyAttachments = VaultService.Connection.FileManager.GetFilesByIterationIds(ids).Values.ToArray
-                        Attachments.RemoveDuplicates
+                        _dependencyAttachments.RemoveDuplicates
                     End If
                 End If
             End If
