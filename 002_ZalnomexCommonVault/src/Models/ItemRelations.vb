@@ -55,7 +55,7 @@ Namespace Models
                     ' The cache is filled with an empty set before the server call. If that call
                     ' throws, later reads return empty and do not retry.
                     _bomFiles = Enumerable.Empty(Of FileIteration)()
-                    If BomFileAssocs.Any Then
+                    If BomFileAssocs.Any OrElse BomAttachments.Any Then
                         Dim fileAssocIds = BomFileAssocs.ToFileIds()
                         If fileAssocIds.Any OrElse BomAttachments.Any Then
                             ' Union drops IDs that appear both as a file link and as an
