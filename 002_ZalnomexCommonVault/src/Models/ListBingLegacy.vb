@@ -31,9 +31,12 @@ Public Class ListBingLegacy
 			Dim mySerializer As XmlSerializer = New XmlSerializer(GetType(T))
 			Dim myStreamReader As New StreamReader(strFileNameAndPath, Encoding.UTF8)
 			Dim myObject As T
-			myObject = mySerializer.Deserialize(myStreamReader)
-			myStreamReader.Close()
-			myStreamReader.Dispose()
+			Try
+				myObject = mySerializer.Deserialize(myStreamReader)
+			Finally
+				myStreamReader.Close()
+				myStreamReader.Dispose()
+			End Try
 			Return myObject
 		End Function
 
