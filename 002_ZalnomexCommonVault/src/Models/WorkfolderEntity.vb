@@ -55,19 +55,33 @@ Namespace Models
             ' A supplied state image wins. Otherwise an icon is fetched only for a vault entity,
             ' and only when VaultService.Instance exists. With neither, StateIcon stays Nothing.
             If ent IsNot Nothing AndAlso stateIcon Is Nothing Then
-                If Not Zalnomex.Common.Vault.Services.VaultService.Instance Is Nothing Then Me.StateIcon = New System.Drawing.Bitmap(Zalnomex.Common.Vault.Services.VaultService.Instance.GetEntityStateIcon(ent, Autodesk.DataManagement.Client.Framework.Currency.ShellIconSize.Small)).ToBitmapImage()
+                If Not Zalnomex.Common.Vault.Services.VaultService.Instance Is Nothing Then
+                    Using img As System.Drawing.Image = Zalnomex.Common.Vault.Services.VaultService.Instance.GetEntityStateIcon(ent, Autodesk.DataManagement.Client.Framework.Currency.ShellIconSize.Small), bmp As New System.Drawing.Bitmap(img)
+                        Me.StateIcon = bmp.ToBitmapImage()
+                    End Using
+                End If
             ElseIf stateIcon IsNot Nothing Then
 
-                Me.StateIcon = New System.Drawing.Bitmap(stateIcon.GetImage()).ToBitmapImage()
+                Using img As System.Drawing.Image = stateIcon.GetImage(), bmp As New System.Drawing.Bitmap(img)
+                    Me.StateIcon = bmp.ToBitmapImage()
+                End Using
             End If
 
             If fileTypeIcon IsNot Nothing Then
-                Me.FileTypeIcon = fileTypeIcon.ToBitmap().ToBitmapImage()
+                Using bmp As System.Drawing.Bitmap = fileTypeIcon.ToBitmap()
+                    Me.FileTypeIcon = bmp.ToBitmapImage()
+                End Using
             Else
                 ' Any exception, or a Nothing icon for the extension, leaves FileTypeIcon as
                 ' Nothing.
                 Try
-                    Me.FileTypeIcon = Zalnomex.Common.Services.ImageService.GetIconForExtension(System.IO.Path.GetExtension(FullName), Zalnomex.Common.Enums.ShellIconSize.SmallIcon)?.ToBitmap().ToBitmapImage()
+                    Using extIcon As System.Drawing.Icon = Zalnomex.Common.Services.ImageService.GetIconForExtension(System.IO.Path.GetExtension(FullName), Zalnomex.Common.Enums.ShellIconSize.SmallIcon)
+                        If extIcon IsNot Nothing Then
+                            Using bmp As System.Drawing.Bitmap = extIcon.ToBitmap()
+                                Me.FileTypeIcon = bmp.ToBitmapImage()
+                            End Using
+                        End If
+                    End Using
                 Catch ex As Exception
                 End Try
             End If
