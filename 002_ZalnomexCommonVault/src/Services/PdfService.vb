@@ -15,7 +15,7 @@ Namespace Services
         Public Shared Function WriteToPdf(sourceFile As String, targetFile As String, parentFile As Autodesk.DataManagement.Client.Framework.Vault.Currency.Entities.IEntity, pdfWatermark As WatermarkerBase) As Byte()
 
             Try
-                Dim pdfReader As New PdfReader(sourceFile)
+                Using pdfReader As New PdfReader(sourceFile)
                 Using fileStream As New MemoryStream
                     ' The stamper writes into memory; the stream holds a complete PDF only after
                     ' the stamper is closed.
@@ -82,6 +82,7 @@ Namespace Services
                     IO.File.WriteAllBytes(targetFile, fileStream.ToArray())
                     Return fileStream.ToArray()
                 End Using
+                End Using
 
             Catch
                 Throw
@@ -113,6 +114,8 @@ Namespace Services
                 For Each sourcePDF In sourcePDFs
                     reader = New PdfReader(sourcePDF)
                     pdf.AddDocument(reader)
+                    pdf.FreeReader(reader)
+                    reader.Close()
                 Next sourcePDF
                 If Not document Is Nothing Then
                     document.Close()
@@ -128,6 +131,7 @@ Namespace Services
         ''' that file's first page.
         ''' </summary>
         Public Shared Sub MergeFiles(destinationFile As String, sourceFiles As List(Of String), pageName As List(Of String))
+            Dim output As FileStream = Nothing
             Try
 
                 Dim f As Integer = 0
@@ -135,7 +139,8 @@ Namespace Services
                 Dim reader = New PdfReader(sourceFiles(f))
                 Dim n = reader.NumberOfPages
                 Dim document = New Document(reader.GetPageSizeWithRotation(1))
-                Dim writer = PdfWriter.GetInstance(document, New FileStream(destinationFile, FileMode.Create))
+                output = New FileStream(destinationFile, FileMode.Create)
+                Dim writer = PdfWriter.GetInstance(document, output)
                 document.Open()
                 Dim cb = writer.DirectContent
                 Dim page As PdfImportedPage
@@ -170,6 +175,8 @@ Namespace Services
                         End If
 
                     Loop
+                    writer.FreeReader(reader)
+                    reader.Close()
                     f += 1
                     If f < sourceFiles.Count Then
                         reader = New PdfReader(sourceFiles(f))
@@ -180,6 +187,7 @@ Namespace Services
 
                 document.Close()
             Catch
+                If output IsNot Nothing Then output.Close()
                 Throw
             End Try
         End Sub
@@ -221,10 +229,12 @@ Namespace Services
                         _lResult.Add(_outFile)
 
                         Dim _document As New Document()
-                        Dim _stamper As New PdfCopy(_document, New System.IO.FileStream(_outFile, FileMode.Create))
+                        Using _outStream As New System.IO.FileStream(_outFile, FileMode.Create)
+                        Dim _stamper As New PdfCopy(_document, _outStream)
                         _document.Open()
                         _stamper.AddPage(_stamper.GetImportedPage(_reader, _ri))
                         _document.Close()
+                        End Using
                     Next
                     Return _lResult
                 End Using
