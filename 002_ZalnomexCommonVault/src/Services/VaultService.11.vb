@@ -66,8 +66,9 @@ Partial Public Class VaultService
                 ' single item - ItemId
                 ' change order - ChangeOrderId
                 If j.ParamArray.Any(Function(k) k.Name.ToString = "FileVersionIds") Then
-                    fileJobls.Add(New EntityIdJobRelation(
-                                  Long.Parse(j.ParamArray.First(Function(x) x.Name = "FileVersionIds").Val.ToString), j))
+                    For Each fileVersionId In j.ParamArray.First(Function(x) x.Name = "FileVersionIds").Val.ToString.Split({","c}, StringSplitOptions.RemoveEmptyEntries)
+                        fileJobls.Add(New EntityIdJobRelation(Long.Parse(fileVersionId.Trim), j))
+                    Next
                 End If
                 ' These checks are independent, so a job carrying several of these parameters is
                 ' added once per parameter, possibly to more than one list.
