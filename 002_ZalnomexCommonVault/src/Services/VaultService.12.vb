@@ -98,12 +98,12 @@ Partial Public Class VaultService
         Dim linkedFolders = GetLinkedFolders(xmlPathLinkedFolders)
         Dim linkedFoldersDictionay As New Dictionary(Of Folder, String)
         If linkedFolders.Any Then
-            Dim contents = IO.File.ReadAllLines(xmlPathLinkedFolders)
+            Dim contents = IO.File.ReadAllLines(ToStaticPath(xmlPathLinkedFolders))
             For Each f In linkedFolders
                 For i = 0 To contents.Count - 1
                     ' The folder name is escaped again so it matches the raw file text. The
                     ' next-line check is the same rule GetLinkedFolderPaths uses.
-                    If contents(i).ToUpper.Contains(f.FullName.Replace("&", "&amp;").ToUpper) AndAlso contents(i + 1).ToUpper.Contains("Connectivity.Explorer.Document.DocFolder".ToUpper) Then
+                    If contents(i).ToUpper.Contains((f.FullName.Replace("&", "&amp;") & """").ToUpper) AndAlso contents(i + 1).ToUpper.Contains("Connectivity.Explorer.Document.DocFolder".ToUpper) Then
                         If contents(i).Contains("<NavigationContext URI=") Then
                             ' The display name is on the line just before the NavigationContext
                             ' line.
