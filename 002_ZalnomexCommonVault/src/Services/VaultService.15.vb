@@ -63,13 +63,13 @@ Partial Public Class VaultService
                     For Each [property] As PropInst In .PropertyValues
                         ' The display name is resolved by PropDefId within the entity class's
                         ' definitions. When two definitions share a name, the first value is kept
-                        ' and each later one only shows a blocking message box.
+                        ' and each later one is only written to the debug output.
                         Dim propertyName = Me(.Entity.EntityClass.ServerId).First(Function(propDef) propDef.Id = [property].PropDefId).DispName
                         If Not .PropertyValuesDictionary.ContainsKey(propertyName) Then
                             .PropertyValuesDictionary.Add(propertyName, [property].Val)
                         Else
                             'Else triggers on second occurrence of Title propery
-                            System.Windows.MessageBox.Show($"Key already in dict: {propertyName}")
+                            Diagnostics.Debug.WriteLine($"Key already in dict: {propertyName}")
                         End If
                     Next
                     eInfo.Name = CType(vaultEntity, FileIteration).EntityName
@@ -200,10 +200,10 @@ Partial Public Class VaultService
 
         Dim aa As New Forms.Settings.ProgressAcquireFilesSettings(Connection, parent, windowText, True)
         Dim entityStates = GetEntityStates(ents)
-        ' NoOverwrite is used only when every entity has local edits, so local changes are kept.
-        ' If even one entity has none, all are overwritten, edited ones included. An empty list
-        ' also takes the NoOverwrite branch, because All is True on no items.
-        If entityStates.All(Function(val) val.Item2.Status.LocalEditsState = EntityStatus.LocalEditsStateEnum.HasLocalEdits) Then
+        ' NoOverwrite is used when any entity has local edits, so local changes are kept.
+        ' Only when no entity has local edits are all overwritten. An empty list
+        ' takes the ForceOverwriteAll branch, because Any is False on no items.
+        If entityStates.Any(Function(val) val.Item2.Status.LocalEditsState = EntityStatus.LocalEditsStateEnum.HasLocalEdits) Then
             'Local only... probably a new version
             aa.OptionsResolution.OverwriteOption = AcquireFilesSettings.AcquireFileResolutionOptions.OverwriteOptions.NoOverwrite
         Else
