@@ -128,7 +128,7 @@ Partial Public Class VaultService
         ' So files can't be downloaded fx. sage1.txt and sage2.txt > Pass jobInputDir through from parent downloader function
 
         If showProgress Then
-            Dim settings As New ProgressAcquireFilesSettings(Connection, Process.GetCurrentProcess().Handle, "Downloading files", True)
+            Dim settings As New ProgressAcquireFilesSettings(Connection, Process.GetCurrentProcess().MainWindowHandle, "Downloading files", True)
                 With settings
 
                     ' Overwrite everything, so every acquired file ends up in the new folder.
@@ -288,7 +288,7 @@ Partial Public Class VaultService
     Public Sub DeleteFiles(ByVal jobData As JobData, ignorerErrors As Boolean)
         ' A missing job has nothing to delete.
         If jobData Is Nothing Then Exit Sub
-        DeleteFiles(jobData.DownloadedFiles, True)
+        DeleteFiles(jobData.DownloadedFiles, ignorerErrors)
     End Sub
 
     Public Function CreateFolder(fullPath As String, Optional isLibrary As Boolean = False) As VDF.Vault.Currency.Entities.Folder
