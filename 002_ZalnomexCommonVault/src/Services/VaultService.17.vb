@@ -26,6 +26,7 @@ Namespace Services
         ' Maps the local directory to a vault path by swapping the work-folder prefix for "$/" and
         ' flipping slashes. For example, if WorkFolder were "C:\Work\", then "C:\Work\Proj\Sub"
         ' becomes "$/Proj/Sub".
+        If Not folderFullName.EndsWith("\") AndAlso folderFullName & "\" = WorkFolder Then folderFullName &= "\"
         folderFullName = folderFullName.Replace(WorkFolder, "$/").Replace("\", "/")
         Dim vaultFolder As Autodesk.Connectivity.WebServices.Folder = CreateFolder(folderFullName, False)
         Dim targetFolder = New Autodesk.DataManagement.Client.Framework.Vault.Currency.Entities.Folder(Connection, vaultFolder)
@@ -89,6 +90,9 @@ Namespace Services
     Public Sub AddDesignVisualizationFileAttachment(fileFullName As String, comment As String, targetFolder As String, hidden As Boolean,
                                                     parentEntity As IEntity)
       Dim result = AddFile(fileFullName, comment, FileClassification.DesignVisualization, targetFolder, hidden)
+      If Not result.Success Then
+        Throw New Exception($"Failed add file to vault: {result.Message.ToErrorDescription}")
+      End If
       AddDesignVisualizationFileAttachment(parentEntity, result.AddedFile)
     End Sub
 
@@ -159,9 +163,16 @@ Namespace Services
                                                                                          CheckoutFileOptions.Master, Environment.MachineName,
                                                                                          WorkFolder, "check out for update", New ByteArray())
         'Nieuwe versie toevoegen in de bestaande file.
-        Dim newRepresentation = Connection.FileManager.CheckinFile(designRepresentation.ToFileIteration, comment, False, Nothing, Nothing, False,
-                                                                   Nothing, FileClassification.DesignRepresentation, hidden,
-                                                                   fileFullName.ToFilePathAbsolute)
+        Dim newRepresentation As FileIteration = Nothing
+        Try
+          newRepresentation = Connection.FileManager.CheckinFile(designRepresentation.ToFileIteration, comment, False, Nothing, Nothing, False,
+                                                                 Nothing, FileClassification.DesignRepresentation, hidden,
+                                                                 fileFullName.ToFilePathAbsolute)
+        Catch
+          Dim undoTicket As ByteArray = Nothing
+          Connection.WebServiceManager.DocumentService.UndoCheckoutFile(designRepresentation.MasterId, undoTicket)
+          Throw
+        End Try
         ' Compares full paths of the current attachments so the parent never gets the same
         ' attachment twice.
         If attachToParent Then
