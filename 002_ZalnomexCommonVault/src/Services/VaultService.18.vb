@@ -67,7 +67,7 @@ Partial Public Class VaultService
             .Select(Function(a) New With {a, .vaultName = a.file.ToVaultFullName}) _
             .Select(Function(a) New With {a, .vaultFolderName = System.IO.Path.GetDirectoryName(a.vaultName).Replace("\", "/")}) _
             .Select(Function(a) New With {a, .Folder = vaultFolders.FirstOrDefault(Function(folder) folder.FullName = a.vaultFolderName)}) _
-            .Select(Function(a) New With {a, .validation1 = vaultFiles.Where(Function(vf) vf.Name = a.a.a.a.file.Name AndAlso vf.FolderId = a.Folder.Id).Count = 0}) _
+            .Select(Function(a) New With {a, .validation1 = a.Folder Is Nothing OrElse vaultFiles.Where(Function(vf) vf.Name = a.a.a.a.file.Name AndAlso vf.FolderId = a.Folder.Id).Count = 0}) _
             .Select(Function(a) New With {a, .validation2 = a.a.Folder Is Nothing OrElse a.a.Folder.Name Is Nothing}) _
             .Where(Function(a) a.a.validation1 OrElse a.validation2) _
             .Select(Function(a)
@@ -166,7 +166,7 @@ Partial Public Class VaultService
 
                 Case "FLDR"
 
-                    dirName = DirectCast(ent, Autodesk.DataManagement.Client.Framework.Vault.Currency.Entities.Folder).FullName
+                    dirName = Connection.WorkingFoldersManager.GetWorkingFolder(DirectCast(ent, Autodesk.DataManagement.Client.Framework.Vault.Currency.Entities.Folder).FullName).FullPath
 
                 Case Else
                     Throw New Exception("No work folder for entity type: " & ent.EntityClass.ServerId)
@@ -239,6 +239,7 @@ Partial Public Class VaultService
 
         Dim attachmentList As List(Of Autodesk.DataManagement.Client.Framework.Vault.Currency.Entities.IEntity) = attachments.ToList
         CheckoutFile(parentFile)
+        Try
         ' The current associations are read first because the check-in below records the whole
         ' list, and any association left out of it would be dropped.
         Dim fileAssocArray As List(Of Autodesk.Connectivity.WebServices.FileAssocParam) = GetLatestFileAssociations(parentFile, False).ToList
@@ -269,6 +270,11 @@ Partial Public Class VaultService
         Dim updFile = Connection.WebServiceManager.DocumentService.CheckinUploadedFile(parentFile.EntityMasterId, "Modified attachments", False, DateTime.Now,
                                                                               fileAssocArray.ToArray, Nothing, True, Nothing, parentFile.FileClassification, parentFile.IsHidden, Nothing)
         Return updFile.ToFileIteration
+        Catch
+            Dim downloadTicket As Autodesk.Connectivity.WebServices.ByteArray = Nothing
+            Connection.WebServiceManager.DocumentService.UndoCheckoutFile(parentFile.EntityMasterId, downloadTicket)
+            Throw
+        End Try
     End Function
 
 End Class
