@@ -53,7 +53,9 @@ Partial Public Class VaultService
                     Sub(att As AdEntities.IEntity)
                         ' Only new entries take the pin argument; existing ones keep the pin they
                         ' already have.
-                        originalAttachments.Add((New AdWs.Attmt() With {.FileId = att.EntityIterationId, .Pin = pin}, att))
+                        If Not originalAttachments.Any(Function(o) o.FileIt.EntityIterationId = att.EntityIterationId) Then
+                            originalAttachments.Add((New AdWs.Attmt() With {.FileId = att.EntityIterationId, .Pin = pin}, att))
+                        End If
                     End Sub
                 )
             Case AttachDetach.Detach
@@ -209,9 +211,9 @@ Partial Public Class VaultService
 
                 For Each link In allLinks
                     ' One service call per link to resolve its target to the latest file.
-                    Dim fileId = Me.Connection.WebServiceManager.DocumentService.GetLatestFileIdsByIds(
+                    Dim fileId = Me.Connection.WebServiceManager.DocumentService.GetLatestFilesByIds(
                         link.ToEntId.ToSingleArray
-                    ).First
+                    ).First.MasterId
                     If attachmentsToDelete.Any(Function(x) x.EntityMasterId = fileId) Then
                         Me.Connection.WebServiceManager.DocumentService.DeleteLinks(
                             link.Id.ToSingleArray
