@@ -29,9 +29,9 @@ Namespace Services
                         ' Cached state is reset before the connection field changes and before
                         ' listeners hear of the logout, so no handler sees stale data.
                         ResetEnvironment()
-                        ' This stores the connection the release event carries; the field is not
-                        ' set to Nothing here.
-                        _connection = e.Connection
+                        ' The released connection is no longer valid, so the field is set to
+                        ' Nothing here.
+                        _connection = Nothing
                         RaiseEvent OnVaultConnetionChanged(sender, e, VaultConnectionChange.LogOut)
                     End Sub
                 _connectionChangedEventHandled = True
