@@ -82,6 +82,7 @@ Namespace Services
       ''' </summary>
       Public Function SetFilePropertyValuesUnMapped(entities As IEnumerable(Of IEntity), propertyValues As Dictionary(Of PropDef, Object), Optional keepCheckedOut As Boolean = False) As IEnumerable(Of FileIteration)
          If entities.Any Then
+            Dim undoMasterId As Long = -1
             Try
                ' The type check runs before any checkout, so a mixed input throws before any file
                ' is changed.
@@ -103,7 +104,10 @@ Namespace Services
 
                   ' Properties can only be updated on a checked-out file. The variable is
                   ' reassigned so the next calls act on the checked-out iteration.
-                  If Not entity.ToFileIteration.IsCheckedOut Then entity = entity.ToFileIteration.CheckOut
+                  If Not entity.ToFileIteration.IsCheckedOut Then
+                     entity = entity.ToFileIteration.CheckOut
+                     undoMasterId = entity.EntityMasterId
+                  End If
 
                   Connection.WebServiceManager.DocumentService.UpdateFileProperties({entity.EntityMasterId}, aPropParamArray)
 
@@ -111,6 +115,7 @@ Namespace Services
                   ' must check them in.
                   If Not keepCheckedOut Then entity = entity.ToFileIteration.CheckIn("Update properties", True)
 
+                  undoMasterId = -1
                   files.Add(entity)
                Next
 
@@ -119,7 +124,14 @@ Namespace Services
             Catch ex As Exception
                ' Files handled before a failure stay updated and checked in, because nothing is
                ' rolled back. Only the message is kept, so the original exception type and stack
-               ' are lost.
+               ' are lost. A file checked out by this call and not yet checked in is released.
+               If undoMasterId <> -1 Then
+                  Try
+                     Dim downloadTicket As ByteArray = Nothing
+                     Connection.WebServiceManager.DocumentService.UndoCheckoutFile(undoMasterId, downloadTicket)
+                  Catch
+                  End Try
+               End If
                Throw New Exception($"Failed update properties: {ex.Message.ToErrorDescription}")
             End Try
          End If
