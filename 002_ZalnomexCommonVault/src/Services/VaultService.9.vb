@@ -61,13 +61,13 @@ Namespace Services
 
             Try
 
-                ' The branch is chosen from the first entity's class alone, so every entity is
-                ' cast to that class. An empty input makes First throw, which is caught below.
-                Select Case ents.First.EntityClass.ServerId
-                    Case "ITEM"
+                ' Items and files are each taken from the input by their own class and updated
+                ' separately.
+                If ents.Any(Function(e) e.EntityClass.ServerId = "ITEM") Then
                         ' Only iterations whose LatestIteration is true are sent; the others are
                         ' not in the result.
                         Dim items = ents.
+                            Where(Function(e) e.EntityClass.ServerId = "ITEM").
                             Select(Function(item) DirectCast(item, ItemRevision)).
                             Where(Function(f) f.LatestIteration).
                             Select(Function(item) item.EntityIterationId).ToArray
@@ -85,8 +85,10 @@ Namespace Services
                                 updatedEnts.AddRange(updatedItems.Select(Function(e) New ItemRevision(Connection, e)).ToArray)
                             End If
                         End If
-                    Case "FILE"
+                End If
+                If ents.Any(Function(e) e.EntityClass.ServerId = "FILE") Then
                         Dim files = ents.
+                            Where(Function(e) e.EntityClass.ServerId = "FILE").
                             Select(Function(file) DirectCast(file, FileIteration)).
                             Where(Function(f) f.LatestIteration).
                             Select(Function(file) file.EntityIterationId).ToArray
@@ -103,7 +105,7 @@ Namespace Services
                                 updatedEnts.AddRange(updatedFiles.Select(Function(e) New FileIteration(Connection, e)).ToArray)
                             End If
                         End If
-                End Select
+                End If
 
                 ' Entities that are neither items nor files pass through unchanged, after the
                 ' updated ones.
@@ -115,8 +117,7 @@ Namespace Services
                 Return updatedEnts.ToArray
 
             Catch ex As Exception
-                ' Any failure, including an empty input or a failed cast, surfaces as a plain
-                ' Exception carrying only the message.
+                ' Any failure surfaces as a plain Exception carrying only the message.
                 Throw New Exception($"Failed update Revison: {ex.Message.ToErrorDescription}")
             End Try
 
