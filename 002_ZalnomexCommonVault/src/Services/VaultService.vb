@@ -402,6 +402,7 @@ Partial Public Class VaultService
     ''' </summary>
     Private Sub ResetEnvironment()
         _serverConfiguration = Nothing
+        _supportedProducts = Nothing
         _folderById.Clear()
         _propertyDefinitions = Nothing
         _allPropertyDefinitions = Nothing
