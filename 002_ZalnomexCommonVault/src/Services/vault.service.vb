@@ -164,11 +164,11 @@ Namespace Services
             ' Include with an empty list matches none of these branches and ends at Return
             ' Nothing.
             If (includeOrExcludeExtensions = IncludeOrExclude.Include AndAlso extensions.Any) Then
-                ' FileInfo.Extension keeps the leading dot and Contains uses case-sensitive string
-                ' equality, so the list needs entries such as ".ipt" in the case found on disk.
-                Return files.Where(Function(x) extensions.Contains(x.Extension)).ToArray
+                ' FileInfo.Extension keeps the leading dot and Contains ignores case, so the list
+                ' needs entries such as ".ipt" in any case.
+                Return files.Where(Function(x) extensions.Contains(x.Extension, StringComparer.OrdinalIgnoreCase)).ToArray
             ElseIf (includeOrExcludeExtensions = IncludeOrExclude.Exclude) Then
-                Return files.Where(Function(x) Not extensions.Contains(x.Extension)).ToArray
+                Return files.Where(Function(x) Not extensions.Contains(x.Extension, StringComparer.OrdinalIgnoreCase)).ToArray
             ElseIf (includeOrExcludeExtensions = IncludeOrExclude.All) Then
                 ' Returns the filtered query without ToArray, so the Where runs again on each
                 ' enumeration. The directory listing itself is already fetched.
