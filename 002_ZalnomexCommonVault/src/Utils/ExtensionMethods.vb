@@ -368,10 +368,10 @@ Namespace Utils
         ''' <returns>Work folder path.</returns>
         <Extension()>
         Public Function ToWorkFolderFullName(entityFullVaultPath As String) As String
-            ' Every "$" in the path is replaced, not only the root marker. For example, with
+            ' Only the leading "$" root marker is replaced. For example, with
             ' WorkFolder "C:\Work\", "$/Designs/A.ipt" becomes "C:\Work\/Designs/A.ipt", then
             ' "C:\Work\\Designs\A.ipt", then "C:\Work\Designs\A.ipt".
-            Return entityFullVaultPath.Replace("$", VaultService.Instance.WorkFolder).Replace("/", "\").Replace("\\", "\")
+            Return If(entityFullVaultPath.StartsWith("$"), VaultService.Instance.WorkFolder & entityFullVaultPath.Substring(1), entityFullVaultPath).Replace("/", "\").Replace("\\", "\")
         End Function
 
 #End Region
@@ -776,7 +776,11 @@ Namespace Utils
             Dim thumbnailImage = VaultService.Instance.GetThumbnail(entity, 200, 200)
 
             If (thumbnailImage IsNot Nothing) Then
-                Return New Bitmap(thumbnailImage).ToBitmapImage
+                Using thumbnailImage
+                    Using thumbnailBitmap = New Bitmap(thumbnailImage)
+                        Return thumbnailBitmap.ToBitmapImage
+                    End Using
+                End Using
             Else
                 Return Nothing
             End If
@@ -786,14 +790,18 @@ Namespace Utils
         <Extension()>
         Public Function TypeIcon(entity As IEntity) As BitmapImage
 
-            Return New Bitmap(VaultService.Instance.GetEntityIcon(entity, ShellIconSize.SmallIcons)).ToBitmapImage
+            Using typeBitmap = New Bitmap(VaultService.Instance.GetEntityIcon(entity, ShellIconSize.SmallIcons))
+                Return typeBitmap.ToBitmapImage
+            End Using
 
         End Function
 
         <Extension()>
         Public Function StateIcon(entity As FileIteration) As BitmapImage
 
-            Return New Bitmap(VaultService.Instance.GetEntityStateIcon(entity, ShellIconSize.SmallIcons)).ToBitmapImage
+            Using stateBitmap = New Bitmap(VaultService.Instance.GetEntityStateIcon(entity, ShellIconSize.SmallIcons))
+                Return stateBitmap.ToBitmapImage
+            End Using
 
         End Function
 
