@@ -34,8 +34,18 @@ Namespace ViewModels
 			AddHandler Me.MainControl.Unloaded,
 			Sub()
 				Me.CancelValidation = True
+				RemoveHandler VaultService.OnVaultConnetionChanged, AddressOf SaveViewStates
+			End Sub
+			AddHandler Me.MainControl.Loaded,
+			Sub()
+				If _saveViewBrowsers.Count > 0 Then
+					RemoveHandler VaultService.OnVaultConnetionChanged, AddressOf SaveViewStates
+					AddHandler VaultService.OnVaultConnetionChanged, AddressOf SaveViewStates
+				End If
 			End Sub
 		End Sub
+
+		Private ReadOnly _saveViewBrowsers As New List(Of VaultBrowserControl)
 
 		Public Event PropertyChanged As PropertyChangedEventHandler Implements INotifyPropertyChanged.PropertyChanged
 
@@ -278,16 +288,20 @@ Namespace ViewModels
 		End Property
 
 		''' <summary>
-		''' Saves the browser layout when the user logs out. Each call adds another handler that
-		''' VaultService keeps referencing.
+		''' Saves the browser layout when the user logs out. One shared handler is kept on
+		''' VaultService; it is removed when the control unloads and added again when it loads.
 		''' </summary>
 		Public Sub AddSaveViewCommand(vaultBrowser As VaultBrowserControl)
-			AddHandler VaultService.OnVaultConnetionChanged,
-			Sub(sender As Object, e As Autodesk.DataManagement.Client.Framework.Vault.Currency.Connections.ConnectionEventArgs, connectionState As VaultConnectionChange)
-				If connectionState = VaultConnectionChange.LogOut AndAlso vaultBrowser IsNot Nothing Then
-					vaultBrowser.SaveViewState()
-				End If
-			End Sub
+			_saveViewBrowsers.Add(vaultBrowser)
+			RemoveHandler VaultService.OnVaultConnetionChanged, AddressOf SaveViewStates
+			AddHandler VaultService.OnVaultConnetionChanged, AddressOf SaveViewStates
+		End Sub
+
+		Private Sub SaveViewStates(sender As Object, e As Autodesk.DataManagement.Client.Framework.Vault.Currency.Connections.ConnectionEventArgs, connectionState As VaultConnectionChange)
+			If connectionState <> VaultConnectionChange.LogOut Then Return
+			For Each vaultBrowser As VaultBrowserControl In _saveViewBrowsers
+				If vaultBrowser IsNot Nothing Then vaultBrowser.SaveViewState()
+			Next
 		End Sub
 
 		''' <summary>
@@ -373,7 +387,9 @@ Namespace ViewModels
 		End Property
 
 		Public Sub SelectScanFolder()
-			Configuration.ScanFolder = DirectCast(VaultService.BrowseFolder(), Autodesk.Connectivity.WebServices.Folder)
+			Dim selectedFolder = VaultService.BrowseFolder
+			If selectedFolder Is Nothing Then Return
+			Configuration.ScanFolder = VaultService.Connection.WebServiceManager.DocumentService.GetFolderById(selectedFolder.EntityIterationId)
 		End Sub
 
 		Private _startValidationCommand As RelayCommand
