@@ -25,8 +25,13 @@ Namespace ViewModels
         End Sub
 
         Public Overloads Sub AddFiles(ents As IEnumerable(Of ADSK.Currency.Entities.FileIteration))
+            Dim cachedEnts = (From x In ents
+                        Where PreviousEntities.ContainsKey(x.EntityMasterId)).ToArray
             Dim newEnts = (From x In ents
-                        Where Not PreviousEntities.ContainsKey(x.EntityIterationId)).ToArray
+                        Where Not PreviousEntities.ContainsKey(x.EntityMasterId)).ToArray
+            For Each cachedEnt In cachedEnts
+                Entities.Add(PreviousEntities(cachedEnt.EntityMasterId).First)
+            Next
             If newEnts.Any Then
                 Dim newEntsIcons = VaultService.GetEntityIcons(newEnts, ADSKD.Currency.ShellIconSize.Small)
                 For Each newEntsIcon In newEntsIcons
