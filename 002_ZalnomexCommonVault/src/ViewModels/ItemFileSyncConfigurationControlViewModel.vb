@@ -125,6 +125,7 @@ Public Class ItemFileSyncConfigurationControlViewModel
     End Property
     Private Sub AddConfiguration()
         ' Requires a configuration with a non-null ItemFileSyncronizations list.
+        If Configuration Is Nothing OrElse Configuration.ItemFileSyncronizations Is Nothing Then Return
         Configuration.ItemFileSyncronizations.Add(New Models.ItemFileSyncronization())
         FromToVisible = True
     End Sub
