@@ -209,7 +209,7 @@ Namespace ViewModels
                 ' stays.
                 Configuration.Category = Nothing
 
-                MainControl.CategoryCombobox.ViewModel.SelectedCategory = Nothing
+                If MainControl IsNot Nothing Then MainControl.CategoryCombobox.ViewModel.SelectedCategory = Nothing
             End If
         End Sub
 
