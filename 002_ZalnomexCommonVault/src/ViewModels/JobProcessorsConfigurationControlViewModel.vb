@@ -48,6 +48,7 @@ Namespace ViewModels
 
                 If _selectedJobProcessorContainer IsNot Nothing Then
                     Controls.Clear()
+                    _selectedJobProcessor = Nothing
                     ' An empty container yields Nothing, which leaves the editor without controls.
                     Dim firstJobProcessor = _selectedJobProcessorContainer.JobProcessors.FirstOrDefault
                     ' JobProcessors is not typed as JobProcessorBase, so an entry of any other
