@@ -132,7 +132,7 @@ Public Class JobQueuerConfigurationControlViewModel
         ' Cancelling the name dialog adds nothing.
         If getStringFromUser.Item1 <> DialogResult.Ok Then Return
         SelectedJobQueuerMenuContainer.JobQueuers.Add(New JobQueuerBase(getStringFromUser.Item2))
-        SelectedJobQueuer = SelectedJobQueuerMenuContainer.JobQueuers.FirstOrDefault
+        SelectedJobQueuer = SelectedJobQueuerMenuContainer.JobQueuers.LastOrDefault
     End Sub
 
     Public ReadOnly Property RemoveJobQueuerCommand As RelayCommand
