@@ -240,16 +240,18 @@ Namespace ViewModels
 
         ''' <summary>
         ''' Called with the target row, not the source row. It clears that row's flags so a tick
-        ''' made with no source value selected is undone. The resets raise PropertyChanged again and
-        ''' come back through TargetPropertyValueChanged.
+        ''' made with no source value selected is undone. The resets raise PropertyChanged again,
+        ''' which TargetPropertyValueChanged ignores.
         ''' </summary>
         Private Function SourcePropertyValueSelected(sourceListBindingPropertyValue As ListBindingPropertyValue) As Boolean
             If SelectedSourcePropertyValue Is Nothing Then
                 MessageBox.Show("Please select source property first")
 
                 ' Make target property value false again
+                _resettingTargetFlags = True
                 sourceListBindingPropertyValue.IsBound = False
                 sourceListBindingPropertyValue.IsDefault = False
+                _resettingTargetFlags = False
 
                 Return False
             End If
@@ -278,11 +280,15 @@ Namespace ViewModels
             TargetPropertyValues.Add(listBindingPropertyValue)
         End Sub
 
+        Private _resettingTargetFlags As Boolean
+
         ''' <summary>
-        ''' Every change to IsBound or IsDefault on a target row goes straight into ListBindings for
-        ''' the currently selected source value. Nothing is held back until Save.
+        ''' Every change to IsBound or IsDefault on a target row, other than a reset made while
+        ''' checking it, goes straight into ListBindings for the currently selected source value.
+        ''' Nothing is held back until Save.
         ''' </summary>
         Private Sub TargetPropertyValueChanged(targetListBindingPropertyValue As ListBindingPropertyValue, e2 As PropertyChangedEventArgs)
+            If _resettingTargetFlags Then Return
             Select Case e2.PropertyName
                 Case "IsBound"
                     AddNewPropertyBinding(SelectedSourcePropertyValue, targetListBindingPropertyValue)
@@ -311,7 +317,9 @@ Namespace ViewModels
                 Function(x) x.IsDefault AndAlso Not targetListBindingPropertyValue.PropertyValue.Equals(x.PropertyValue)) Then
                 MessageBox.Show("You can only select one default value", "Only one default value allowed",
                                 MessageBoxButton.OK, MessageBoxImage.Information)
+                _resettingTargetFlags = True
                 targetListBindingPropertyValue.IsDefault = False
+                _resettingTargetFlags = False
                 Return
             End If
 
@@ -388,10 +396,9 @@ Namespace ViewModels
                             x.SourceValue.PropertyValue.Equals(SelectedSourcePropertyValue.PropertyValue))
 
             If listBinding IsNot Nothing Then
-                ' Matches on value alone; PropertyDefinitionId of stored targets is not compared
-                ' here.
-                isBound = listBinding.TargetValues.Any(Function(x1) x1.PropertyValue.Equals(propertyValue))
-                isDefault = listBinding.TargetValues.Any(Function(x1) x1.IsDefault AndAlso x1.PropertyValue.Equals(propertyValue))
+                ' Matches on PropertyDefinitionId and value of stored targets.
+                isBound = listBinding.TargetValues.Any(Function(x1) x1.PropertyDefinitionId = propertyDefinitionId AndAlso x1.PropertyValue.Equals(propertyValue))
+                isDefault = listBinding.TargetValues.Any(Function(x1) x1.IsDefault AndAlso x1.PropertyDefinitionId = propertyDefinitionId AndAlso x1.PropertyValue.Equals(propertyValue))
             End If
 
             Return New ListBindingPropertyValue(propertyValue, isBound, isDefault, propertyDefinitionId)
