@@ -118,7 +118,7 @@ Public MustInherit Class ManageAttachmentsControlViewModelBase : Implements INot
 
 	Public Sub ContentChanged()
 		' For example, 12 rows with 3 selected gives "12 Object(s) (3 selected)".
-		[Status] = String.Format("{0} Object(s) ({1} selected)", If(VaultBrowser.NavigationModel.SelectedContent Is Nothing, "0", CStr(VaultBrowser.NavigationModel.Content.Count)), VaultBrowser.NavigationModel.SelectedContent.Count())
+		[Status] = String.Format("{0} Object(s) ({1} selected)", If(VaultBrowser.NavigationModel.Content Is Nothing, "0", CStr(VaultBrowser.NavigationModel.Content.Count)), If(VaultBrowser.NavigationModel.SelectedContent Is Nothing, 0, VaultBrowser.NavigationModel.SelectedContent.Count()))
 	End Sub
 
 End Class
