@@ -254,9 +254,9 @@ Public Class NumberingSchemeComboboxViewModel
             If PreviousSchemeInputControls.ContainsKey(SelectedSchemeName) Then
                 PreviousSchemeInputControls.Remove(SelectedSchemeName)
             End If
-            ' The list is stored by reference under the scheme name, and SetPreviousFieldInputText
+            ' A copy of the list is stored under the scheme name, and SetPreviousFieldInputText
             ' reads it back by field name when that scheme is shown again.
-            PreviousSchemeInputControls.Add(SelectedSchemeName, SchemeInputControls)
+            PreviousSchemeInputControls.Add(SelectedSchemeName, New List(Of SchemeInputControl)(SchemeInputControls))
             ' Only the "FILE" entity class can generate a number; any other class throws.
             Select Case entityClassId
                 Case "FILE"
