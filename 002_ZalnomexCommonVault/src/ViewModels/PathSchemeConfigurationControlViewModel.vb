@@ -115,12 +115,12 @@ Namespace ViewModels
             If SelectedPathScheme Is Nothing Then
                 Return
             End If
-            ' Removes the last item of the scheme, not SelectedPathSchemeItem. The Any check
+            ' Removes SelectedPathSchemeItem from the scheme. The Any check
             ' returns early on an empty scheme.
             If SelectedPathScheme.SchemeItems.Any() = False Then
                 Return
             End If
-            SelectedPathScheme.SchemeItems.Remove(SelectedPathScheme.SchemeItems.LastOrDefault)
+            SelectedPathScheme.SchemeItems.Remove(SelectedPathSchemeItem)
         End Sub
 
 
