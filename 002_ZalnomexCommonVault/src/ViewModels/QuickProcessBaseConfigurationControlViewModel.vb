@@ -115,6 +115,8 @@ Namespace ViewModels
         Private Sub EditPathSchemes()
             ' ShowDialog blocks until the editor closes. The editor is given the model's
             ' PathSchemes collection.
+            If Configuration Is Nothing Then Exit Sub
+
             Dim configurationWindow As New PathSchemeConfigurationWindow
             configurationWindow.PathSchemeConfigurationControl.ViewModel.PathSchemes = Configuration.PathSchemes
             configurationWindow.ShowDialog()
@@ -142,6 +144,8 @@ Namespace ViewModels
         Private Sub EditArgumentSchemes()
             ' Argument schemes reuse the path-scheme editor, and ArgumentSchemes goes into its
             ' PathSchemes property.
+            If Configuration Is Nothing Then Exit Sub
+
             Dim configurationWindow As New PathSchemeConfigurationWindow
             configurationWindow.PathSchemeConfigurationControl.ViewModel.PathSchemes = Configuration.ArgumentSchemes
             configurationWindow.ShowDialog()
