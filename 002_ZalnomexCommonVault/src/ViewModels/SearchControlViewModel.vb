@@ -108,7 +108,7 @@ Namespace ViewModels
             If VaultBrowser.NavigationModel.Content IsNot Nothing AndAlso VaultBrowser.NavigationModel.Content.Any() Then
                 status = CStr(VaultBrowser.NavigationModel.Content.Count())
             End If
-            status &= " Objects (" & VaultBrowser.NavigationModel.SelectedContent.Count() & " selected)"
+            status &= " Objects (" & If(VaultBrowser.NavigationModel.SelectedContent Is Nothing, 0, VaultBrowser.NavigationModel.SelectedContent.Count()) & " selected)"
             StatusText = status
         End Sub
 
@@ -191,7 +191,6 @@ Namespace ViewModels
         End Function
 
         Public Sub ExecuteBasicSearchMultipleProperties()
-            VaultBrowser.NavigationModel.SetContentLoading()
 
             ' A fresh list is built, so the advanced conditions in ActiveSearch are left alone.
             ' Only IncludeObsolete is taken from ActiveSearch.
@@ -215,7 +214,10 @@ Namespace ViewModels
             Next
 
             ' LoadSearch runs only if at least one row had both a property and non-blank text.
-            If searchCondition.SearchConditions.Any() Then VaultBrowser.LoadSearch(searchCondition)
+            If searchCondition.SearchConditions.Any() Then
+                VaultBrowser.NavigationModel.SetContentLoading()
+                VaultBrowser.LoadSearch(searchCondition)
+            End If
         End Sub
         Public Sub ExecuteBasicSearch()
             If Not String.IsNullOrWhiteSpace(BasicSearchText) Then
@@ -480,7 +482,8 @@ Namespace ViewModels
                 If _activeSearch Is Nothing Then
                     _activeSearch = New SearchConditionList() With {
                         .EntityClassId = SelectedLookForEntityId,
-                        .RootFolder = LookInPath
+                        .RootFolder = LookInPath,
+                        .IncludeObsolete = _includeObsoleteIsChecked
                     }
                 End If
                 Return _activeSearch
