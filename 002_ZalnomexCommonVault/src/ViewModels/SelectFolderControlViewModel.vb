@@ -259,9 +259,9 @@ Public Class SelectFolderControlViewModel
             _selectedFolder = value
             ' The Vault path becomes a local path by textual replacement. For example,
             ' "$/Designs/Parts" with work folder "C:\Work\" gives "C:\Work\/Designs/Parts", then
-            ' "C:\Work\\Designs\Parts", then "C:\Work\Designs\Parts". Every "$" in the path is
-            ' replaced, not only the root.
-            SelectedFolderLocalPath = SelectedFolder.FullName.Replace("$", VaultService.WorkFolder).Replace("/", "\").Replace("\\", "\")
+            ' "C:\Work\\Designs\Parts", then "C:\Work\Designs\Parts". Only the leading "$" of the
+            ' root is replaced.
+            SelectedFolderLocalPath = If(SelectedFolder.FullName.StartsWith("$"), VaultService.WorkFolder & SelectedFolder.FullName.Substring(1), SelectedFolder.FullName).Replace("/", "\").Replace("\\", "\")
             GoToWorkFolderVisible = Not SelectedFolder Is Nothing
 
             OnPropertyChanged(New PropertyChangedEventArgs(NameOf(CreateNewFolderCommand)))
@@ -372,7 +372,8 @@ Public Class SelectFolderControlViewModel
         ' to true
         If PreviousFoldersInPaths.Any() Then
             AutoExpandSelectSubFolderOnTimeBlock = True
-            StartFoldersComboBox.ViewModel.SelectedEntityId = PreviousFoldersInPaths.First.EntityIterationId
+            Dim preSelectFolder = PreviousFoldersInPaths.FirstOrDefault(Function(x) StartFoldersComboBox.ViewModel.Entities.Any(Function(x2) x.EntityIterationId = x2.Entity.EntityIterationId))
+            If Not preSelectFolder Is Nothing Then StartFoldersComboBox.ViewModel.SelectedEntityId = preSelectFolder.EntityIterationId
         End If
     End Sub
 
