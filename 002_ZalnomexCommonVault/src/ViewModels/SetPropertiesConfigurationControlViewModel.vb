@@ -59,7 +59,7 @@ Namespace ViewModels
                         prop.PropertyDefinition = PropertyDefinitions.FirstOrDefault(Function(x) x.DispName = prop.PropertyDefinition?.DispName)
                         ' Stored values missing from the list are appended so they can still be
                         ' shown. Values already present are not added twice.
-                        If Not PropertyValues.Any(Function(x) x.Equals(prop.PropertyValue)) Then
+                        If prop.PropertyValue IsNot Nothing AndAlso Not PropertyValues.Any(Function(x) x.Equals(prop.PropertyValue)) Then
                             PropertyValues.Add(CStr(prop.PropertyValue))
                         End If
                     Next
