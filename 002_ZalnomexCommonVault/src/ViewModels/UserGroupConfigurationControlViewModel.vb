@@ -174,6 +174,7 @@ Namespace ViewModels
                 ' left alone.
                 If id IsNot Nothing Then grp.UserMemberIds.Remove(id)
             Next
+            UserMembers.Remove(SelectedUser)
             Users.Remove(SelectedUser)
         End Sub
 
