@@ -67,8 +67,7 @@ Namespace ViewModels
                 If Object.Equals(_selectedUsesFilterMenuContainer, oValue) Then Exit Property
 
                 _selectedUsesFilterMenuContainer = oValue
-                ' Setting Nothing changes nothing else, so the child control keeps the filters it
-                ' last showed.
+                ' Setting Nothing clears the child control so it no longer shows a removed group.
                 If _selectedUsesFilterMenuContainer IsNot Nothing Then
                     ' The class is added on every selection, not only on creation, so groups
                     ' loaded without it get it too. The Any check stops duplicates when a group is
@@ -87,6 +86,9 @@ Namespace ViewModels
                     MainControl.UsesFilterConfigurationControl.ViewModel.UsesFilters = _selectedUsesFilterMenuContainer.UsesFilters
                     ' The first filter is selected, or Nothing when the group has none.
                     MainControl.UsesFilterConfigurationControl.ViewModel.SelectedUsesFilter = _selectedUsesFilterMenuContainer.UsesFilters.FirstOrDefault()
+                Else
+                    MainControl.UsesFilterConfigurationControl.ViewModel.SelectedUsesFilter = Nothing
+                    MainControl.UsesFilterConfigurationControl.ViewModel.UsesFilters = New ObservableCollection(Of Object)
                 End If
 
             End Set
