@@ -43,7 +43,7 @@ Namespace ViewModels
         Public Sub ContentChanged(sender As VaultBrowserControl)
             ' Produces text such as "12 Object(s) (3 selected)", with 12 from Content and 3 from
             ' SelectedContent.
-            Status = $"{If(sender.NavigationModel.SelectedContent Is Nothing, "0", sender.NavigationModel.Content.Count())} Object(s) ({sender.NavigationModel.SelectedContent.Count()} selected)"
+            Status = $"{If(sender.NavigationModel.SelectedContent Is Nothing, "0", sender.NavigationModel.Content.Count())} Object(s) ({If(sender.NavigationModel.SelectedContent Is Nothing, "0", sender.NavigationModel.SelectedContent.Count())} selected)"
         End Sub
 
         Public Sub New(mainControl As Control, configuration As UsesFilterBase)
