@@ -189,7 +189,7 @@ Public Class UsesFilterTabFolderControlViewModel
                 Dim allFileLinks As Lnk() = VaultService.Connection.WebServiceManager.DocumentService.GetLinksByParentIds(folderIds.ToArray(), "FILE".ToSingleArray())
 
                 If Not allFileLinks.IsNullOrEmpty() Then
-                    Dim linkedFiles As File() = VaultService.Connection.WebServiceManager.DocumentService.GetFilesByIds(allFileLinks.Select(Function(x) x.ToEntId).ToArray())
+                    Dim linkedFiles As File() = VaultService.Connection.WebServiceManager.DocumentService.GetLatestFilesByIds(allFileLinks.Select(Function(x) x.ToEntId).ToArray())
 
                     ' Linked files are appended as they are, without removing files already
                     ' gathered from the folders.
