@@ -103,6 +103,8 @@ Namespace ViewModels
 
         Private Property _vaultBrowser As VaultBrowserControl
 
+        Private _logoutSaveHandlerAdded As Boolean
+
         ''' <summary>
         ''' The browser is built on first read and then reused. After Nothing is assigned, the next
         ''' read builds a new one and adds handlers again.
@@ -142,12 +144,17 @@ Namespace ViewModels
 
                     ' View state is saved on logout. The check skips the save once the field has
                     ' been set to Nothing.
-                    AddHandler VaultService.OnVaultConnetionChanged,
-                    Sub(sender, e, connectionState)
-                        If connectionState = VaultConnectionChange.LogOut AndAlso Me._vaultBrowser IsNot Nothing Then
-                            Me._vaultBrowser.SaveViewState()
-                        End If
-                    End Sub
+                    If Not Me._logoutSaveHandlerAdded Then
+                        Me._logoutSaveHandlerAdded = True
+                        Dim weakSelf As New System.WeakReference(Of UsesFilterTabItemViewModel)(Me)
+                        AddHandler VaultService.OnVaultConnetionChanged,
+                        Sub(sender, e, connectionState)
+                            Dim self As UsesFilterTabItemViewModel = Nothing
+                            If connectionState = VaultConnectionChange.LogOut AndAlso weakSelf.TryGetTarget(self) AndAlso self._vaultBrowser IsNot Nothing Then
+                                self._vaultBrowser.SaveViewState()
+                            End If
+                        End Sub
+                    End If
 
                     Me.VaultBrowserWindowsFormsHost.Child = Me._vaultBrowser
 
@@ -195,12 +202,17 @@ Namespace ViewModels
                     Me._vaultBrowserItem.OptionsBehavior.View = Autodesk.DataManagement.Client.Framework.Vault.Forms.Controls.VaultBrowserControl.BehaviorOptions.ViewStyle.Table
                     Me._vaultBrowserItem.Dock = System.Windows.Forms.DockStyle.Fill
 
-                    AddHandler VaultService.OnVaultConnetionChanged,
-                    Sub(sender, e, connectionState)
-                        If connectionState = VaultConnectionChange.LogOut AndAlso Me._vaultBrowserItem IsNot Nothing Then
-                            Me._vaultBrowserItem.SaveViewState()
-                        End If
-                    End Sub
+                    If Not Me._logoutSaveHandlerItemAdded Then
+                        Me._logoutSaveHandlerItemAdded = True
+                        Dim weakSelf As New System.WeakReference(Of UsesFilterTabItemViewModel)(Me)
+                        AddHandler VaultService.OnVaultConnetionChanged,
+                        Sub(sender, e, connectionState)
+                            Dim self As UsesFilterTabItemViewModel = Nothing
+                            If connectionState = VaultConnectionChange.LogOut AndAlso weakSelf.TryGetTarget(self) AndAlso self._vaultBrowserItem IsNot Nothing Then
+                                self._vaultBrowserItem.SaveViewState()
+                            End If
+                        End Sub
+                    End If
 
                     Me.VaultBrowserWindowsFormsHostItem.Child = Me._vaultBrowserItem
                     AddHandler Me._vaultBrowserItem.ContentChanged, AddressOf Me.ContentChanged
@@ -217,6 +229,8 @@ Namespace ViewModels
         End Property
 
         Private Property _vaultBrowserItem As VaultBrowserControl
+
+        Private _logoutSaveHandlerItemAdded As Boolean
 
     End Class
 
