@@ -51,7 +51,7 @@ Namespace ViewModels
                 ' "$/Designs/A", the result is "C:\Work\\Designs\A" after the slash swap and
                 ' "C:\Work\Designs\A" after collapsing the doubled backslash. The value must not
                 ' be Nothing, because FullName is read after the field is set.
-                RootWorkFolderPath = RootFolder.FullName.Replace("$", VaultService.WorkFolder).Replace("/", "\").Replace("\\", "\")
+                RootWorkFolderPath = If(RootFolder.FullName.StartsWith("$"), VaultService.WorkFolder & RootFolder.FullName.Substring(1), RootFolder.FullName).Replace("/", "\").Replace("\\", "\")
             End Set
             Get
                 Return _rootFolder
@@ -286,6 +286,8 @@ Namespace ViewModels
 
         Private _findNonVaultedFilesCommand As RelayCommand
 
+        Private _searchWorker As BackgroundWorker
+
         ReadOnly Property FindNonVaultedFilesCommand As RelayCommand
             Get
                 Return If(_findNonVaultedFilesCommand, ProcessService.AssignCommand(_findNonVaultedFilesCommand, New RelayCommand(AddressOf FindNonVaultedFiles)))
@@ -303,6 +305,7 @@ Namespace ViewModels
                 Status = "Find non vaulted files, please wait.."
 
                 Dim backgroundWorker = New BackgroundWorker()
+                _searchWorker = backgroundWorker
 
                 AddHandler backgroundWorker.DoWork,
                     Sub(sender, e)
@@ -317,6 +320,11 @@ Namespace ViewModels
 
                 AddHandler backgroundWorker.RunWorkerCompleted,
                     Sub(sender, e)
+                        If sender IsNot _searchWorker Then Return
+                        If e.Error IsNot Nothing Then
+                            ShowError(e.Error)
+                            Return
+                        End If
                         DirectCast(e.Result, IEnumerable(Of WorkfolderEntity)).ToList _
                             .ForEach(Sub(x) Files.Add(x))
                         Status = $"Non vaulted files: {Files.Count}"
@@ -347,6 +355,7 @@ Namespace ViewModels
                 Status = "Find vaulted and checked in files, please wait.."
 
                 Dim backgroundWorker = New BackgroundWorker()
+                _searchWorker = backgroundWorker
 
                 AddHandler backgroundWorker.DoWork,
                 Sub(sender, e)
@@ -359,6 +368,11 @@ Namespace ViewModels
 
                 AddHandler backgroundWorker.RunWorkerCompleted,
                     Sub(sender, e)
+                        If sender IsNot _searchWorker Then Return
+                        If e.Error IsNot Nothing Then
+                            ShowError(e.Error)
+                            Return
+                        End If
                         DirectCast(e.Result, IEnumerable(Of WorkfolderEntity)).ToList _
                             .ForEach(Sub(x)
                                          ' Every entity returned by GetFilesInVault must be a
@@ -395,6 +409,7 @@ Namespace ViewModels
                 Status = $"Find files checked out by {VaultService.Connection.UserName}, please wait.."
 
                 Dim backgroundWorker = New BackgroundWorker()
+                _searchWorker = backgroundWorker
 
 
                 AddHandler backgroundWorker.DoWork,
@@ -408,6 +423,11 @@ Namespace ViewModels
 
                 AddHandler backgroundWorker.RunWorkerCompleted,
                     Sub(sender, e)
+                        If sender IsNot _searchWorker Then Return
+                        If e.Error IsNot Nothing Then
+                            ShowError(e.Error)
+                            Return
+                        End If
                         DirectCast(e.Result, IEnumerable(Of WorkfolderEntity)).ToList _
                             .ForEach(Sub(x)
                                          ' Only files whose checkout user id equals the connected
@@ -438,7 +458,8 @@ Namespace ViewModels
 
         Private Sub PurgeWorkfolder()
             Try
-                AddHandler FileService.OnPurgeWorkFolder, Sub(x) Status = x
+                RemoveHandler FileService.OnPurgeWorkFolder, AddressOf PurgeStatusChanged
+                AddHandler FileService.OnPurgeWorkFolder, AddressOf PurgeStatusChanged
 
                 ' This runs on a thread-pool thread, so Status changes here from outside the UI
                 ' thread.
@@ -446,15 +467,25 @@ Namespace ViewModels
                                           ' Only the immediate subfolders of the work folder are
                                           ' passed to PurgeWorkfolder. Files lying directly in the
                                           ' work folder are not passed.
-                                          Dim folders = Directory.GetDirectories(VaultService.WorkFolder).ToList()
-                                          folders.ForEach(Sub(folder)
-                                                              FileService.PurgeWorkfolder(folder, False)
-                                                          End Sub)
-                                          Status = "Purge done..."
+                                          Try
+                                              Dim folders = Directory.GetDirectories(VaultService.WorkFolder).ToList()
+                                              folders.ForEach(Sub(folder)
+                                                                  FileService.PurgeWorkfolder(folder, False)
+                                                              End Sub)
+                                              Status = "Purge done..."
+                                          Catch ex As Exception
+                                              ShowError(ex)
+                                          Finally
+                                              RemoveHandler FileService.OnPurgeWorkFolder, AddressOf PurgeStatusChanged
+                                          End Try
                                       End Sub)
             Catch ex As Exception
                 ShowError(ex)
             End Try
+        End Sub
+
+        Private Sub PurgeStatusChanged(x As String)
+            Status = x
         End Sub
 
 #End Region
