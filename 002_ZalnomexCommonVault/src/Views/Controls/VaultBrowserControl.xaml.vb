@@ -26,10 +26,12 @@ Public Class VaultBrowserControl
     Public Event ContentChanged(sender As VaultBrowserControl)
     Private _navigationmodel As ViewVaultNavigationModel
     ''' <summary>
-    ''' This field is Shared, so one button reference is held for every instance of this control.
+    ''' Each instance of this control holds its own button reference.
     ''' LoadSearch creates a new button only while it is Nothing.
     ''' </summary>
-    Private Shared _showMoreButton As Button = Nothing
+    Private _showMoreButton As Button = Nothing
+    Private _loadedHandlerModel As ViewVaultNavigationModel
+    Private _removedHandlerModel As ViewVaultNavigationModel
 
     Public Property VaultService As VaultService
         Get
@@ -154,14 +156,18 @@ Public Class VaultBrowserControl
     End Sub
 
     Public Sub LoadSearch(searchCondition As SearchConditionList)
-        ' Each call adds another handler. Whenever the model reports a load, any More button from
+        ' The handler is added once per model. Whenever the model reports a load, any More button from
         ' an earlier search is removed so this search can create its own.
+        If _loadedHandlerModel IsNot NavigationModel Then
+        _loadedHandlerModel = NavigationModel
         AddHandler NavigationModel.ContentLoaded, Sub()
                                                       If _showMoreButton IsNot Nothing Then
                                                           Controls.Remove(_showMoreButton)
+                                                          _showMoreButton.Dispose()
                                                           _showMoreButton = Nothing
                                                       End If
                                                   End Sub
+        End If
 
 
         Dim bookMark As String = String.Empty
@@ -209,6 +215,8 @@ Public Class VaultBrowserControl
                     End If
                 End Sub
 
+            If _removedHandlerModel IsNot NavigationModel Then
+            _removedHandlerModel = NavigationModel
             AddHandler NavigationModel.ContentRemoved,
                 Sub()
                     ' Content?.Any() on a Nothing Content yields Nothing, which If treats as
@@ -217,6 +225,7 @@ Public Class VaultBrowserControl
                         Controls.Remove(_showMoreButton)
                     End If
                 End Sub
+            End If
 
         End If
 
@@ -544,7 +553,7 @@ Public Class VaultBrowserControl
         End If
 
         ' When the selection held no FileIteration, dataObject is still Nothing here.
-        Return New DragDropSourceArgs(dataObject, DragDropEffects.Link)
+        Return New DragDropSourceArgs(dataObject, DragDropEffects.Copy Or DragDropEffects.Link)
 
     End Function
 
