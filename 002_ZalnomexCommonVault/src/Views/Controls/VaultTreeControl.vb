@@ -87,9 +87,9 @@ Public Class VaultTreeControl
                                                                                  If fileList.Count > 0 Then
 
                                                                                      data.SetFileDropList(fileList)
-                                                                                     ' Link hands the target a reference to the
-                                                                                     ' working-folder file.
-                                                                                     Me.DoDragDrop(data, System.Windows.Forms.DragDropEffects.Link)
+                                                                                     ' Copy lets the target copy the working-folder
+                                                                                     ' file; Link hands it a reference instead.
+                                                                                     Me.DoDragDrop(data, System.Windows.Forms.DragDropEffects.Copy Or System.Windows.Forms.DragDropEffects.Link)
 
                                                                                  End If
 
