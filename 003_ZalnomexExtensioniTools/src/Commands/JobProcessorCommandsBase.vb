@@ -344,7 +344,11 @@ Public MustInherit Class JobProcessorCommandsBase
         ' closed.
         If Not AutocadApplication(False, "autocad.application") Is Nothing AndAlso
      Not AutocadApplication(False, "autocad.application").Documents Is Nothing Then
+            Dim openDocs As New List(Of AcadDocument)
             For Each _doc As AcadDocument In AutocadApplication(False, "autocad.application").Documents
+                openDocs.Add(_doc)
+            Next
+            For Each _doc As AcadDocument In openDocs
                 ' Closes without saving changes.
                 _doc.Close(False)
             Next
