@@ -113,9 +113,9 @@ Namespace Commands
                     _usesFilters.ToList().ForEach(Sub(x) AddHandler x.Key.SelectionChanged, AddressOf CommonVault.ConfigurationService.DetailTabPanelNotImplementedUntilRestart)
                 End If
 
-                ' This is recorded only after wiring, so the comparison above always sees the
-                ' vault from the earlier log-on. It is skipped if any step above throws.
-                StartupVault = VaultService.Connection.Vault
+                ' This is recorded only after the first wiring, so the comparison above always sees
+                ' the vault bound at startup. It is skipped if any step above throws.
+                If String.IsNullOrWhiteSpace(StartupVault) Then StartupVault = VaultService.Connection.Vault
             Catch ex As Exception
                 ' Any failure during log-on is shown to the user instead of being raised to the
                 ' host.

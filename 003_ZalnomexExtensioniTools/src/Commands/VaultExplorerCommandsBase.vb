@@ -18,7 +18,7 @@ Public MustInherit Class VaultExplorerCommandsBase
         ' Runs on every log-on; if a step throws, properties not yet assigned keep earlier values.
         Try
             VaultService = New VaultService(VaultExplorer.Loader.Application)
-            StartupVault = VaultService.Connection.Vault
+            If String.IsNullOrWhiteSpace(StartupVault) Then StartupVault = VaultService.Connection.Vault
         Catch ex As Exception
             ShowException(ex)
         End Try
