@@ -199,12 +199,13 @@ Namespace Commands
         End Sub
         Public Sub RunScript(ByVal scriptFile As String)
 
-            Dim proc As New Process
-            proc.StartInfo.WindowStyle = ProcessWindowStyle.Normal
-            ' With shell execute as the .NET Framework default, the file is opened by its
-            ' associated program and need not be an executable.
-            proc.StartInfo.FileName = scriptFile
-            proc.Start()
+            Using proc As New Process
+                proc.StartInfo.WindowStyle = ProcessWindowStyle.Normal
+                ' With shell execute as the .NET Framework default, the file is opened by its
+                ' associated program and need not be an executable.
+                proc.StartInfo.FileName = scriptFile
+                proc.Start()
+            End Using
 
         End Sub
 
@@ -262,6 +263,9 @@ Namespace Commands
             Dim selectedQuickProjectBase = _quickProjectCommandItems.First(Function(x) x.Key Is sender).Value
             If TypeOf selectedQuickProjectBase Is QuickProjectFolder Then
                 Dim selectedQuickProject = DirectCast(selectedQuickProjectBase, QuickProjectFolder)
+                Dim presetRootFolder = selectedQuickProject.RootFolder
+                Dim presetRootName = If(presetRootFolder Is Nothing, Nothing, presetRootFolder.Name)
+                Dim presetRootId = If(presetRootFolder Is Nothing, Nothing, presetRootFolder.Id)
                 Try
 
                     Dim selectedFolder = VaultService.GetSelectedEntity(e)
@@ -344,10 +348,14 @@ Namespace Commands
                 Catch ex As Exception
                     ShowError(ex)
                 Finally
-                    ' This runs on every exit, including the early Exit Sub paths, so a name, Id
-                    ' or properties entered for one run never carry into the next use of this
-                    ' shared config.
-                    selectedQuickProject.RootFolder = New QuickProjectRootFolder
+                    ' This runs on every exit, including the early Exit Sub paths, so a name or Id
+                    ' entered for one run never carries into the next use of this shared config,
+                    ' while the configured root folder name and properties are kept.
+                    If presetRootFolder IsNot Nothing Then
+                        presetRootFolder.Name = presetRootName
+                        presetRootFolder.Id = presetRootId
+                    End If
+                    selectedQuickProject.RootFolder = If(presetRootFolder, New QuickProjectRootFolder)
                 End Try
 
             End If
