@@ -165,7 +165,7 @@ Namespace Commands
 					' Both the executable path and the arguments are resolved from schemes against
 					' the selected entity.
 					Dim _filepath = PathSchemeService.GetPathByPathScheme(_quickProcess2.PathScheme, iEntity)
-					Dim _process = New Process
+					Using _process = New Process
 					Dim _processStartInfo = New ProcessStartInfo
 					_processStartInfo.WindowStyle = _quickProcess2.WindowStyle
 					_processStartInfo.FileName = _filepath
@@ -174,6 +174,7 @@ Namespace Commands
 					_process.StartInfo = _processStartInfo
 					' The process is started and not waited for.
 					_process.Start()
+					End Using
 				Else
 					Throw New Exception("Type of quickprocess unknown")
 				End If
@@ -288,8 +289,8 @@ Namespace Commands
 								Next
 
 								If _usesFilterTabFileControl.ViewModel.Tabs.Any() Then _usesFilters.Add(_detailPaneTab, _usesFilterTabFileControl)
-								If _usesFilterTabItemControl.ViewModel.Tabs.Any() Then _usesFilters.Add(_detailPaneTab, _usesFilterTabItemControl)
-								If _usesFilterTabFolderControl.ViewModel.Tabs.Any() Then _usesFilters.Add(_detailPaneTab, _usesFilterTabFolderControl)
+								If _usesFilterTabItemControl.ViewModel.Tabs.Any() AndAlso Not _usesFilters.ContainsKey(_detailPaneTab) Then _usesFilters.Add(_detailPaneTab, _usesFilterTabItemControl)
+								If _usesFilterTabFolderControl.ViewModel.Tabs.Any() AndAlso Not _usesFilters.ContainsKey(_detailPaneTab) Then _usesFilters.Add(_detailPaneTab, _usesFilterTabFolderControl)
 
 								VaultExplorer.Loader.AddTab(_detailPaneTab, Zalnomex.Common.Extension.Entries.VaultExplorer.Instance)
 							End If
