@@ -291,6 +291,7 @@ Namespace Commands
                     workfolderWindow.WorkfolderManagerControl.ViewModel.CommandEventArgs = e
                     ' Modal, so the handler waits until the manager window is closed.
                     workfolderWindow.ShowDialog()
+                    selectedEntity = selectedFolder
                 End If
 
                 If selectedEntity IsNot Nothing Then
