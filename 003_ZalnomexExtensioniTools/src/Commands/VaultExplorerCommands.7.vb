@@ -64,7 +64,7 @@ Namespace Commands
                            attachedItems.Count = 1 Then
                             Dim itemSelectedEntityConfiguration = Services.ConfigurationService.ActiveiToolsVaultProfile.DataCard.DataCards.FirstOrDefault(Function(x) x.EntityClasses.Any(Function(x2) x2.ClassIdChecked AndAlso x2.ClassId = "ITEM"))
                             If itemSelectedEntityConfiguration Is Nothing Then
-                                Return
+                                Exit Select
                             End If
                             Dim attachedItemRevision = attachedItems.First.ToItemRevision
                             Dim dataCardTabControlTabItemViewModelItem = New DataCardTabControlTabItemViewModel(attachedItemRevision)
@@ -229,7 +229,7 @@ Namespace Commands
         ''' </summary>
         Private Function AddFiles(parentFolder As Autodesk.DataManagement.Client.Framework.Vault.Currency.Entities.IEntity) As IEnumerable(Of Autodesk.DataManagement.Client.Framework.Vault.Currency.Entities.IEntity)
 
-            Dim openFileDialog As New System.Windows.Forms.OpenFileDialog()
+            Using openFileDialog As New System.Windows.Forms.OpenFileDialog()
             openFileDialog.Multiselect = True
 
             Dim createVaultFiles = New List(Of Autodesk.DataManagement.Client.Framework.Vault.Currency.Entities.IEntity)
@@ -323,6 +323,7 @@ Namespace Commands
                 End If
                 Return createVaultFiles.ToArray
             End With
+            End Using
         End Function
 
         Private Sub AddAttachFileDialogPropertyChanged(sender As Object,
