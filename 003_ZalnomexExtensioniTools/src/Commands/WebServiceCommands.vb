@@ -162,9 +162,10 @@ Namespace Commands
 				Next
 
 			Catch ex As Exception
-				' Any exception ends the loop, so later actions add no restriction and the state
-				' change proceeds.
+				' Any exception ends the loop, so a restriction is added to keep the state change
+				' from proceeding unchecked.
 				Library.ShowError(ex, ToString)
+				args.AddRestriction(New Autodesk.Connectivity.Extensibility.Framework.ExtensionRestriction(ToString, ex.Message))
 			End Try
 		End Sub
 
