@@ -302,6 +302,7 @@ SKIP:
         ''' </summary>
         Private Function GetPlotScale(XScaleFactor As Double) As Double()
             Dim ret As Double() = New Double(1) {}
+            XScaleFactor = Math.Abs(XScaleFactor)
             If XScaleFactor >= 1 Then
                 ret(0) = 1
                 ret(1) = XScaleFactor
