@@ -129,9 +129,9 @@ Namespace Microsoft.Office.Interop.Excel
 		''' Exports every sheet of the workbook. Leaving out from or to (also by Type.Missing in a late-bound call)
 		''' exports from the first or to the last page.
 		''' </summary>
-		Public Sub ExportAsFixedFormat(type As XlFixedFormatType, fileName As String, quality As XlFixedFormatQuality, openAfterPublish As Boolean,
-									   includeDocProperties As Boolean, Optional from As Object = Nothing, Optional [to] As Object = Nothing,
-									   Optional ignorePrintAreas As Boolean = False)
+		Public Sub ExportAsFixedFormat(type As XlFixedFormatType, fileName As String, quality As XlFixedFormatQuality, includeDocProperties As Boolean,
+									   ignorePrintAreas As Boolean, Optional from As Object = Nothing, Optional [to] As Object = Nothing,
+									   Optional openAfterPublish As Boolean = False)
 			Export(Sheets, type, fileName, quality, openAfterPublish, includeDocProperties, from, [to], ignorePrintAreas)
 		End Sub
 
@@ -241,9 +241,9 @@ Namespace Microsoft.Office.Interop.Excel
 		''' <summary>
 		''' Exports the selected sheets when this sheet is one of them, otherwise this sheet alone.
 		''' </summary>
-		Public Sub ExportAsFixedFormat(type As XlFixedFormatType, fileName As String, quality As XlFixedFormatQuality, openAfterPublish As Boolean,
-									   includeDocProperties As Boolean, Optional from As Object = Nothing, Optional [to] As Object = Nothing,
-									   Optional ignorePrintAreas As Boolean = False)
+		Public Sub ExportAsFixedFormat(type As XlFixedFormatType, fileName As String, quality As XlFixedFormatQuality, includeDocProperties As Boolean,
+									   ignorePrintAreas As Boolean, Optional from As Object = Nothing, Optional [to] As Object = Nothing,
+									   Optional openAfterPublish As Boolean = False)
 			Dim worksheets = If(_workbook.SelectedSheets.Contains(Me), _workbook.SelectedSheets, New List(Of Worksheet) From {Me})
 			_workbook.Export(worksheets, type, fileName, quality, openAfterPublish, includeDocProperties, from, [to], ignorePrintAreas)
 		End Sub

@@ -75,7 +75,7 @@ Namespace Services
 				' specified sheets, and when neither is set the whole workbook is exported.
 				Select Case True
 					Case JobConfiguration.ExportActiveSheet
-						oExcelDocument.ActiveSheet.ExportAsFixedFormat(xlFixFormat, TargetFileFullName, xlFixQuality, bOpenAfterPublish, bIncludeDocProperties, vFromPage, vToPage, ibIgnorePrintAreas)
+						oExcelDocument.ActiveSheet.ExportAsFixedFormat(xlFixFormat, TargetFileFullName, xlFixQuality, bIncludeDocProperties, ibIgnorePrintAreas, vFromPage, vToPage, bOpenAfterPublish)
 					Case JobConfiguration.ExportSpecifiedSheets
 						Dim exportSheets = JobConfiguration.ExportSheets
 
@@ -90,10 +90,10 @@ Namespace Services
 							Throw New Exception(String.Format("Failed select sheets to export, probably one or many sheets ({0}) is missing", String.Join(", ", exportSheets.Select(Function(x) x.Name).ToArray())))
 						End Try
 
-						oExcelDocument.ActiveSheet.ExportAsFixedFormat(xlFixFormat, TargetFileFullName, xlFixQuality, bOpenAfterPublish, bIncludeDocProperties, vFromPage, vToPage, ibIgnorePrintAreas)
+						oExcelDocument.ActiveSheet.ExportAsFixedFormat(xlFixFormat, TargetFileFullName, xlFixQuality, bIncludeDocProperties, ibIgnorePrintAreas, vFromPage, vToPage, bOpenAfterPublish)
 
 					Case Else
-						oExcelDocument.ExportAsFixedFormat(xlFixFormat, TargetFileFullName, xlFixQuality, bOpenAfterPublish, bIncludeDocProperties, vFromPage, vToPage, ibIgnorePrintAreas)
+						oExcelDocument.ExportAsFixedFormat(xlFixFormat, TargetFileFullName, xlFixQuality, bIncludeDocProperties, ibIgnorePrintAreas, vFromPage, vToPage, bOpenAfterPublish)
 				End Select
 
 				oExcelDocument.Close(False)
