@@ -112,9 +112,8 @@ Namespace Services
         Public Property DataMedium As DataMedium
             Get
                 If _dataMedium Is Nothing Then
-                    ' The choice here depends on whether an application instance exists, not on
-                    ' UseInventor.
-                    If Not (InventorApplication Is Nothing) Then
+                    ' The choice here depends on UseInventor, as for the other objects.
+                    If JobConfiguration.UseInventor Then
                         _dataMedium = InventorApplication.TransientObjects.CreateDataMedium
                     Else
                         _dataMedium = JobData.InventorServer.TransientObjects.CreateDataMedium
