@@ -54,7 +54,7 @@ Namespace Services
       Else
         converted = numberString.Replace(",", ".")
       End If
-      Dim fixedExportString As String = exportString.Replace(numberString, converted)
+      Dim fixedExportString As String = exportString.Substring(0, exportString.Length - numberString.Length) & converted
       dataIO.WriteDataToFile(fixedExportString, DataMedium.FileName)
 
     End Sub
