@@ -35,10 +35,10 @@ Namespace ViewModels
 
 				_selectedDataCardTab = value
 
-				' Setting Nothing leaves the previous tab's controls in DataCardTabControls.
+				' Cleared first so the list holds only the newly selected tab's controls.
+				DataCardTabControls.Clear()
+				' Setting Nothing leaves DataCardTabControls empty.
 				If _selectedDataCardTab IsNot Nothing Then
-					' Cleared first so the list holds only the newly selected tab's controls.
-					DataCardTabControls.Clear()
 					For Each tabControl As Object In _selectedDataCardTab.ToCommoniToolsConfigurationControls()
 						DataCardTabControls.Add(tabControl)
 					Next
@@ -83,7 +83,7 @@ Namespace ViewModels
 			If SelectedDataCardTab IsNot Nothing Then
 				DataCardTabs.Remove(SelectedDataCardTab)
 				' Falls back to the first remaining tab. With none left, the selection becomes
-				' Nothing and the removed tab's controls stay listed.
+				' Nothing and no controls stay listed.
 				SelectedDataCardTab = DataCardTabs.FirstOrDefault()
 			End If
 		End Sub
