@@ -41,6 +41,7 @@ Namespace ViewModels
             Set(value As Autodesk.DataManagement.Client.Framework.Vault.Currency.Entities.IEntity)
                 If Object.Equals(_SelectedEntity, value) Then Exit Property
                 _SelectedEntity = value
+                __icon = Nothing
                 ' DisplayName and Icon are read from SelectedEntity, so bound screens are told to
                 ' re-read them whenever it changes.
                 NotifyPropertyChanged(PropertyArgs.DisplayName)
