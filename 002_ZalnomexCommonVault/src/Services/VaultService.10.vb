@@ -264,9 +264,8 @@ Namespace Services
 						Throw New Exception("Unknown EntityClassId")
 				End Select
 			ElseIf params.Keys.Any(Function(k) k.ToString = "FileVersionIds") Then
-				' The whole value is parsed as one Long, so this only succeeds when the parameter
-				' holds a single id.
-				firstEntity = New FileIteration(Connection, Connection.WebServiceManager.DocumentService.GetFileById(Long.Parse(params("FileVersionIds").ToString)))
+				' The parameter holds a comma-separated list of ids; the first one is used.
+				firstEntity = New FileIteration(Connection, Connection.WebServiceManager.DocumentService.GetFileById(Long.Parse(params("FileVersionIds").ToString.Split(","c).First)))
 			ElseIf params.Keys.Any(Function(k) k.ToString = "FileVersionId") Then
 				firstEntity = New FileIteration(Connection, Connection.WebServiceManager.DocumentService.GetFileById(Long.Parse(params("FileVersionId").ToString)))
 			ElseIf params.Keys.Any(Function(k) k.ToString = "ItemId") Then
