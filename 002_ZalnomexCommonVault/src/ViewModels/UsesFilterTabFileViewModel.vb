@@ -67,11 +67,13 @@ Partial Public Class UsesFilterTabFileViewModel
 
                 AddHandler _vaultBrowser.EntityDoubleClick, AddressOf EntityDoubleClick
 
+                Dim weakSelf As New System.WeakReference(Of UsesFilterTabFileViewModel)(Me)
                 AddHandler Services.VaultService.OnVaultConnetionChanged, Sub(sender As Object, e As Autodesk.DataManagement.Client.Framework.Vault.Currency.Connections.ConnectionEventArgs, connectionState As Enums.VaultConnectionChange)
                                                                               ' Only a logout saves the layout. The null check
                                                                               ' covers the browser field having been reset to
                                                                               ' Nothing through the setter.
-                                                                              If connectionState = Enums.VaultConnectionChange.LogOut AndAlso _vaultBrowser IsNot Nothing Then _vaultBrowser.SaveViewState()
+                                                                              Dim self As UsesFilterTabFileViewModel = Nothing
+                                                                              If connectionState = Enums.VaultConnectionChange.LogOut AndAlso weakSelf.TryGetTarget(self) AndAlso self._vaultBrowser IsNot Nothing Then self._vaultBrowser.SaveViewState()
                                                                           End Sub
 
 
