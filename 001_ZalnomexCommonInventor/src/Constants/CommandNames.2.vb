@@ -1,7 +1,0 @@
-Namespace Constants
-
-    Partial Public Class CommandNames
-
-    End Class
-
-End Namespace
