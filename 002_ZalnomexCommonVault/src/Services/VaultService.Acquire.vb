@@ -176,9 +176,9 @@ Partial Public Class VaultService
             ' The default title uses the first entity's name. An empty list gives "Open: ".
             windowText = $"Open: {ents.FirstOrDefault()?.EntityName}"
         End If
-        Dim aa As New Forms.Settings.InteractiveAcquireFileSettings(Connection, parent, windowText, True)
-        aa.AddEntityToAcquire(ents)
-        Dim res = Forms.Library.AcquireFiles(aa)
+        Dim acquireSettings As New Forms.Settings.InteractiveAcquireFileSettings(Connection, parent, windowText, True)
+        acquireSettings.AddEntityToAcquire(ents)
+        Dim res = Forms.Library.AcquireFiles(acquireSettings)
         ' Only the first result is opened through the shell with its associated program. Other
         ' acquired files are downloaded but not opened.
         If res.FileResults.Any Then
@@ -198,22 +198,22 @@ Partial Public Class VaultService
             ents As IEnumerable(Of IEntity), Optional parent As IntPtr = Nothing, Optional windowText As String = "Download") _
             As AcquireFilesResults
 
-        Dim aa As New Forms.Settings.ProgressAcquireFilesSettings(Connection, parent, windowText, True)
+        Dim acquireSettings As New Forms.Settings.ProgressAcquireFilesSettings(Connection, parent, windowText, True)
         Dim entityStates = GetEntityStates(ents)
         ' NoOverwrite is used when any entity has local edits, so local changes are kept.
         ' Only when no entity has local edits are all overwritten. An empty list
         ' takes the ForceOverwriteAll branch, because Any is False on no items.
         If entityStates.Any(Function(val) val.Item2.Status.LocalEditsState = EntityStatus.LocalEditsStateEnum.HasLocalEdits) Then
             'Local only... probably a new version
-            aa.OptionsResolution.OverwriteOption = AcquireFilesSettings.AcquireFileResolutionOptions.OverwriteOptions.NoOverwrite
+            acquireSettings.OptionsResolution.OverwriteOption = AcquireFilesSettings.AcquireFileResolutionOptions.OverwriteOptions.NoOverwrite
         Else
-            aa.OptionsResolution.OverwriteOption = AcquireFilesSettings.AcquireFileResolutionOptions.OverwriteOptions.ForceOverwriteAll
+            acquireSettings.OptionsResolution.OverwriteOption = AcquireFilesSettings.AcquireFileResolutionOptions.OverwriteOptions.ForceOverwriteAll
         End If
 
-        aa.DefaultAcquisitionOption = AcquireFilesSettings.AcquisitionOption.Download
-        aa.AddEntityToAcquire(ents)
+        acquireSettings.DefaultAcquisitionOption = AcquireFilesSettings.AcquisitionOption.Download
+        acquireSettings.AddEntityToAcquire(ents)
 
-        Return Forms.Library.AcquireFiles(aa)
+        Return Forms.Library.AcquireFiles(acquireSettings)
     End Function
 
     Public Function DownloadEntitiesLatest(ents As IEnumerable(Of IEntity)) As AcquireFilesResults

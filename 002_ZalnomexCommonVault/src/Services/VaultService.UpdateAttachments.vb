@@ -211,10 +211,10 @@ Partial Public Class VaultService
 
                 For Each link In allLinks
                     ' One service call per link to resolve its target to the latest file.
-                    Dim fileId = Me.Connection.WebServiceManager.DocumentService.GetLatestFilesByIds(
+                    Dim masterId = Me.Connection.WebServiceManager.DocumentService.GetLatestFilesByIds(
                         link.ToEntId.ToSingleArray
                     ).First.MasterId
-                    If attachmentsToDelete.Any(Function(x) x.EntityMasterId = fileId) Then
+                    If attachmentsToDelete.Any(Function(x) x.EntityMasterId = masterId) Then
                         Me.Connection.WebServiceManager.DocumentService.DeleteLinks(
                             link.Id.ToSingleArray
                         )
