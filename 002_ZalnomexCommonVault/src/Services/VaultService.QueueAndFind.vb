@@ -33,8 +33,8 @@ Namespace Services
                 For Each jobModel In jobs
                     If jobModel.IsActive Then
                         Dim passValidateList = ValidateConditions(entity.ToSingleArray(), jobModel.ConditionLists)
-                        ' Each condition list that passes queues its own job. With two passing
-                        ' lists, the same entity gets two identical jobs for this job model.
+                        ' ValidateConditions gives one result for the entity, True only when all
+                        ' its condition lists pass, so at most one job is queued per job model.
                         For Each condition In passValidateList.Where(Function(x) x.Value)
                             Dim jobParams As List(Of JobParam) = New List(Of JobParam)
                             jobParams.Add(New JobParam With {.Name = "EntityId", .Val = entity.EntityIterationId.ToString()})
@@ -131,8 +131,8 @@ Namespace Services
                                 description = $"{description} {entity.EntityName}"
                             End If
 
-                            ' AddJob is called once per entity, active job and passing condition
-                            ' list. A failure throws and stops the loop, and the jobs already
+                            ' AddJob is called once per entity and active job whose condition lists
+                            ' all pass. A failure throws and stops the loop, and the jobs already
                             ' added stay queued.
                             Dim addedJob = Connection.WebServiceManager.JobService.AddJob(jobModel.Name, $"{description}", jobParams.ToArray(), jobModel.Priority)
                             queued.Add(addedJob)
