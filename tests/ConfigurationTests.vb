@@ -191,6 +191,33 @@ Public Class ConfigurationTests
 	End Sub
 
 	<Fact>
+	Public Sub RemovingAPathSchemeItemRemovesTheSelectedOne()
+		Dim store As New Store()
+		Dim scheme As New PathSchemeBase("Scheme")
+		For Each letter In {"a", "b", "c"}
+			scheme.SchemeItems.Add(New PathSchemeItemStatic() With {.StaticText = letter})
+		Next
+		Dim editor As New Zalnomex.Common.Vault.ViewModels.PathSchemeConfigurationControlViewModel() With {.PathSchemes = New ObservableCollection(Of PathSchemeBase)({scheme})}
+		' The selection's setter also builds the item's editors (WPF views), so only the selection is set.
+		GetType(Zalnomex.Common.Vault.ViewModels.PathSchemeConfigurationControlViewModel).GetProperty("_selectedPathSchemeItem", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(editor, scheme.SchemeItems(1))
+
+		editor.RemovePathSchemeItemCommand.Execute(Nothing)
+
+		Assert.Equal({"a", "c"}, scheme.SchemeItems.Select(Function(x) CStr(x.StaticText)))
+	End Sub
+
+	<Fact>
+	Public Sub RulesWithoutAValueCanBeEditedInTheSetPropertiesEditor()
+		Dim store As New Store()
+		Dim editor As New Zalnomex.Common.Vault.ViewModels.SetPropertiesConfigurationControlViewModel(Nothing)
+
+		editor.SetProperties = New ObservableCollection(Of SetProperty)({New SetProperty(), New SetProperty()})
+
+		Assert.Equal(2, editor.SetProperties.Count)
+		Assert.DoesNotContain(Nothing, editor.PropertyValues)
+	End Sub
+
+	<Fact>
 	Public Sub LicenceInformationReportsThatThereIsNoLicence()
 		Assert.False(LicenseService.ValidateLicense())
 		Dim output As New StringWriter()

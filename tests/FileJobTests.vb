@@ -100,12 +100,15 @@ EOF
 	<Fact>
 	Public Sub AutocadPdfIsAddedAsDesignRepresentation()
 		Dim store = NewStore()
-		store.AddFile("$/Designs/Plan.dwg", Drawing)
-		store.Configure(JobProcessorTests.Profile("Autocad pdf"))
+		' A border block inserted mirrored (X scale -50) beside the line.
+		store.AddFile("$/Designs/Plan.dwg", Drawing.Replace("ENTITIES", "ENTITIES" & vbLf & String.Join(vbLf, {"0", "INSERT", "2", "Border", "10", "0.0", "20", "0.0", "41", "-50.0"})))
+		store.Configure(JobProcessorTests.Profile("Autocad pdf", Sub(x) CType(x, JobProcessorExportAutocadPdfDwfBase).BorderToPaperMappings.Add(New BorderToPaperMapping With {.BorderName = "Border"})))
 
 		Dim failed = store.RunJob("Autocad.Create.pdf", "$/Designs/Plan.dwg")
 
-		Assert.Contains("layout Model", PdfText(Output(store, failed, "$/Designs/Plan.dwg.pdf")))
+		Dim pdf = PdfText(Output(store, failed, "$/Designs/Plan.dwg.pdf"))
+		Assert.Contains("layout Model", pdf)
+		Assert.Contains("scale 1:50,", pdf)
 	End Sub
 
 	<Theory>
@@ -165,7 +168,9 @@ EOF
 
 		Dim failed = store.RunJob("Excel.Create.pdf", "$/Designs/Prices.xlsx")
 
-		Assert.Contains("Sheet Pumps", PdfText(Output(store, failed, "$/Designs/Prices.xlsx.pdf")))
+		Dim pdf = PdfText(Output(store, failed, "$/Designs/Prices.xlsx.pdf"))
+		Assert.Contains("Sheet Pumps", pdf)
+		Assert.Contains("document properties False, print areas", pdf)
 	End Sub
 
 	<Fact>

@@ -136,6 +136,21 @@ Public Class InventorJobTests
 	End Sub
 
 	<Fact>
+	Public Sub SheetMetalExportStringEndingWithTheSeparatorIsExported()
+		Dim store As New Store()
+		Design(store, "Plate.ipt", New With {.PropertySets = {New With {.Name = "Design Tracking Properties", .Properties = {New With {.Name = "Document SubType", .Value = "{9C464203-9BAE-11D3-8BAD-0060B0CE6BB4}"}}}}})
+		store.Configure(JobProcessorTests.Profile("Inventor sheet metal dxf", Sub(x)
+																				  x.UnfoldIfFlatPatternIsMissing = True
+																				  x.ExportString = "FLAT PATTERN DXF?AcadVersion=2000&InvisibleLayers=IV_TANGENT;IV_BEND;"
+																			  End Sub))
+
+		Dim failed = store.RunJob("Inventor.Create.SheetMetal.dxf", "$/Designs/Plate.ipt")
+
+		Assert.True(failed Is Nothing, failed?.StatusMsg)
+		Assert.Contains("InvisibleLayers=IV_TANGENT;IV_BEND;", Content(store, Output(store, "Plate.ipt.dxf")))
+	End Sub
+
+	<Fact>
 	Public Sub DrawingOfTwoSheetsGivesTwoDwgFiles()
 		Dim store As New Store()
 		Design(store, "Bracket.idw", New With {.Sheets = {New With {.Name = "Sheet:1", .Width = 42.0, .Height = 29.7}, New With {.Name = "Sheet:2", .Width = 42.0, .Height = 29.7}}})

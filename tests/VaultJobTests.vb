@@ -223,6 +223,8 @@ Public Class VaultJobTests
 		Dim notes = store.AddFile("$/Designs/Bracket.txt")
 		Host.Program.Main({store.Folder, "item", "$/Designs/Bracket.ipt"})
 		store.VaultService.UpdateItemAttachments(store.WebServices.ItemService.GetLatestItemByItemNumber("000001").ToItemRevision(), {pdf.ToFileIteration(), notes.ToFileIteration()}, AttachDetach.Attach)
+		' Attaching a file already attached leaves a single attachment of it.
+		store.VaultService.UpdateItemAttachments(store.WebServices.ItemService.GetLatestItemByItemNumber("000001").ToItemRevision(), {notes.ToFileIteration()}, AttachDetach.Attach)
 		store.Configure(JobProcessorTests.Profile("Detach attachments from item", Sub(x) OnlyNameEndsWith(store, ".pdf", CType(x, JobProcessorDetachAttachmentFromItem).AttachmentConditionLists)))
 
 		Dim failed = store.RunJob("DetachAttachmentsFromItem", "item:000001")
