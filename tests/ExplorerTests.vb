@@ -148,7 +148,7 @@ Public Class ExplorerTests
 	''' the explorer's message loop does (the command set's Windows Forms control made this the UI thread).
 	''' </summary>
 	Private Shared Sub WaitFor(done As Func(Of Boolean))
-		For wait = 1 To 100
+		For wait = 1 To 400
 			If done() Then Return
 			System.Windows.Forms.Application.DoEvents()
 			Threading.Thread.Sleep(50)
@@ -181,6 +181,7 @@ Public Class ExplorerTests
 	Public Sub ReplicateFoldersCreatesTheWorkFolderOfTheFolderAndItsSubfolders()
 		Dim store As New Store()
 		store.AddFile("$/Designs/Frames/Left/Beam.ipt")
+		store.AddFile("$/Designs/Frames/Cost$/Sheet.xlsx")
 		Dim profile As New iToolsConfiguration("Test")
 		profile.General.EnableFoldersReplication = True
 		Dim explorer As New Explorer(store, profile)
@@ -188,6 +189,8 @@ Public Class ExplorerTests
 		explorer.Execute(explorer.Command("iTools.ReplicatefolderCommandId"), "ReplicateFolders", "$/Designs/Frames")
 
 		Assert.True(Directory.Exists(Path.Combine(store.Folder, "WorkingFolder", "Designs", "Frames", "Left")))
+		' A "$" inside a folder name stays part of the name.
+		Assert.True(Directory.Exists(Path.Combine(store.Folder, "WorkingFolder", "Designs", "Frames", "Cost$")))
 	End Sub
 
 	<Fact>
@@ -242,6 +245,9 @@ Public Class ExplorerTests
 		Assert.Contains("WPF views can't be shown here", Errors(Sub() explorer.Execute(explorer.Command("iTools.ManageWorkfolderCommandId"), "ManageWorkfolder", "$/Designs")))
 		Dim control = View(Of Zalnomex.Common.Vault.Views.Controls.WorkfolderManagerControl)("FilesListView")
 		Dim manager = control.ViewModel
+		' A search before a root folder is chosen reports its error.
+		manager.FindNonVaultedFilesCommand.Execute(Nothing)
+		WaitFor(Function() If(manager.Status, "").StartsWith("Error:"))
 		manager.RootFolder = store.Connection.FolderManager.GetFoldersByIds({store.WebServices.DocumentService.GetFolderByPath("$/Designs").Id}).Values.Single()
 		manager.SelectedWorkfolderEntity = New Zalnomex.Common.Vault.Models.WorkfolderEntity(Path.Combine(designs, "Notes.txt"))
 		manager.Files.Add(manager.SelectedWorkfolderEntity)
@@ -253,6 +259,20 @@ Public Class ExplorerTests
 
 		Assert.Empty(manager.Files)
 		Assert.False(Directory.Exists(designs))
+	End Sub
+
+	<Fact>
+	Public Sub FetchingFilesAgainKeepsTheLocallyEditedOne()
+		Dim store As New Store()
+		Dim files = {store.AddFile("$/Designs/Bracket.ipt"), store.AddFile("$/Designs/Plate.ipt")}.Select(Function(x) New Autodesk.DataManagement.Client.Framework.Vault.Currency.Entities.FileIteration(store.Connection, x)).ToArray()
+		store.VaultService.AcquireFilesProgress(files)
+		Dim bracket = Path.Combine(store.Folder, "WorkingFolder", "Designs", "Bracket.ipt")
+		IO.File.SetAttributes(bracket, FileAttributes.Normal)
+		IO.File.WriteAllText(bracket, "edited")
+
+		store.VaultService.AcquireFilesProgress(files)
+
+		Assert.Equal("edited", IO.File.ReadAllText(bracket))
 	End Sub
 
 	<Fact>
@@ -335,6 +355,7 @@ Public Class ExplorerTests
 		Dim store As New Store()
 		store.AddFile("$/Templates/Project/readme.txt")
 		store.AddFile("$/Projects/readme.txt")
+		store.AddFile("$/Archive/readme.txt")
 		Dim profile As New iToolsConfiguration("Test")
 		Dim projects = Menu(New QuickProjectMenuContainer("Projects"), "FLDR")
 		Dim project As New QuickProjectFolder("Project") With {.TemplateFolder = store.WebServices.DocumentService.GetFolderByPath("$/Templates/Project")}
@@ -348,6 +369,10 @@ Public Class ExplorerTests
 		Assert.Equal("Base", store.WebServices.DocumentService.GetFolderByPath("$/Projects/P-100").Cat.CatName)
 		Assert.True(Directory.Exists(Path.Combine(store.Folder, "WorkingFolder", "Projects", "P-100")))
 		Assert.Equal("$/Projects/P-100", context.GoToLocation.Path)
+		' A second run keeps the configured root folder name.
+		Dim again As New CommandContext({Host.Program.ToSelection(store.WebServices, "$/Archive")})
+		explorer.Command(project.Id).OnExecute(again)
+		Assert.Equal("$/Archive/P-100", again.GoToLocation?.Path)
 
 		store.WebServices.DocumentService.DeleteFolderHierarchy(project.TemplateFolder.Id)
 		Assert.Contains("Template removed for project $/Templates/Project, commmand aborted", Errors(Sub() explorer.Command(project.Id).OnExecute(New CommandContext({Host.Program.ToSelection(store.WebServices, "$/Projects")}))))
