@@ -158,6 +158,18 @@ EOF
 	End Sub
 
 	<Fact>
+	Public Sub WordPdfOfADamagedDocumentFailsAndUndoesTheCheckOut()
+		Dim store = NewStore()
+		AddFile(store, "Report.docx", Package("word/document.xml", "<w:document"))
+		store.Configure(JobProcessorTests.Profile("Word pdf", Sub(x) CType(x, JobProcessorExportWordPdf).UpdateDocumentAttributes = True))
+
+		Dim failed = store.RunJob("Word.Create.pdf", "$/Designs/Report.docx")
+
+		Assert.NotNull(failed)
+		Assert.False(store.WebServices.DocumentService.FindLatestFilesByPaths({"$/Designs/Report.docx"}).Single().CheckedOut)
+	End Sub
+
+	<Fact>
 	Public Sub ExcelPdfShowsTheSheets()
 		Dim store = NewStore()
 		AddFile(store, "Prices.xlsx", Package(

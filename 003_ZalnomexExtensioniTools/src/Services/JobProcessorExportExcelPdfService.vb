@@ -36,6 +36,7 @@ Namespace Services
 #Region "Methods"
 
 		Public Overrides Sub SaveCopy()
+			Dim fileCheckedOutByJob As Boolean = False
 			Try
 				Dim oExcelApp As Microsoft.Office.Interop.Excel.Application
 
@@ -49,8 +50,10 @@ Namespace Services
 				' the export opens it again. The PDF is then made from the saved copy.
 				If (JobConfiguration.UpdateDocumentAttributes = True) Then
 					JobData.CheckOutFile(True)
+					fileCheckedOutByJob = True
 					UpdateExcelDocument(JobData.EntityWorkFolderFullName, oExcelApp)
 					JobData.CheckInFile("Property fields updated")
+					fileCheckedOutByJob = False
 					oExcelDocument = oExcelApp.Workbooks.Open(JobData.EntityWorkFolderFullName)
 				Else
 					oExcelDocument = oExcelApp.Workbooks.Open(JobData.EntityWorkFolderFullName)
@@ -100,6 +103,8 @@ Namespace Services
 
 				oExcelApp.Quit()
 			Catch ex As Exception
+				' A checkout the job made and did not check in is undone.
+				If fileCheckedOutByJob Then JobData.UndoCheckOutFile()
 				Throw ex
 			Finally
 				' Excel is killed on every path, even after Quit, so a failed export leaves no

@@ -23,6 +23,7 @@ Namespace Services
     End Sub
 
     Public Overrides Sub SaveCopy()
+      Dim fileCheckedOutByJob As Boolean = False
 
       Try
 
@@ -36,8 +37,10 @@ Namespace Services
             ' The checkout comes before the re-save and the check-in after it, so the vault
             ' receives the re-saved file. The PDF is then made from that same file.
             JobData.CheckOutFile(True)
+            fileCheckedOutByJob = True
             UpdatePowerpointDocument(JobData.EntityWorkFolderFullName, locApplication)
             JobData.CheckInFile("Property fields updated")
+            fileCheckedOutByJob = False
             locDoc = .Presentations.Open(JobData.EntityWorkFolderFullName,
                               Microsoft.Office.Core.MsoTriState.msoFalse,
                               Microsoft.Office.Core.MsoTriState.msoFalse,
@@ -71,6 +74,8 @@ Namespace Services
         locApplication.Quit()
 
       Catch e As System.Exception
+        ' A checkout the job made and did not check in is undone.
+        If fileCheckedOutByJob Then JobData.UndoCheckOutFile()
         Throw e
       Finally
         ' Runs whether the export succeeds or fails.

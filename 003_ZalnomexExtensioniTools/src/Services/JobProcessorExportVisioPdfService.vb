@@ -24,6 +24,7 @@ Namespace Services
         ''' checkin, then exports it as PDF to TargetFileFullName.
         ''' </summary>
         Public Overrides Sub SaveCopy()
+            Dim fileCheckedOutByJob As Boolean = False
 
 
             Try
@@ -40,8 +41,10 @@ Namespace Services
                     ' exported PDF carry the same field values. The export then reopens that
                     ' working copy.
                     JobData.CheckOutFile(True)
+                    fileCheckedOutByJob = True
                     UpdateVisioDocument(JobData.EntityWorkFolderFullName, vsoApplication)
                     JobData.CheckInFile("Property fields updated")
+                    fileCheckedOutByJob = False
                     vsoDocument = vsoApplication.Documents.Open(JobData.EntityWorkFolderFullName)
                 Else
                     vsoDocument = vsoApplication.Documents.Open(JobData.EntityWorkFolderFullName)
@@ -80,6 +83,8 @@ Namespace Services
                 vsoApplication.Quit()
 
             Catch ex As Exception
+                ' A checkout the job made and did not check in is undone.
+                If fileCheckedOutByJob Then JobData.UndoCheckOutFile()
                 Throw ex
             Finally
                 ' This runs after success and after failure, so cleanup does not depend on

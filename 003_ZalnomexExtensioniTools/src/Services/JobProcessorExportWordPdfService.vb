@@ -29,6 +29,7 @@ Namespace Services
         ''' as PDF to TargetFileFullName.
         ''' </summary>
         Public Overrides Sub SaveCopy()
+            Dim fileCheckedOutByJob As Boolean = False
 
             Try
 
@@ -45,8 +46,10 @@ Namespace Services
                     ' The refreshed file is checked in before export, so the vault and the PDF
                     ' show the same field values. The export then reopens that working copy.
                     JobData.CheckOutFile(True)
+                    fileCheckedOutByJob = True
                     UpdateWordDocumentHeaderFooter(JobData.EntityWorkFolderFullName, wordApp)
                     JobData.CheckInFile("Property fields updated")
+                    fileCheckedOutByJob = False
                     Dim docs As Microsoft.Office.Interop.Word.Documents = wordApp.Documents
                     Dim doc As Microsoft.Office.Interop.Word.Document = docs.Open(JobData.EntityWorkFolderFullName)
                     wordDocument = doc
@@ -95,6 +98,8 @@ Namespace Services
                 wordApp.Quit(Type.Missing, Type.Missing, Type.Missing)
 
             Catch ex As Exception
+                ' A checkout the job made and did not check in is undone.
+                If fileCheckedOutByJob Then JobData.UndoCheckOutFile()
                 Throw ex
             Finally
                 ' This runs after success and after failure, including a failed open or export, so
