@@ -235,6 +235,24 @@ Public Class VaultJobTests
 	End Sub
 
 	<Fact>
+	Public Sub DetachAttachmentsFromItemQueuesTheFollowUpJobsWhenNoAttachmentMeetsTheConditions()
+		Dim store = NewStore()
+		store.AddFile("$/Designs/Bracket.ipt")
+		Dim notes = store.AddFile("$/Designs/Bracket.txt")
+		Host.Program.Main({store.Folder, "item", "$/Designs/Bracket.ipt"})
+		store.VaultService.UpdateItemAttachments(store.WebServices.ItemService.GetLatestItemByItemNumber("000001").ToItemRevision(), {notes.ToFileIteration()}, AttachDetach.Attach)
+		store.Configure(JobProcessorTests.Profile("Detach attachments from item", Sub(x)
+																					  OnlyNameEndsWith(store, ".pdf", CType(x, JobProcessorDetachAttachmentFromItem).AttachmentConditionLists)
+																					  x.Jobs.Add(New JobBase("FollowUp"))
+																				  End Sub))
+
+		Dim failed = store.RunJob("DetachAttachmentsFromItem", "item:000001")
+
+		Assert.True(failed Is Nothing, failed?.StatusMsg)
+		Assert.Contains(store.WebServices.JobService.GetJobsByDate(Integer.MaxValue, DateTime.MinValue), Function(x) x.Typ = "FollowUp")
+	End Sub
+
+	<Fact>
 	Public Sub DetachAttachmentsFromFileDetachesTheAttachmentsThatMeetTheConditions()
 		Dim store = NewStore()
 		Dim drawing = store.AddFile("$/Designs/Bracket.idw")

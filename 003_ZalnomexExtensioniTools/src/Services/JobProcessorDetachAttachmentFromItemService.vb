@@ -30,11 +30,10 @@ Public Class JobProcessorDetachAttachmentFromItemService
                 ' The returned entity replaces JobData.Entity so queued jobs work on the updated
                 ' item.
                 JobData.Entity = VaultService.UpdateItemAttachments(JobData.Entity, entitiesToUpdate, AttachDetach.Detach, False)
-                ' Unlike the file variant, follow-up jobs are queued only when at least one
-                ' attachment was detached.
-                QueueJobsAfterJob()
             End If
         End If
+        ' As in the file variant, follow-up jobs are queued even when nothing was detached.
+        QueueJobsAfterJob()
     End Sub
 End Class
 End Namespace
