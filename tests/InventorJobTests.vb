@@ -218,6 +218,27 @@ Public Class InventorJobTests
 	End Sub
 
 	<Fact>
+	Public Sub iLogicWithNamedRulesOnADocumentWithoutRulesRunsTheExternalRules()
+		Dim store As New Store()
+		store.AddFile("$/iLogic/Rules/Stamp.iLogicVb", "rule")
+		store.AddFile("$/iLogic/AddIns/Tools.dll", "add-in")
+		Design(store, "Bracket.ipt")
+		store.Configure(JobProcessorTests.Profile("Inventor iLogic", Sub(x)
+																		 x.ExternalRuleDirectories.Add("$/iLogic/Rules")
+																		 x.AddInsDirectory = "$/iLogic/AddIns"
+																		 x.ExternalRules.Add("Stamp")
+																		 x.InternalRules.Add("Update")
+																		 x.InternalRuleOption = iLogicInternalRuleOption.Named
+																	 End Sub))
+
+		Dim failed = store.RunJob("Inventor.iLogic", "$/Designs/Bracket.ipt")
+
+		Assert.True(failed Is Nothing, failed?.StatusMsg)
+		Dim rulesRun = IO.File.ReadAllLines(Path.Combine(Environment.GetEnvironmentVariable("PDM_WORKING_FOLDER"), "Designs", "Bracket.ipt.iLogic.log"))
+		Assert.Equal({"External rule Stamp"}, rulesRun.Select(Function(x) x.Split(ControlChars.Tab)(1)))
+	End Sub
+
+	<Fact>
 	Public Sub JobWithoutActiveConfigurationFails()
 		Dim store As New Store()
 		Design(store, "Bracket.ipt")

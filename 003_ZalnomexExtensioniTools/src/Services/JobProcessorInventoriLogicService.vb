@@ -201,11 +201,13 @@ Namespace Services
                 ' a rule twice.
                 Select Case JobConfiguration.InternalRuleOption
                     Case iLogicInternalRuleOption.Named
-                        For Each Rule In rules
-                            If JobConfiguration.InternalRules.Any(Function(x) Rule.Name = x) Then
-                                iLogicRules.Add(Rule)
-                            End If
-                        Next
+                        If rules IsNot Nothing Then
+                            For Each Rule In rules
+                                If JobConfiguration.InternalRules.Any(Function(x) Rule.Name = x) Then
+                                    iLogicRules.Add(Rule)
+                                End If
+                            Next
+                        End If
                     Case iLogicInternalRuleOption.Active
                         ' A document without rules gives Nothing here; the list then stays empty
                         ' and no internal rule runs.
