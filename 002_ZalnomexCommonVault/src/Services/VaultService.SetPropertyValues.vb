@@ -100,7 +100,8 @@ Partial Public Class VaultService
                 If itemRevs.Any Then
                     Dim updItems As New List(Of Item)
                     For Each itm In editedItems
-                        Dim itemRev = itemRevs.First(Function(x) x.Key.EntityMasterId = itm.MasterId)
+                        ' Every edited item is looked up; one without such changes is committed as it is.
+                        Dim itemRev = itms.First(Function(x) x.Key.EntityMasterId = itm.MasterId)
                         Dim titlePv = itemRev.Value.FirstOrDefault(Function(pi) pi.Key.SysName = "Title(Item,CO)")
                         Dim descrPv = itemRev.Value.FirstOrDefault(Function(pi) pi.Key.SysName = "Description(Item,CO)")
                         Dim unitsPv = itemRev.Value.FirstOrDefault(Function(pi) pi.Key.SysName = "Units")
@@ -163,8 +164,8 @@ Partial Public Class VaultService
                 If coVals.Any Then
                     For Each coEnt In cos
                         ' Matched by iteration id, the same id that was passed to
-                        ' UpdateChangeOrderProperties.
-                        Dim coVal = coVals.First(Function(x) x.Key.EntityIterationId = coEnt.Key.EntityIterationId)
+                        ' UpdateChangeOrderProperties. One without such changes is skipped below.
+                        Dim coVal = cos.First(Function(x) x.Key.EntityIterationId = coEnt.Key.EntityIterationId)
                         Dim titlePv = coVal.Value.FirstOrDefault(Function(pi) pi.Key.SysName = "Title(Item,CO)")
                         Dim descrPv = coVal.Value.FirstOrDefault(Function(pi) pi.Key.SysName = "Description(Item,CO)")
                         Dim deadlinePv = coVal.Value.FirstOrDefault(Function(pi) pi.Key.SysName = "ApproveDeadline")
