@@ -99,7 +99,7 @@ Partial Public Class VaultService
         End If
         For Each ent As FileIteration In ents
             ' A file is skipped only when a link to its iteration id was read before the loop.
-            If foundLinks Is Nothing OrElse Not foundLinks.Any(Function(x) x.ParentId = ent.EntityIterationId) Then
+            If foundLinks Is Nothing OrElse Not foundLinks.Any(Function(x) x.ToEntId = ent.EntityIterationId) Then
                 Connection.WebServiceManager.DocumentService.AddLink(linkFolder.Id, "FILE", ent.EntityIterationId, Nothing)
             End If
         Next
