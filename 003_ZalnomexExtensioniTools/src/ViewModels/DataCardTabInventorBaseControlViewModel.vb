@@ -106,6 +106,9 @@ Public Class DataCardTabInventorBaseControlViewModel
                 ' An Id of -1 is treated the same as no vault file.
                 If _file IsNot Nothing AndAlso _file.Id <> -1 Then
                     SelectedEntity = _file.ToFileIteration
+                    ' The cached properties and content provider belong to the previous file.
+                    _selectedEntityContentProvider = Nothing
+                    _selectedEntityProperties = Nothing
                     LoadiProperties()
                     ' The card is editable only while the file is checked out to the current user,
                     ' and the save button follows the same rule.
@@ -149,7 +152,7 @@ Public Class DataCardTabInventorBaseControlViewModel
     Private _selectedEntityContentProvider As CtntSrc
     Public ReadOnly Property SelectedEntityContentProvider As CtntSrc
         Get
-            ' The provider is cached after the first lookup, and nothing in this class clears it.
+            ' The provider is cached after the first lookup, until another document is selected.
             If _selectedEntityContentProvider Is Nothing Then
                 ' First throws if the entity has no property with the system name "Provider".
                 Dim contentProviderFromEntity As String = SelectedEntityProperties.First(Function(x) x.ToSystemName() = "Provider").Val
