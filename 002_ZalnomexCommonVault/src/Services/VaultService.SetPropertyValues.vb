@@ -163,9 +163,9 @@ Partial Public Class VaultService
                 Dim coVals = (From kvp In ents Where kvp.Key.EntityClass.ServerId = "CO" Where kvp.Value.Any(Function(pv) specialPds.Contains(pv.Key)) Select kvp).ToDictionary(Function(x) DirectCast(x.Key, Currency.Entities.ChangeOrder), Function(y) y.Value)
                 If coVals.Any Then
                     For Each coEnt In cos
-                        ' Matched by iteration id, the same id that was passed to
-                        ' UpdateChangeOrderProperties. One without such changes is skipped below.
-                        Dim coVal = cos.First(Function(x) x.Key.EntityIterationId = coEnt.Key.EntityIterationId)
+                        ' Each change order uses its own values; one without such changes is
+                        ' skipped below.
+                        Dim coVal = coEnt
                         Dim titlePv = coVal.Value.FirstOrDefault(Function(pi) pi.Key.SysName = "Title(Item,CO)")
                         Dim descrPv = coVal.Value.FirstOrDefault(Function(pi) pi.Key.SysName = "Description(Item,CO)")
                         Dim deadlinePv = coVal.Value.FirstOrDefault(Function(pi) pi.Key.SysName = "ApproveDeadline")
